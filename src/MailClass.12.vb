@@ -1,0 +1,498 @@
+Imports System.DirectoryServices
+Imports System.Collections.Generic
+Imports System.IO
+
+
+Partial Public Class MailClass
+
+    ''' <summary>
+    ''' Agrega un permiso DACL a un objeto de usuario
+    ''' </summary>
+    ''' <param name="User">Usuario que recibe el permiso</param>
+    ''' <param name="logonU">objeto al cual se le asignara el permiso</param>
+    ''' <param name="Permission">Permiso asignado</param>
+    ''' <param name="tipo">Allow: concede el permiso, Deny niega el permiso al un objeto de usuario</param>
+    ''' <remarks>Más que nada pensado para asignarse permisos en su propio obj. tales como: cambio Pass, enviar como</remarks>
+    Shared Sub AddAceToDaclComputerNT(ByVal User As String, ByVal logonU As String, ByVal Permission As String, ByVal tipo As String)
+        Dim Ace
+        Dim Dacl As ActiveDs.AccessControlList
+        Dim objRoot As New DirectoryServices.DirectoryEntry()
+        objRoot.Username = WindowsApplication1.Settings.adminLogon
+        objRoot.Password = WindowsApplication1.Settings.adminPassword
+        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+
+        Dim DE As DirectoryEntry
+        Dim listaP As New List(Of String)
+        Dim objeto As String = "vacio"
+
+        Dim access
+        ' The name must match one of these labels exactly, including the double space in the
+        ' personal-information labels.
+        If Permission = "Control total" Then
+            access = &HF01FF
+        ElseIf Permission = "Lectura" Then
+            access = &H20014
+        ElseIf Permission = "Escritura" Then
+            access = &H28
+
+        ElseIf Permission = "Crear todos los objetos hijo" Then
+            access = &H1
+        ElseIf Permission = "Eliminar todos los objetos hijo" Then
+            access = &H2
+        ElseIf Permission = "Permiso de autenticarse" Then
+            access = &H100
+            objeto = "{68B1D179-0D15-4D4F-AB71-46152E79A7BC}"
+        ElseIf Permission = "cambio Password" Then
+            access = &H100
+            objeto = "{AB721A53-1E2F-11D0-9819-00AA0040529B}"
+        ElseIf Permission = "Recibir como" Then
+            access = &H100
+            objeto = "{AB721A56-1E2F-11D0-9819-00AA0040529B}"
+        ElseIf Permission = "Reset password" Then
+            access = &H100
+            objeto = "{00299570-246D-11D0-A768-00AA006E0529}"
+        ElseIf Permission = "Enviar como" Then
+            access = &H100
+            objeto = "{AB721A54-1E2F-11D0-9819-00AA0040529B}"
+
+        ElseIf Permission = "Lectura de restricciones de la cuenta" Then
+            access = &H10
+            objeto = "{4C164200-20C0-11D0-A768-00AA006E0529}"
+        ElseIf Permission = "Escritura de restricciones de la cuenta" Then
+            access = &H20
+            objeto = "{4C164200-20C0-11D0-A768-00AA006E0529}"
+
+        ElseIf Permission = "Escritura validada del DNS Host name" Then
+            access = &H8
+            objeto = "{72E39547-7B18-11D1-ADEF-00C04FD8D5CD}"
+        ElseIf Permission = "Escritura validada del nombre del servicio principal" Then
+            access = &H8
+            objeto = "{F3A64788-5306-11D1-A9C5-0000F80367C1}"
+
+        ElseIf Permission = "Lectura de atributos del DNS Host name" Then
+            access = &H10
+            objeto = "{72E39547-7B18-11D1-ADEF-00C04FD8D5CD}"
+        ElseIf Permission = "Escritura de atributos del DNS Host name" Then
+            access = &H20
+            objeto = "{72E39547-7B18-11D1-ADEF-00C04FD8D5CD}"
+
+        ElseIf Permission = "Lectura de información  personal" Then
+            access = &H10
+            objeto = "{77B5B886-944A-11D1-AEBD-0000F80367C1}"
+        ElseIf Permission = "Escritura de información  personal" Then
+            access = &H20
+            objeto = "{77B5B886-944A-11D1-AEBD-0000F80367C1}"
+        ElseIf Permission = "Lectura de información pública" Then
+            access = &H10
+            objeto = "{E48D0154-BCF8-11D1-8702-00C04FB96050}"
+        ElseIf Permission = "Escritura de información pública" Then
+            access = &H20
+            objeto = "{E48D0154-BCF8-11D1-8702-00C04FB96050}"
+        End If
+
+        ' logonU is used as a distinguished name appended to the server path; it is not looked up
+        ' by account name.
+        DE = New DirectoryEntry("LDAP://" + WindowsApplication1.Settings.ldapServerName + "/" + logonU)
+        DE.Username = WindowsApplication1.Settings.adminLogon
+        DE.Password = WindowsApplication1.Settings.adminPassword
+        DE.AuthenticationType = AuthenticationTypes.Delegation
+
+        Dim Secure As ActiveDs.IADsSecurityDescriptor = DE.Properties("ntSecurityDescriptor").Value
+        Dacl = Secure.DiscretionaryAcl
+
+        Dacl = CType(Secure.DiscretionaryAcl, ActiveDs.AccessControlList)
+
+        Ace = CreateObject("AccessControlEntry")
+        Dim trust As String
+        trust = GetTrustee(User)
+
+        Ace.accessMask = access
+        ' 2 makes the entry inheritable by child objects.
+        Ace.AceFlags = 2   'DE PROPAGACIÓN
+        Ace.Flags = 1
+        ' Permissions without an object GUID get a plain allow (0) or deny (1) entry; those with
+        ' one get the object types 5 and 6 with objectType set.
+        If objeto = "vacio" Then
+            If tipo = "Allow" Then
+                Ace.AceType = 0
+            Else
+                Ace.AceType = 1
+            End If
+        Else
+            Ace.objectType = objeto
+            If tipo = "Allow" Then
+                Ace.AceType = 5
+            Else
+                Ace.AceType = 6
+            End If
+        End If
+
+
+
+        Ace.Trustee = trust
+        Dacl.AddAce(Ace)
+
+        ' The changed list goes back on the descriptor and the descriptor back on the property,
+        ' because CommitChanges writes only the property cache.
+        Secure.DiscretionaryAcl = Dacl
+        DE.Properties("ntSecurityDescriptor").Value = Secure
+        ' Only these two exception types are reported to the operator; any other failure from the
+        ' commit propagates to the caller.
+        Try
+            DE.CommitChanges()
+        Catch ex As System.AccessViolationException
+            MsgBox("No se poseen permisos para añadir permisos al equipo " + ex.Message)
+        Catch ex As System.Data.ConstraintException
+            MsgBox("Error, Al conceder el permiso al usuario se viola una restricción " + ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Concede o niega un permiso a un buzón de Exchange 2010
+    ''' </summary>
+    ''' <param name="User">Usuario que recibe el permiso</param>
+    ''' <param name="Permission">El permiso a asignar o negar</param>
+    ''' <param name="Allow">True.- Permite el Permiso, False.- El objeto de usuario "User", tiene denegado el permiso</param>
+    ''' <remarks>Se basa en muchas propiedades de CDOEXM dado que no hay buena documentación de MS</remarks>
+    Shared Sub SetAcePermission(ByVal User As String, ByVal Permission As String, ByVal Allow As Boolean)
+        Dim Ace
+        Dim Dacl As ActiveDs.AccessControlList
+        Dim objRoot As New DirectoryServices.DirectoryEntry()
+        objRoot.Username = WindowsApplication1.Settings.adminLogon
+        objRoot.Password = WindowsApplication1.Settings.adminPassword
+        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+
+        Dim DE As DirectoryEntry
+        ' objRoot has no path, so the search covers the default domain with the admin credentials.
+        Dim Search As New DirectorySearcher(objRoot)
+        Search.Filter = "(&(objectClass=user) (sAMAccountName=" + EscaparFiltroLdap(User) + "))"
+        Search.SearchScope = SearchScope.Subtree
+        Dim ResultPtrc As SearchResultCollection = Search.FindAll
+        Dim stringAC(1) As Boolean
+        stringAC(0) = False
+        stringAC(1) = False
+        Dim listaP As New List(Of String)
+
+        Dim access
+        If Permission = "Borrado de la memoria del buzón" Then
+            access = &H10000
+        ElseIf Permission = "Permisos de lectura" Then
+            access = &H20000
+        ElseIf Permission = "Permisos de modificación" Then
+            access = &H40000
+        ElseIf Permission = "Tomar posesión" Then
+            access = &H80000
+        ElseIf Permission = "Acceso total al buzón" Then
+            access = &H1
+        ElseIf Permission = "Cuenta externa asociada" Then
+            access = &H2
+        End If
+
+        ' Only the first match is used; with no match, Item(0) throws before anything is read or
+        ' written.
+        DE = New DirectoryEntry(ResultPtrc.Item(0).Path) 'my new object directory base DN 
+
+        DE.Username = WindowsApplication1.Settings.adminLogon
+        DE.Password = WindowsApplication1.Settings.adminPassword
+        DE.AuthenticationType = AuthenticationTypes.Delegation
+
+        ' Get back the cdoexm extensions from the AD user entry object
+        Dim ExchangeInfo As CDOEXM.IExchangeMailbox = DE.NativeObject
+
+        Dim Secure As ActiveDs.SecurityDescriptor = ExchangeInfo.MailboxRights
+        Dacl = Secure.DiscretionaryAcl()
+        Ace = CreateObject("AccessControlEntry")
+
+        ' Only existing entries are edited and none is added, so for a user with no entry the
+        ' rights are written back unchanged.
+        For Each Ace In Dacl
+            ' The trustee is matched by substring of its text, unlike the exact comparison in the
+            ' removal methods.
+            If Ace.trustee.contains(User) Then
+
+                If Allow Then
+                    ' The mask is replaced, not combined: an entry holding &H20000 given "Acceso
+                    ' total al buzón" ends with &H1 only.
+                    Ace.AccessMask = access
+                    Ace.AceType = 0
+                Else
+                    Ace.AccessMask = access
+                    Ace.AceType = 1
+                End If
+
+            End If
+        Next
+        Secure.DiscretionaryAcl = Dacl  'reasignamos los permisos, del buzon, del usuario
+        ' The rights are reassigned to MailboxRights before the commit so the entry carries them
+        ' when saved.
+        ExchangeInfo.MailboxRights = Secure
+        ' There is no handler here, so a failed commit raises to the caller.
+        DE.CommitChanges()  'aplicar cambios
+
+
+    End Sub
+
+    ''' <summary>
+    ''' Quita el permiso denegado o concedido a un buzón
+    ''' </summary>
+    ''' <param name="User">Usuario que recibe el permiso</param>
+    ''' <param name="logonU">objeto al cual se le quita el permiso</param>
+    ''' <param name="Permission">El permiso a quitar</param>
+    ''' <param name="tipo">Allow: permitido, Deny: denegado</param>
+    Shared Sub RemoveAceFromDacl(ByVal User As String, ByVal logonU As String, ByVal Permission As String, ByVal tipo As String)
+        Dim Ace
+        Dim Dacl As ActiveDs.AccessControlList
+        Dim objRoot As New DirectoryServices.DirectoryEntry()
+        objRoot.Username = WindowsApplication1.Settings.adminLogon
+        objRoot.Password = WindowsApplication1.Settings.adminPassword
+        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+
+        Dim DE As DirectoryEntry
+        Dim Search As New DirectorySearcher(objRoot)
+        ' Here logonU, not User, is the account searched for; User only names the trustee whose
+        ' entries are removed.
+        Search.Filter = "(&(objectClass=user) (sAMAccountName=" + EscaparFiltroLdap(logonU) + "))"
+        Search.SearchScope = SearchScope.Subtree
+        Dim ResultPtrc As SearchResultCollection = Search.FindAll
+        Dim listaP As New List(Of String)
+
+        Dim access
+        ' Contains, unlike the other branches, also accepts text that merely includes this name.
+        If Permission.Contains("Borrado de la memoria del buzón") Then
+            access = &H10000
+        ElseIf Permission = "Permisos de lectura" Then
+            access = &H20000
+        ElseIf Permission = "Permisos de modificación" Then
+            access = &H40000
+        ElseIf Permission = "Tomar posesión" Then
+            access = &H80000
+        ElseIf Permission = "Acceso total al buzón" Then
+            access = &H1
+        ElseIf Permission = "Cuenta externa asociada" Then
+            access = &H2
+        End If
+
+        DE = New DirectoryEntry(ResultPtrc.Item(0).Path) 'my new object directory base DN 
+        DE.Username = WindowsApplication1.Settings.adminLogon
+        DE.Password = WindowsApplication1.Settings.adminPassword
+        DE.AuthenticationType = AuthenticationTypes.Delegation
+
+        ' Get back the cdoexm extensions from the AD user entry object
+        Dim ExchangeInfo As CDOEXM.IExchangeMailbox = DE.NativeObject
+
+        Dim Secure As ActiveDs.SecurityDescriptor = ExchangeInfo.MailboxRights
+        Dacl = Secure.DiscretionaryAcl()
+        Ace = CreateObject("AccessControlEntry")
+
+        Dim type
+        If tipo = "Allow" Then
+            type = 0
+        Else
+            type = 1
+        End If
+
+        Dim trustee As String = GetTrustee(User)
+        For Each Ace In Dacl
+            If Ace.trustee = trustee Then
+                ' Any overlap of bits selects the entry, so "Permisos de lectura" (&H20000)
+                ' matches an entry with mask &H30000 and removes it whole.
+                If Ace.accessMask And access Then
+                    If Ace.AceType = type Then
+                        Dacl.RemoveAce(Ace)
+                    End If
+                End If
+            End If
+        Next
+
+        Secure.DiscretionaryAcl = Dacl  'reasignamos los permisos, del buzon, del usuario
+        ExchangeInfo.MailboxRights = Secure
+        Try
+            DE.CommitChanges()  'aplicar cambios
+        Catch ex As System.AccessViolationException
+            MsgBox("No se poseen permisos para quitar permisos al buzón " + ex.Message)
+        Catch ex As System.Data.ConstraintException
+            MsgBox("Error, Al quitar el permiso al usuario se viola una buzón " + ex.Message)
+        End Try
+    End Sub
+    Shared Sub RemoveAceFromDaclNT(ByVal User As String, ByVal logonU As String, ByVal Permission As String, ByVal tipo As String)
+        Dim Ace
+        Dim Dacl As ActiveDs.AccessControlList
+        Dim objRoot As New DirectoryServices.DirectoryEntry()
+        objRoot.Username = WindowsApplication1.Settings.adminLogon
+        objRoot.Password = WindowsApplication1.Settings.adminPassword
+        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+
+        Dim DE As DirectoryEntry
+        Dim listaP As New List(Of String)
+        Dim objeto As String = "vacio"
+        Dim access
+        ' Contains, unlike the other branches, also accepts text that merely includes this name.
+        If Permission.Contains("Control total") Then
+            access = &HF01FF
+        ElseIf Permission = "Lectura" Then
+            access = &H20014
+        ElseIf Permission = "Escritura" Then
+            access = &H28
+        ElseIf Permission = "Crear todos los objetos hijo" Then
+            access = &H1
+        ElseIf Permission = "Eliminar todos los objetos hijo" Then
+            access = &H2
+
+        ElseIf Permission = "Añadirse/Eliminarse a sí mismo como miembro" Then
+            access = &H8
+            objeto = "self"
+        ElseIf Permission = "Enviar como" Then
+            access = &H100
+            objeto = "send as"
+        ElseIf Permission = "Enviar a" Then
+            access = &H100
+            objeto = "send to"
+        ElseIf Permission = "Leer opciones de teléfono y correo" Then
+            access = &H10
+            objeto = "phone"
+        ElseIf Permission = "Escribir opciones de teléfono y correo" Then
+            access = &H20
+            objeto = "phone"
+        End If
+
+        DE = New DirectoryEntry("LDAP://" + WindowsApplication1.Settings.ldapServerName + "/" + logonU)
+        DE.Username = WindowsApplication1.Settings.adminLogon
+        DE.Password = WindowsApplication1.Settings.adminPassword
+        DE.AuthenticationType = AuthenticationTypes.Delegation
+
+        Dim Secure As ActiveDs.IADsSecurityDescriptor = DE.Properties("ntSecurityDescriptor").Value
+        Dacl = CType(Secure.DiscretionaryAcl, ActiveDs.AccessControlList)
+
+        Ace = CreateObject("AccessControlEntry")
+        Dim type
+        If tipo = "Allow" Then
+            type = 0
+        Else
+            type = 1
+        End If
+
+        ' The objeto label only selects the object types 5 and 6; it is never set as objectType,
+        ' so entries match by trustee, mask and type alone.
+        If objeto = "send as" Then
+            If tipo = "Allow" Then
+                type = 5
+            Else
+                type = 6
+            End If
+        End If
+
+        If objeto = "send to" Then
+            If tipo = "Allow" Then
+                type = 5
+            Else
+                type = 6
+            End If
+        End If
+
+        If objeto = "phone" Then
+            If tipo = "Allow" Then
+                type = 5
+            Else
+                type = 6
+            End If
+        End If
+
+        If objeto = "self" Then
+            If tipo = "Allow" Then
+                type = 5
+            Else
+                type = 6
+            End If
+        End If
+
+        Dim trust As String
+        trust = GetTrustee(User)
+        For Each Ace In Dacl
+            If Ace.trustee = trust Then
+                ' 983551 is &HF01FF in decimal, so "Control total" removes only entries whose mask
+                ' is exactly that value, not every entry sharing a bit with it.
+                If access = 983551 Then
+                    If Ace.accessMask = access Then
+                        If Ace.AceType = type Then
+                            Dacl.RemoveAce(Ace)
+                        End If
+                    End If
+                Else
+                    ' Any shared bit is enough here: "Lectura" (&H20014) also removes an entry
+                    ' whose mask is only &H10.
+                    If Ace.accessMask And access Then
+                        If Ace.AceType = type Then
+                            Dacl.RemoveAce(Ace)
+                        End If
+                    End If
+                End If
+            End If
+        Next
+        Secure.DiscretionaryAcl = Dacl
+        DE.Properties("ntSecurityDescriptor").Value = Secure
+        ' There is no handler here, so a failed commit raises to the caller.
+        DE.CommitChanges()
+    End Sub
+
+    ''' <summary>
+    ''' Quita un permiso DACL de un objeto de usuario
+    ''' </summary>
+    ''' <param name="User">Permis denegado o permitido a "User"</param>
+    Shared Sub RemoveAces(ByVal User As String, ByVal logonU As String)
+        Dim Ace
+        Dim Dacl As ActiveDs.AccessControlList
+        Dim objRoot As New DirectoryServices.DirectoryEntry()
+        objRoot.Username = WindowsApplication1.Settings.adminLogon
+        objRoot.Password = WindowsApplication1.Settings.adminPassword
+        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+
+        Dim DE As DirectoryEntry
+        Dim Search As New DirectorySearcher(objRoot)
+        ' The filter has no objectClass clause, so any object with this account name matches,
+        ' computers included.
+        Search.Filter = "(&(sAMAccountName=" + EscaparFiltroLdap(logonU) + "))"
+        Search.SearchScope = SearchScope.Subtree
+        Dim ResultPtrc As SearchResultCollection = Search.FindAll
+        Dim listaP As New List(Of String)
+        DE = New DirectoryEntry(ResultPtrc.Item(0).Path) 'my new object directory base DN 
+        DE.Username = WindowsApplication1.Settings.adminLogon
+        DE.Password = WindowsApplication1.Settings.adminPassword
+        DE.AuthenticationType = AuthenticationTypes.Delegation
+
+        Dim Secure As ActiveDs.IADsSecurityDescriptor = DE.Properties("ntSecurityDescriptor").Value
+        Dacl = CType(Secure.DiscretionaryAcl, ActiveDs.AccessControlList)
+
+        Ace = CreateObject("AccessControlEntry")
+
+        Dim trust As String
+        trust = GetTrustee(User)
+        ' Every entry for the trustee is removed, whatever its type or mask.
+        For Each Ace In Dacl
+            If Ace.trustee = trust Then
+                Dacl.RemoveAce(Ace)
+            End If
+        Next
+
+        Secure.DiscretionaryAcl = Dacl
+        DE.Properties("ntSecurityDescriptor").Value = Secure
+        Try
+            DE.CommitChanges()  'aplicar cambios
+        Catch ex As System.AccessViolationException
+            MsgBox("No se poseen permisos para quitar permisos al usuario " + User + ex.Message)
+        Catch ex As System.Data.ConstraintException
+            MsgBox("Error, Al quitar los permisos al usuario " + User + " se viola una restricción " + ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Escapa los caracteres especiales de un valor usado en un filtro LDAP
+    ''' </summary>
+    Private Shared Function EscaparFiltroLdap(ByVal valor As String) As String
+        ' Nothing is returned as is; joined into the filter it adds an empty value.
+        If valor Is Nothing Then Return valor
+        ' The backslash is escaped first so the backslashes added by later replacements are not
+        ' doubled; "a*b" becomes "a\2ab".
+        Return valor.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
+    End Function
+
+End Class
