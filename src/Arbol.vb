@@ -450,7 +450,7 @@ Public Class Arbol
    
     Private Sub SearchToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchToolStripButton.Click
         'Buscador de Objetos
-        Buscador.Show(Me)
+        Añadir.Show(Me)
     End Sub
 
     Private Sub NewGroupToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewGroupToolStripButton.Click

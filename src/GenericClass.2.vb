@@ -394,12 +394,4 @@ Partial Public Class GenericClass
         End Try
     End Sub
 
-    Private Shared Function EscapeLdapFilterValue(ByVal Value As String) As String
-        ' Nothing is returned unchanged.
-        If Value Is Nothing Then Return Value
-        ' The backslash must be replaced first; otherwise the backslashes added by the later
-        ' replacements would be escaped again. For example, "PC(1)*" becomes "PC\281\29\2a".
-        Return Value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
-
 End Class

@@ -251,32 +251,6 @@ Partial Public Class GenericClass
 
 
     ''' <summary>
-    ''' Each character is replaced at most once, so the backslashes this function adds are never
-    ''' escaped again. For example, "a*b" becomes "a\2ab". Nothing is returned unchanged.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        Dim sb As New System.Text.StringBuilder(value.Length)
-        For Each c As Char In value
-            Select Case c
-                Case "\"c
-                    sb.Append("\5c")
-                Case "*"c
-                    sb.Append("\2a")
-                Case "("c
-                    sb.Append("\28")
-                Case ")"c
-                    sb.Append("\29")
-                Case ChrW(0)
-                    sb.Append("\00")
-                Case Else
-                    sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
-    ''' <summary>
     ''' No AuthenticationType is set here, unlike the searches above. A DirectoryEntry binds lazily,
     ''' so connection or credential errors show up on first use rather than here. After a handled
     ''' error the function returns Nothing.

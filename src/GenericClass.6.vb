@@ -324,36 +324,5 @@ Partial Public Class GenericClass
         End If
     End Sub
 
-    ''' <summary>
-    ''' Escapes the characters that have meaning inside an LDAP search filter, so a typed name is
-    ''' matched as literal text. Each input character is handled once, so a backslash added here is
-    ''' never escaped a second time. Example: "a*(b)" becomes "a\2a\28b\29". Nothing is returned
-    ''' unchanged, which turns a filter such as "(sAMAccountName=" &amp; value &amp; ")" into
-    ''' "(sAMAccountName=)".
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then
-            Return value
-        End If
-        Dim escaped As New System.Text.StringBuilder
-        For Each ch As Char In value
-            Select Case ch
-                Case "\"c
-                    escaped.Append("\5c")
-                Case "*"c
-                    escaped.Append("\2a")
-                Case "("c
-                    escaped.Append("\28")
-                Case ")"c
-                    escaped.Append("\29")
-                Case ChrW(0)
-                    escaped.Append("\00")
-                Case Else
-                    escaped.Append(ch)
-            End Select
-        Next
-        Return escaped.ToString()
-    End Function
-
 
 End Class

@@ -380,34 +380,5 @@ Partial Public Class GenericClass
         adRoot.Close()
     End Function
 
-    ''' <summary>
-    ''' Escapes the filter metacharacters so that a name is matched literally and cannot widen or
-    ''' change the filter. Example: "a*(b)" becomes "a\2a\28b\29". A Nothing input gives Nothing
-    ''' back.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return Nothing
-        Dim sb As New System.Text.StringBuilder()
-        For Each c As Char In value
-            Select Case c
-                ' The backslash must be escaped too, otherwise a backslash already in the input
-                ' would be read as the start of an escape sequence.
-                Case "\"c
-                    sb.Append("\5c")
-                Case "*"c
-                    sb.Append("\2a")
-                Case "("c
-                    sb.Append("\28")
-                Case ")"c
-                    sb.Append("\29")
-                Case ControlChars.NullChar
-                    sb.Append("\00")
-                Case Else
-                    sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
 
 End Class

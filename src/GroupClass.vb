@@ -1314,7 +1314,7 @@ Public Class groupClass
         Dim highPart As Int32
         Dim lowPart As Int32
         Dim valRacu As Int64
-        Dim highLarg As groupClass.IADsLargeInteger
+        Dim highLarg As ActiveDs.IADsLargeInteger
 
         ' Get the bytes from the high and low parts of the IADsLargeInteger
         Dim largeIntBytes(7) As Byte
@@ -1322,7 +1322,7 @@ Public Class groupClass
         ' This cast and the reads that follow run before the Try. A value that is not an
         ' IADsLargeInteger raises InvalidCastException to the caller instead of showing a message
         ' box.
-        highLarg = CType(resultados.Properties(GProperty).Value, IADsLargeInteger)
+        highLarg = CType(resultados.Properties(GProperty).Value, ActiveDs.IADsLargeInteger)
         lowPart = highLarg.LowPart
         highPart = highLarg.HighPart
         ' The low half fills bytes 0-3 and the high half fills bytes 4-7. On a little-endian

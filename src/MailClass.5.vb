@@ -260,14 +260,6 @@ Partial Public Class MailClass
         End Try
     End Sub
 
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        ' The backslash is escaped first so that the backslashes added by the later replacements
-        ' are not escaped again. Example: "a*b(" becomes "a\2ab\28", which matches those literal
-        ' characters instead of acting as a wildcard and grouping.
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
-
     Public Shared Function GetDaclNames(ByVal User As String) As IList(Of String)
         'Esta función se utiliza para Obtener los objetos con permisos sobre el
         'parámetro de entrada

@@ -4,15 +4,6 @@ Imports ActiveDs
 Partial Public Class MailClass
 
     ''' <summary>
-    ''' Backslash is escaped first so the "\" added by the later escapes is not escaped again. For
-    ''' example, "a*b" becomes "a\2ab". Nothing is returned unchanged.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal Value As String) As String
-        If Value Is Nothing Then Return Value
-        Return Value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
-
-    ''' <summary>
     ''' Keeps only the mailbox ACEs whose trustee contains "SELF" and removes all others. The change
     ''' is written back through the CDOEXM MailboxRights property.
     ''' </summary>

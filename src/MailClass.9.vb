@@ -289,16 +289,4 @@ Partial Public Class MailClass
 
     End Sub
 
-    ''' <summary>
-    ''' Escapes a value for use inside an LDAP filter; Nothing becomes "". The backslash is replaced
-    ''' first so the backslashes added by later replacements are not escaped again. For example,
-    ''' a*(b becomes a\2a\28b.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then
-            Return ""
-        End If
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
-
 End Class

@@ -56,7 +56,7 @@ Partial Public Class PropiedadesGrupo
                     ManagedByPanel.Visible = False
                     ObjectPanel.Visible = False
                     SecurityPanel.Visible = False
-                ElseIf Me.groupClass.GroupExists(NameTextBox.Text) _
+                ElseIf groupClass.GroupExists(NameTextBox.Text) _
                             Or UserClass.UserNameExists(NameTextBox.Text) _
                             Or GenericClass.ComputerExists(NameTextBox.Text) Then
                     ' The checks run in order: empty, already taken, then format. A name already

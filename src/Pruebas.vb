@@ -24,7 +24,7 @@ Public Class Pruebas
     End Sub
 
     Private Sub BuscarButton_Click(sender As System.Object, e As System.EventArgs) Handles BuscarButton.Click
-        My.Forms.Buscador.Show()
+        My.Forms.Añadir.Show()
     End Sub
 
     Private Sub PropiedadesGrupoButton_Click(sender As System.Object, e As System.EventArgs) Handles PropiedadesGrupoButton.Click

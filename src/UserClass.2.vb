@@ -6,34 +6,6 @@ Imports System.Text
 Partial Public Class UserClass
 
     ''' <summary>
-    ''' Escapes the characters that are special in an LDAP filter value, so a logon name cannot
-    ''' change the filter's structure. For example, "a*b" becomes "a\2ab". The backslash is escaped
-    ''' too, so an existing backslash cannot start an escape sequence. Nothing is returned as
-    ''' Nothing.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return Nothing
-        Dim sb As New StringBuilder
-        For Each ch As Char In value
-            Select Case ch
-                Case "\"c
-                    sb.Append("\5c")
-                Case "*"c
-                    sb.Append("\2a")
-                Case "("c
-                    sb.Append("\28")
-                Case ")"c
-                    sb.Append("\29")
-                Case ChrW(0)
-                    sb.Append("\00")
-                Case Else
-                    sb.Append(ch)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
-    ''' <summary>
     ''' Returns the attribute converted to Boolean. An unset attribute (Nothing) converts to False.
     ''' A missing user shows an empty message box and also returns False, so False alone does not
     ''' mean the flag is off.
@@ -247,7 +219,7 @@ Partial Public Class UserClass
 
                 ' The attribute must be stored as an ADSI large integer, which exposes its 64 bits
                 ' as two signed 32-bit halves.
-                Dim p As IADsLargeInteger = ((DirectCast(objDirectoryEntryUser.Properties(UserProperty).Value, IADsLargeInteger)))
+                Dim p As ActiveDs.IADsLargeInteger = ((DirectCast(objDirectoryEntryUser.Properties(UserProperty).Value, ActiveDs.IADsLargeInteger)))
                 lowpart = p.LowPart
                 highPart = p.HighPart
 

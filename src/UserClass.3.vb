@@ -281,7 +281,7 @@ Partial Public Class UserClass
         Dim buf() As Byte = New Byte(7) {}
         ' The value must be an ADSI large-integer COM object. Any other type throws
         ' InvalidCastException, and no Catch below handles it, so it reaches the caller.
-        Dim li As IADsLargeInteger = CType(largeInteger, IADsLargeInteger)
+        Dim li As ActiveDs.IADsLargeInteger = CType(largeInteger, ActiveDs.IADsLargeInteger)
         ' LowPart goes to bytes 0-3 and HighPart to bytes 4-7. On a little-endian machine that
         ' gives HighPart * 2^32 + LowPart read as unsigned. For example, HighPart 1 and LowPart -1
         ' give 8589934591.
@@ -324,15 +324,6 @@ Partial Public Class UserClass
         Dim ret As Object = dEntry.Invoke("SetPassword", oPassword)
         dEntry.CommitChanges()
     End Sub
-
-    'Escapa los caracteres especiales de un valor usado en un filtro LDAP
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        ' Backslash has to be replaced first. If it came later, it would re-escape the "\" added
-        ' by the other replacements: "*" would become "\2a" and then "\5c2a". So "a*b" gives
-        ' "a\2ab". Nothing comes back as Nothing.
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
 End Class
 
 ''''Aquí termina

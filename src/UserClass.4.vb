@@ -4,18 +4,6 @@ Imports System.Management
 
 Partial Public Class UserClass
 
-    ''' <summary>
-    ''' Escapes the characters that carry meaning in an LDAP search filter so a login name is
-    ''' matched literally; Nothing passes through unchanged.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return Nothing
-        ' The backslash must be replaced first; done later, it would re-escape the backslashes
-        ' added by the other replacements, turning "*" into "\5c2a" instead of "\2a". Example:
-        ' "a*(b" becomes "a\2a\28b".
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
-
     Public Shared Sub SetUserProperty(ByVal UserName As String, ByVal UserProperty As String, ByVal Datos As String)
         ' With no path, the entry binds to the default naming context of the domain, so the search
         ' covers the whole domain under the admin credentials.

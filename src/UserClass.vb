@@ -330,15 +330,4 @@ Partial Public Class UserClass
             Return ""
         End If
     End Function
-
-    ' Escapa los caracteres que cambian la estructura de un filtro LDAP; el comodín * se conserva
-    Private Shared Function EscaparFiltroLdap(ByVal valor As String) As String
-        ' A Nothing value is returned as is, and VB string concatenation treats it as empty, so
-        ' the filter gets an empty value.
-        If valor Is Nothing Then Return valor
-        ' Backslash must be replaced first, so the backslashes added by the later replacements are
-        ' not escaped again. For example, "a(b" becomes "a\28b", while escaping backslash last
-        ' would turn it into "a\5c28b".
-        Return valor.Replace("\", "\5c").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
 End Class
