@@ -10,7 +10,7 @@ PIDF="$RUN/samba.pid"
 BIND=(-x -H ldap://localhost -D Administrator@ejemplo.test -w Admin.Pass1)
 export PATH="$PATH:/usr/sbin:/sbin"
 
-if [ -f "$PIDF" ] && kill -0 "$(cat "$PIDF")" 2>/dev/null; then
+if [ -f "$PIDF" ] && [ "$(cat "/proc/$(cat "$PIDF")/comm" 2>/dev/null)" = samba ]; then
   echo "dominio ya en marcha (pid $(cat "$PIDF"))"; exit 0
 fi
 
@@ -21,7 +21,7 @@ fi
 # The distribution's own Samba services (started by the install) must not hold the ports.
 for s in samba-ad-dc smbd nmbd winbind; do
   if command -v systemctl >/dev/null && systemctl is-active --quiet "$s" 2>/dev/null; then
-    systemctl stop "$s"; systemctl disable "$s" 2>/dev/null || true
+    systemctl stop "$s" || true; systemctl disable "$s" 2>/dev/null || true
   elif [ -x "/etc/init.d/$s" ] && service "$s" status >/dev/null 2>&1; then
     service "$s" stop || true
   fi
@@ -36,6 +36,9 @@ if [ ! -f "$CONF" ]; then
   sed -i '/^\s*server services\s*=/d; s/^\[global\]$/[global]\n\tldap server require strong auth = no\n\tdsdb:schema update allowed = true\n\tserver services = ldap, rpc, kdc, cldap/' "$CONF"
 fi
 
+if ldapsearch "${BIND[@]}" -b "" -s base namingContexts >/dev/null 2>&1; then
+  echo "el dominio ya responde en localhost:389 desde otra copia (no se arranca otro)"; exit 0
+fi
 nohup samba -i -M single -s "$CONF" >>"$RUN/samba.log" 2>&1 </dev/null &
 echo $! >"$PIDF"
 for i in $(seq 1 120); do
@@ -53,14 +56,25 @@ load() {
   fi
 }
 if [ ! -f "$RUN/seeded" ]; then
-  SCHEMA="CN=Schema,CN=Configuration,DC=ejemplo,DC=test"
-  [ -f "$HERE/exchange-schema.ldif" ] && {
-    load -f "$HERE/exchange-schema.ldif"
-    printf 'dn:\nchangetype: modify\nadd: schemaUpdateNow\nschemaUpdateNow: 1\n-\n' | load
-    [ -f "$HERE/exchange-classes.ldif" ] && load -f "$HERE/exchange-classes.ldif"
-    printf 'dn:\nchangetype: modify\nadd: schemaUpdateNow\nschemaUpdateNow: 1\n-\n' | load
-  }
+  load -f "$HERE/exchange-schema.ldif"   # attributes, schemaUpdateNow, classes, mayContain, schemaUpdateNow
   load -f "$HERE/seed.ldif"
   touch "$RUN/seeded"
 fi
+
+# The seeded file servers and PCs: one folder each (\\HOST\share is /HOST/share under MONO_IOMAP=all)
+if [ ! -d "$RUN/hosts" ]; then
+  mk() { local h="$1"; shift; for d in "$@"; do mkdir -p "$RUN/hosts/$h/$d"; done; }
+  DS="C\$/Documents and Settings"
+  mk FS01 Datos/Contabilidad Datos/Ventas/2008 Datos/Ventas/2009 Datos/Personal Publico/Plantillas Publico/Software "C\$/Windows"
+  mk FS02 Proyectos/Madrid Proyectos/Barcelona Usuarios/jgarcia Usuarios/mlopez "C\$/Windows"
+  mk PC01 "$DS/jgarcia/Escritorio" "$DS/jgarcia/Mis documentos" "$DS/mlopez/Escritorio" "$DS/mlopez/Mis documentos" \
+    "$DS/Administrador/Escritorio" "$DS/All Users/Escritorio" "$DS/Default User/Escritorio" "C\$/Windows"
+  mk PC02 "$DS/pmartin/Escritorio" "$DS/pmartin/Mis documentos" "$DS/All Users/Escritorio" "$DS/Default User/Escritorio" "C\$/Windows"
+  echo "Carpeta publica del servidor FS01" >"$RUN/hosts/FS01/Publico/Leeme.txt"
+fi
+for h in "$RUN"/hosts/*/; do
+  h="$(basename "$h")"
+  if [ -L "/$h" ] || [ ! -e "/$h" ]; then ln -sfn "$RUN/hosts/$h" "/$h"; else echo "aviso: /$h existe y no es un enlace" >&2; fi
+done
+
 echo "dominio EJEMPLO.TEST en marcha en localhost:389 (pid $(cat "$PIDF"))"
