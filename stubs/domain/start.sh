@@ -30,7 +30,7 @@ done
 if [ ! -f "$CONF" ]; then
   mkdir -p "$RUN"; rm -rf "$RUN/etc" "$RUN/private" "$RUN/state" "$RUN/cache" "$RUN/bind-dns" "$RUN/seeded"
   samba-tool domain provision --realm=EJEMPLO.TEST --domain=EJEMPLO --server-role=dc \
-    --dns-backend=NONE --adminpass=Admin.Pass1 --targetdir="$RUN" \
+    --dns-backend=NONE --adminpass=Admin.Pass1 --targetdir="$RUN" --host-name=dc1 --option="netbios name=DC1" \
     --option="interfaces=lo" --option="bind interfaces only=yes" --configfile=/dev/null >"$RUN/provision.log" 2>&1 \
     || { cat "$RUN/provision.log"; rm -f "$RUN/etc/smb.conf"; exit 1; }
   sed -i '/^\s*server services\s*=/d; s/^\[global\]$/[global]\n\tldap server require strong auth = no\n\tdsdb:schema update allowed = true\n\tserver services = ldap, rpc, kdc, cldap/' "$CONF"
