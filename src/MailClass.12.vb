@@ -485,6 +485,122 @@ Partial Public Class MailClass
     End Sub
 
     ''' <summary>
+    ''' Devuelve el nombre de una cuenta tal como lo escribe ADSI en el Trustee de un ACE
+    ''' </summary>
+    ''' <param name="User">sAMAccountName de la cuenta, o nombre de un principal conocido (SELF, SYSTEM, Everyone...)</param>
+    ''' <returns>DOMINIO\cuenta, BUILTIN\grupo, NT AUTHORITY\principal, o el nombre solo para Everyone y CREATOR OWNER</returns>
+    Public Shared Function GetTrustee(ByVal User As String) As String
+        Dim objRoot As New DirectoryServices.DirectoryEntry()
+        objRoot.Username = WindowsApplication1.Settings.adminLogon
+        objRoot.Password = WindowsApplication1.Settings.adminPassword
+        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+
+        Dim Search As New DirectorySearcher(objRoot)
+        Search.Filter = "(&(sAMAccountName=" + EscapeLdapFilterValue(User) + "))"
+        Search.SearchScope = SearchScope.Subtree
+        Search.PropertiesToLoad.Add("sAMAccountName")
+        Search.PropertiesToLoad.Add("objectSid")
+        Try
+            Dim ResultPtrc As SearchResultCollection = Search.FindAll
+            If ResultPtrc.Count > 0 Then
+                Dim cuenta As String = ResultPtrc.Item(0).Properties("sAMAccountName").Item(0).ToString
+                Dim sid As New System.Security.Principal.SecurityIdentifier(CType(ResultPtrc.Item(0).Properties("objectSid").Item(0), Byte()), 0)
+                'Los grupos integrados (S-1-5-32-x, en CN=Builtin) pertenecen a BUILTIN y no al dominio
+                If sid.Value.StartsWith("S-1-5-32-") Then
+                    Return "BUILTIN\" + cuenta
+                End If
+                Return My.Settings.userDomain + "\" + cuenta
+            End If
+        Catch ex As Exception
+            MsgBox("Error al obtener el nombre de la cuenta " + User + " " + ex.Message)
+            Return Nothing
+        End Try
+
+        'Si no está en el directorio es un principal conocido: Everyone y CREATOR OWNER/GROUP van sin dominio
+        If UCase(User) = "EVERYONE" Or UCase(User) = "CREATOR OWNER" Or UCase(User) = "CREATOR GROUP" Then
+            Return User
+        End If
+        Return "NT AUTHORITY\" + User
+    End Function
+
+    ''' <summary>
+    ''' Copia los permisos explícitos (no heredados) de un objeto a otro
+    ''' </summary>
+    ''' <param name="source">sAMAccountName del objeto del que se copian los permisos</param>
+    ''' <param name="target">sAMAccountName del objeto que recibe los permisos</param>
+    Public Shared Sub CopyAces(ByVal source As String, ByVal target As String)
+        Dim Ace
+        Dim NewAce
+        Dim objRoot As New DirectoryServices.DirectoryEntry()
+        objRoot.Username = WindowsApplication1.Settings.adminLogon
+        objRoot.Password = WindowsApplication1.Settings.adminPassword
+        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+
+        Try
+            Dim Search As New DirectorySearcher(objRoot)
+            Search.SearchScope = SearchScope.Subtree
+            Search.Filter = "(&(sAMAccountName=" + EscapeLdapFilterValue(source) + "))"
+            Dim ResultOrigen As SearchResultCollection = Search.FindAll
+            Search.Filter = "(&(sAMAccountName=" + EscapeLdapFilterValue(target) + "))"
+            Dim ResultDestino As SearchResultCollection = Search.FindAll
+            If ResultOrigen.Count = 0 Or ResultDestino.Count = 0 Then
+                MsgBox("Error al copiar los permisos, no existe el objeto " + source + " o " + target)
+                Exit Sub
+            End If
+
+            Dim DEOrigen As New DirectoryEntry(ResultOrigen.Item(0).Path)
+            DEOrigen.Username = WindowsApplication1.Settings.adminLogon
+            DEOrigen.Password = WindowsApplication1.Settings.adminPassword
+            DEOrigen.AuthenticationType = AuthenticationTypes.Delegation
+            Dim DEDestino As New DirectoryEntry(ResultDestino.Item(0).Path)
+            DEDestino.Username = WindowsApplication1.Settings.adminLogon
+            DEDestino.Password = WindowsApplication1.Settings.adminPassword
+            DEDestino.AuthenticationType = AuthenticationTypes.Delegation
+
+            Dim SecureOrigen As ActiveDs.IADsSecurityDescriptor = DEOrigen.Properties("ntSecurityDescriptor").Value
+            Dim DaclOrigen As ActiveDs.AccessControlList = CType(SecureOrigen.DiscretionaryAcl, ActiveDs.AccessControlList)
+            Dim Secure As ActiveDs.IADsSecurityDescriptor = DEDestino.Properties("ntSecurityDescriptor").Value
+            Dim Dacl As ActiveDs.AccessControlList = CType(Secure.DiscretionaryAcl, ActiveDs.AccessControlList)
+
+            For Each Ace In DaclOrigen
+                'Los heredados (AceFlags &H10) no se copian, el destino tiene los suyos
+                If (Ace.AceFlags And &H10) = 0 Then
+                    'Si el destino ya tiene el mismo permiso no se duplica
+                    Dim existe As Boolean = False
+                    For Each AceDestino In Dacl
+                        If AceDestino.Trustee = Ace.Trustee And AceDestino.AccessMask = Ace.AccessMask And AceDestino.AceType = Ace.AceType _
+                            And AceDestino.AceFlags = Ace.AceFlags And AceDestino.ObjectType = Ace.ObjectType And AceDestino.InheritedObjectType = Ace.InheritedObjectType Then
+                            existe = True
+                        End If
+                    Next
+                    If Not existe Then
+                        NewAce = CreateObject("AccessControlEntry")
+                        NewAce.AccessMask = Ace.AccessMask
+                        NewAce.AceType = Ace.AceType
+                        NewAce.AceFlags = Ace.AceFlags
+                        NewAce.Flags = Ace.Flags
+                        'ObjectType e InheritedObjectType solo existen si Flags lo indica (1 y 2)
+                        If Ace.Flags And 1 Then NewAce.ObjectType = Ace.ObjectType
+                        If Ace.Flags And 2 Then NewAce.InheritedObjectType = Ace.InheritedObjectType
+                        NewAce.Trustee = Ace.Trustee
+                        Dacl.AddAce(NewAce)
+                    End If
+                End If
+            Next
+
+            Secure.DiscretionaryAcl = Dacl
+            DEDestino.Properties("ntSecurityDescriptor").Value = Secure
+            DEDestino.CommitChanges()  'aplicar cambios
+        Catch ex As System.AccessViolationException
+            MsgBox("No se poseen permisos para copiar los permisos de " + source + " a " + target + " " + ex.Message)
+        Catch ex As System.Data.ConstraintException
+            MsgBox("Error, Al copiar los permisos de " + source + " a " + target + " se viola una restricción " + ex.Message)
+        Catch ex As Exception
+            MsgBox("Error al copiar los permisos de " + source + " a " + target + " " + ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Escapa los caracteres especiales de un valor usado en un filtro LDAP
     ''' </summary>
     Private Shared Function EscaparFiltroLdap(ByVal valor As String) As String
