@@ -71,6 +71,12 @@ if [ ! -d "$RUN/hosts" ]; then
     "$DS/Administrador/Escritorio" "$DS/All Users/Escritorio" "$DS/Default User/Escritorio" "C\$/Windows"
   mk PC02 "$DS/pmartin/Escritorio" "$DS/pmartin/Mis documentos" "$DS/All Users/Escritorio" "$DS/Default User/Escritorio" "C\$/Windows"
   echo "Carpeta publica del servidor FS01" >"$RUN/hosts/FS01/Publico/Leeme.txt"
+  # Each host's registry (stubs/WbemScripting.vb: key, name, type, data): Windows keeps ProxyEnable in
+  # every profile's Internet Settings; PC01's user has a proxy set.
+  IS='HKEY_CURRENT_USER\SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings'
+  for h in FS01 FS02 PC02; do printf '%s\tProxyEnable\tREG_DWORD\t0\n' "$IS" >"$RUN/hosts/$h/Registro.txt"; done
+  printf '%s\tProxyEnable\tREG_DWORD\t1\n%s\tProxyServer\tREG_SZ\tproxy.ejemplo.test:8080\n%s\tProxyOverride\tREG_SZ\t*.ejemplo.test;<local>\n' \
+    "$IS" "$IS" "$IS" >"$RUN/hosts/PC01/Registro.txt"
 fi
 for h in "$RUN"/hosts/*/; do
   h="$(basename "$h")"
