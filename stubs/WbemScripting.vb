@@ -12,14 +12,15 @@ Namespace WbemScripting
     <ProgId("WbemScripting.SWbemLocator")>
     Public Class SWbemLocator
         ''' <summary>Connects to a host; one that is not in the host world does not answer.</summary>
-        Public Function ConnectServer(ByVal strServer As String, ByVal strNamespace As String, ByVal strUser As String, ByVal strPassword As String) As SWbemServices
+        Public Function ConnectServer(ByVal strServer As String, ByVal strNamespace As String, ByVal strUser As String, ByVal strPassword As String) As SWbemServicesEx
             Dim folder As String = HostWorld.HostFolder(strServer)
             If folder Is Nothing Then Throw New COMException("El servidor RPC no está disponible. (" & strServer & ")", &H800706BA)
-            Return New SWbemServices(folder)
+            Return New SWbemServicesEx(folder)
         End Function
     End Class
 
-    Public Class SWbemServices
+    ''' <summary>The connection ConnectServer gives (WMI's SWbemServicesEx, an SWbemServices).</summary>
+    Public Class SWbemServicesEx
         Private ReadOnly folder As String
 
         Friend Sub New(ByVal folder As String)
