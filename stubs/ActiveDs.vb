@@ -65,7 +65,7 @@ Namespace ActiveDs
     Public Class AccessControlList
         Implements IEnumerable
 
-        Private ReadOnly aces As New List(Of AccessControlEntry)
+        Friend ReadOnly Aces As New List(Of AccessControlEntry)
 
         Public ReadOnly Property AceCount As Integer
             Get
