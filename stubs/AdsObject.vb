@@ -94,6 +94,8 @@ Namespace ActiveDs
             If e Is Nothing Then Throw New COMException("No existe el objeto en el servidor: " & Dn, &H80072030)
             Dim got As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
             For Each a As LdapAttribute In e.getAttributeSet()
+                ' Descriptors are read when asked for by name: most loads never need them.
+                If names Is Nothing AndAlso Bind.Info().Syntax(a.Name) = "2.5.5.15" Then Continue For
                 got.Add(a.Name)
                 If Not changed.Contains(a.Name) Then cache(a.Name) = Bind.ToAdsi(a, False)
             Next
@@ -217,7 +219,10 @@ Namespace ActiveDs
             Dim server As String = Nothing, dn As String = Nothing
             Binding.ParsePath(bstrNewItem, server, dn)
             Bind.Modify(Me.Dn, New LdapModification() {New LdapModification(LdapModification.ADD, New LdapAttribute("member", dn))})
-            If loaded Then Values("member").Add(dn)
+            If Not changed.Contains("member") Then
+                cache.Remove("member")
+                tried.Remove("member")
+            End If
         End Sub
 
         ' ---- CDOEXM ----

@@ -307,7 +307,7 @@ Namespace System.DirectoryServices
             Dim ads = root.Native()
             Dim attrs() As String = If(PropertiesToLoad.Count = 0, Nothing, PropertiesToLoad.Cast(Of String)().ToArray())
             Dim results As New SearchResultCollection()
-            For Each e In ads.Bind.Search(ads.Dn, CInt(SearchScope), Filter, attrs, PropertyNamesOnly)
+            For Each e In ads.Bind.Search(ads.Dn, CInt(SearchScope), Binding.StrictFilter(Filter), attrs, PropertyNamesOnly)
                 Dim path As String = ads.Bind.PathOf(e.DN)
                 Dim props As New ResultPropertyCollection()
                 For Each a As LdapAttribute In e.getAttributeSet()

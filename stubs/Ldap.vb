@@ -143,6 +143,60 @@ Namespace System.DirectoryServices
             Return list
         End Function
 
+        ''' <summary>A filter as Windows' LDAP client reads it, in the strict form: spaces between the
+        ''' parts of a filter, "(!attr=value)" and "((attr=value))" are taken there.</summary>
+        Public Shared Function StrictFilter(ByVal f As String) As String
+            f = f.Trim()
+            If Not f.StartsWith("(") Then f = "(" & f & ")"
+            Dim i As Integer = 0
+            Try
+                Dim r As String = FilterPart(f, i)
+                If i = f.Length Then Return r
+            Catch ex As IndexOutOfRangeException
+            End Try
+            Throw New ArgumentException("El filtro de búsqueda " & f & " no es válido.")
+        End Function
+
+        ''' <summary>Reads the parenthesised filter at f(i) and leaves i after it.</summary>
+        Private Shared Function FilterPart(ByVal f As String, ByRef i As Integer) As String
+            Dim r As String
+            i += 1
+            While f(i) = " "c : i += 1 : End While
+            Select Case f(i)
+                Case "&"c, "|"c
+                    r = "(" & f(i)
+                    i += 1
+                    While f(i) <> ")"c
+                        If f(i) = "("c Then
+                            r &= FilterPart(f, i)
+                        ElseIf f(i) = " "c Then
+                            i += 1
+                        Else
+                            Throw New IndexOutOfRangeException()
+                        End If
+                    End While
+                    r &= ")"
+                Case "!"c
+                    i += 1
+                    While f(i) = " "c : i += 1 : End While
+                    r = If(f(i) = "("c, "(!" & FilterPart(f, i) & ")", "(!(" & FilterItem(f, i) & "))")
+                Case "("c
+                    r = FilterPart(f, i)
+                Case Else
+                    r = "(" & FilterItem(f, i) & ")"
+            End Select
+            While f(i) = " "c : i += 1 : End While
+            If f(i) <> ")"c Then Throw New IndexOutOfRangeException()
+            i += 1
+            Return r
+        End Function
+
+        Private Shared Function FilterItem(ByVal f As String, ByRef i As Integer) As String
+            Dim start As Integer = i
+            While f(i) <> ")"c : i += 1 : End While
+            Return f.Substring(start, i - start)
+        End Function
+
         Public Function Read(ByVal dn As String, ByVal attrs() As String) As LdapEntry
             Dim l = Search(dn, LdapConnection.SCOPE_BASE, "(objectClass=*)", attrs, False, True)
             Return If(l.Count = 0, Nothing, l(0))
@@ -196,11 +250,15 @@ Namespace System.DirectoryServices
         ' ---- values ----
 
         Public Shared Function Bytes(ByVal v As SByte()) As Byte()
-            Return DirectCast(DirectCast(v, Object), Byte())
+            Dim b(v.Length - 1) As Byte
+            Buffer.BlockCopy(v, 0, b, 0, v.Length)
+            Return b
         End Function
 
         Public Shared Function SBytes(ByVal v As Byte()) As SByte()
-            Return DirectCast(DirectCast(v, Object), SByte())
+            Dim b(v.Length - 1) As SByte
+            Buffer.BlockCopy(v, 0, b, 0, v.Length)
+            Return b
         End Function
 
         ''' <summary>An attribute's values as ADSI gives them; forSearch gives the DirectorySearcher forms.</summary>
