@@ -46,6 +46,7 @@ Partial Class Mover
         Me.ObjetoTextBox.ReadOnly = True
         Me.ObjetoTextBox.Size = New System.Drawing.Size(211, 20)
         Me.ObjetoTextBox.TabIndex = 1
+        Me.ObjetoTextBox.TabStop = False
         '
         'Label2
         '

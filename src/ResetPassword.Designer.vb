@@ -49,6 +49,7 @@ Partial Class ResetPassword
         Me.UsuarioTextBox.ReadOnly = True
         Me.UsuarioTextBox.Size = New System.Drawing.Size(196, 20)
         Me.UsuarioTextBox.TabIndex = 1
+        Me.UsuarioTextBox.TabStop = False
         '
         'PasswordLabel
         '
