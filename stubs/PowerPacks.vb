@@ -1,6 +1,6 @@
 ' Stand-in for Microsoft.VisualBasic.PowerPacks (Visual Basic Power Packs), which is not on this
 ' machine: only the shapes the forms' designers use. A ShapeContainer is a transparent control that
-' fills its parent and draws its shapes; a LineShape draws a line from (X1, Y1) to (X2, Y2).
+' fills its parent behind its other controls and draws its shapes; a LineShape draws a line from (X1, Y1) to (X2, Y2).
 Imports System.Drawing
 Imports System.Windows.Forms
 
@@ -54,6 +54,12 @@ Namespace Microsoft.VisualBasic.PowerPacks
             Dock = DockStyle.Fill
             SetStyle(ControlStyles.SupportsTransparentBackColor, True)
             BackColor = Color.Transparent
+        End Sub
+
+        ' Behind its sibling controls, as the shapes are drawn on the parent's surface.
+        Protected Overrides Sub OnCreateControl()
+            MyBase.OnCreateControl()
+            SendToBack()
         End Sub
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
