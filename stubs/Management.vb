@@ -75,7 +75,9 @@ Namespace System.Management
             End If
             If scope.Folder Is Nothing Then scope.Connect()
             Dim shares As New List(Of ManagementObject)
-            For Each d As String In Directory.GetDirectories(scope.Folder)
+            Dim folders As String() = Directory.GetDirectories(scope.Folder)
+            Array.Sort(folders, StringComparer.OrdinalIgnoreCase)
+            For Each d As String In folders
                 Dim share As New ManagementObject
                 share.Properties("Name") = Path.GetFileName(d)
                 shares.Add(share)

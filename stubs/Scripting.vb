@@ -74,7 +74,9 @@ Namespace Scripting
         Implements IEnumerable
         Private ReadOnly items As Folder()
 
+        ''' <summary>In name order, as NTFS lists a folder (Linux lists it in no order).</summary>
         Friend Sub New(ByVal dirs As DirectoryInfo())
+            Array.Sort(dirs, Function(a, b) String.Compare(a.Name, b.Name, StringComparison.OrdinalIgnoreCase))
             items = Array.ConvertAll(dirs, Function(d) New Folder(d))
         End Sub
 
