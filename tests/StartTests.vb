@@ -1,4 +1,4 @@
-' S1: AdminTool's Load reads Conf\Conf.txt (decrypted) into the settings the classes read.
+' S1: the program's start.
 Public Class StartTests
     <Fact>
     Public Sub LoadReadsConfIntoTheSettingsTheClassesRead()
@@ -13,5 +13,19 @@ Public Class StartTests
         Finally
             form.Close()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub NoChoiceGivesItsMessageAndCancelarCloses()
+        Using u As New Usuario()
+            Dim form As New AdminTool()
+            form.Show()
+            CType(Usuario.Control(form, "PrincipalComboBox"), ComboBox).SelectedIndex = -1
+            Usuario.Pulsar(form, "AcceptButton")
+            Application.DoEvents()
+            Assert.Equal({"Seleccione una de las opciones"}, u.Mensajes)
+            Usuario.Pulsar(form, "CancelButton")
+            Assert.False(form.Visible)
+        End Using
     End Sub
 End Class
