@@ -59,6 +59,12 @@ Public Class Usuario
         CType(f.Controls.Find(nombre, True)(0), Button).PerformClick()
     End Sub
 
+    ''' <summary>Clicks a menu or toolbar item of the form by name.</summary>
+    Public Shared Sub Menu(ByVal f As Form, ByVal nombre As String)
+        Dim p = f.GetType().GetProperty(nombre, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
+        CType(p.GetValue(f), ToolStripItem).PerformClick()
+    End Sub
+
     Public Shared Function Control(ByVal f As Form, ByVal nombre As String) As Control
         Return f.Controls.Find(nombre, True)(0)
     End Function
@@ -80,6 +86,13 @@ Public Class Usuario
         Loop
         p.WaitForExit()
         Return valores
+    End Function
+
+    ''' <summary>Whether the account signs in to the directory with that password.</summary>
+    Public Shared Function Entra(ByVal cuenta As String, ByVal clave As String) As Boolean
+        Dim p = Process.Start(New ProcessStartInfo("ldapsearch", String.Format("-x -H ldap://localhost -D {0}@ejemplo.test -w {1} -b """" -s base dn", cuenta, clave)) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        p.WaitForExit()
+        Return p.ExitCode = 0
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
