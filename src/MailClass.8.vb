@@ -160,7 +160,7 @@ Partial Public Class MailClass
 
                         End If
                     End If
-                ElseIf Not aceUser.AccessMask = 4 AndAlso aceUser.AccessMask And permiso Then
+                ElseIf Not aceUser.AccessMask = 4 AndAlso (aceUser.AccessMask And permiso) Then
                     If guid = "vacio" Then
                         If Not permiso = 983551 Then
                             If aceUser.AceType = 0 Then

@@ -431,7 +431,8 @@ Namespace System.DirectoryServices
             Dim rules As New AuthorizationRuleCollection()
             For Each e In Aces()
                 Dim inherited As Boolean = (e.AceFlags And &H10) <> 0
-                If e.AceType > 1 AndAlso e.AceType <> 5 AndAlso e.AceType <> 6 OrElse If(inherited, Not includeInherited, Not includeExplicit) Then Continue For
+                ' As in .NET, entries that grant or deny nothing (mask 0) are no rules.
+                If e.AceType > 1 AndAlso e.AceType <> 5 AndAlso e.AceType <> 6 OrElse e.AccessMask = 0 OrElse If(inherited, Not includeInherited, Not includeExplicit) Then Continue For
                 Dim id As IdentityReference = If(targetType Is GetType(SecurityIdentifier), CType(ads.Bind.SidOf(e.Trustee), IdentityReference), New NTAccount(e.Trustee))
                 Dim objectType As Guid = If((e.Flags And 1) <> 0, New Guid(e.ObjectType), Guid.Empty)
                 rules.AddRule(New ActiveDirectoryAccessRule(id, e.AccessMask, If(e.AceType = 0 OrElse e.AceType = 5, AccessControlType.Allow, AccessControlType.Deny), objectType, inherited))
