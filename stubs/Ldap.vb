@@ -73,7 +73,8 @@ Namespace System.DirectoryServices
             If rest.Equals("RootDSE", StringComparison.OrdinalIgnoreCase) Then
                 dn = ""
             ElseIf rest <> "" Then
-                dn = rest.Replace("\/", "/")
+                ' Active Directory also takes ";" between RDNs (RFC 1779); Samba only takes ",".
+                dn = Text.RegularExpressions.Regex.Replace(rest.Replace("\/", "/"), "(?<!\\);", ",")
             End If
         End Sub
 
