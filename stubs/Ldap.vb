@@ -66,8 +66,6 @@ Namespace System.DirectoryServices
                 rest = rest.Substring(slash + 1)
             ElseIf rest <> "" AndAlso rest.IndexOf("="c) < 0 AndAlso Not rest.Equals("RootDSE", StringComparison.OrdinalIgnoreCase) Then
                 server = rest
-                rest = ""
-                dn = Nothing
                 Return
             End If
             If rest.Equals("RootDSE", StringComparison.OrdinalIgnoreCase) Then
