@@ -66,14 +66,13 @@ Namespace System.DirectoryServices
                 rest = rest.Substring(slash + 1)
             ElseIf rest <> "" AndAlso rest.IndexOf("="c) < 0 AndAlso Not rest.Equals("RootDSE", StringComparison.OrdinalIgnoreCase) Then
                 server = rest
-                rest = ""
-                dn = Nothing
                 Return
             End If
             If rest.Equals("RootDSE", StringComparison.OrdinalIgnoreCase) Then
                 dn = ""
             ElseIf rest <> "" Then
-                dn = rest.Replace("\/", "/")
+                ' Active Directory also takes ";" between RDNs (RFC 1779); Samba only takes ",".
+                dn = Text.RegularExpressions.Regex.Replace(rest.Replace("\/", "/"), "(?<!\\);", ",")
             End If
         End Sub
 

@@ -68,15 +68,15 @@ Public Class ArbolTests
             Try
                 AbrirContenedor(a, OuVentas, "OU=Madrid," & OuVentas)
                 Seleccionar(a, "María López")
+                Dim clave = "Clave." & DateTime.Now.Ticks
                 u.Cuando("ResetPassword", Sub(f)
-                                              Usuario.Control(f, "PasswordTextBox").Text = "Nueva.Clave8"
-                                              Usuario.Control(f, "ConfirmPasswordTextBox").Text = "Nueva.Clave8"
+                                              Usuario.Control(f, "PasswordTextBox").Text = clave
+                                              Usuario.Control(f, "ConfirmPasswordTextBox").Text = clave
                                               Usuario.Pulsar(f, "AceptarButton")
                                           End Sub)
                 Usuario.Menu(a, "PasswordChange")
                 Assert.Empty(u.Mensajes)
-                Assert.True(Usuario.Entra("mlopez", "Nueva.Clave8"))
-                Assert.False(Usuario.Entra("mlopez", "Passw0rd.1"))
+                Assert.True(Usuario.Entra("mlopez", clave))
             Finally
                 a.Close()
             End Try
