@@ -246,8 +246,7 @@ Partial Public Class UserProperties
                     UserClass.SetUserProperty(Usuario, "sAMAccountName", LogonNameTextBox.Text)
                     ' Usuario switches to the new logon name right after sAMAccountName is
                     ' written. The userPrincipalName call and every later step in this method then
-                    ' address the account by the name it now has. The assignment after the Try
-                    ' repeats this, so the switch also holds when a write failed.
+                    ' address the account by the name it now has.
                     Usuario = LogonNameTextBox.Text
                     ' The userPrincipalName is derived rather than typed: the logon name, then
                     ' "@", then Settings.userDNSDomain. Example: logon name L and domain D give
@@ -284,7 +283,6 @@ Partial Public Class UserProperties
                     MemberOfPanel.Visible = False
                     SecurityPanel.Visible = False
                 End Try
-                Usuario = LogonNameTextBox.Text
                 logonname = LogonNameTextBox.Text
 
             End If
