@@ -674,7 +674,7 @@ Partial Public Class UserProperties
 
             ' Only unlocking is handled here; this method never writes a locked state. The step
             ' runs only when LockedCheckBox is enabled and unchecked.
-            If locked <> LockedCheckBox.Enabled AndAlso (LockedCheckBox.Enabled = True And LockedCheckBox.Checked = False) Then
+            If locked <> LockedCheckBox.Checked AndAlso (LockedCheckBox.Enabled = True And LockedCheckBox.Checked = False) Then
                 logText = logText & vbNewLine & "El usuario se ha desbloqueado"
                 Try
                     UserClass.UnlockUser(Usuario)

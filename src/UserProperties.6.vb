@@ -17,6 +17,14 @@ Partial Public Class UserProperties
         End If
     End Sub
 
+    Private Sub LockedCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LockedCheckBox.CheckedChanged
+        If primera = False Then
+            AcceptButton.Enabled = True
+            CancelButton.Enabled = True
+            ApplyButton.Enabled = True
+        End If
+    End Sub
+
     Private Sub canonicoTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles canonicoTextBox.TextChanged
         If primera = False Then
             AcceptButton.Enabled = True

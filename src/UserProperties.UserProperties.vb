@@ -832,7 +832,7 @@ Partial Public Class UserProperties
             End If
 
             'El usuario ha sido desbloqueado
-            If locked <> Me.LockedCheckBox.Enabled Then
+            If locked <> Me.LockedCheckBox.Checked Then
 
                 ' Only unlocking is done here. It needs the checkbox to be enabled and
                 ' unchecked; no branch locks an account.
