@@ -190,7 +190,7 @@ Partial Public Class UserClass
             Dim hora As DateTime = ZonaHoraria.ToUniversalTime(Fecha)
             Dim Timedate As Date
 
-            Timedate = (hora.Day & "/" & hora.Month & "/" & hora.Year & " 00:00:00")
+            Timedate = New Date(hora.Year, hora.Month, hora.Day)
 
             ' The day is added after the time has been reset to 00:00, so the result always falls
             ' exactly on a midnight.
