@@ -909,7 +909,7 @@ Partial Public Class UserProperties
                                 ' A missing folder produces only a warning. The account keeps the
                                 ' new homeDirectory and homeDrive, and the folder has to be
                                 ' created by hand.
-                                If Not WMIClass.isDirectory(HConnComboBox1.Text & TextBox3.Text) Then
+                                If Not WMIClass.isDirectory(TextBox3.Text) Then
                                     MsgBox("La dirección a la que se quiere asignar la dirección home no existe, no obstante, la cuenta de usuario se ha actualizado y la dirección se deberá crear de manera manual")
 
                                 End If

@@ -1137,7 +1137,7 @@ Partial Public Class UserProperties
                             UserClass.SetUserProperty(Usuario, "homeDrive", Me.HConnComboBox1.SelectedItem.ToString)
                             ' The existence check only warns. homeDirectory and homeDrive are
                             ' already saved, and the folder is not created.
-                            If WMIClass.isDirectory(Me.HConnComboBox1.Text & Me.TextBox3.Text) = False Then
+                            If WMIClass.isDirectory(Me.TextBox3.Text) = False Then
                                 MsgBox("La dirección a la que se quiere asignar la dirección home no existe, no obstante, la cuenta de usuario se ha actualizado y la dirección se deberá crear de manera manual")
                             End If
                             ' Both exits from this Try jump to the hola label at the end of
