@@ -199,10 +199,8 @@ Partial Public Class UserProperties
         Next
 
         For a = 0 To GroupsListView.Items.Count - 1
-            ' ListViewSubItem.ToString returns the text wrapped as "ListViewSubItem: {text}", so
-            ' the braces make this a whole-name match. For group "Ventas" the string is
-            ' "ListViewSubItem: {Ventas}", which contains "{Ventas}" but not "{Ventas2}".
-            If GroupsListView.Items(a).SubItems(0).ToString.Contains("{" & Objeto & "}") Then
+            ' A whole-name match: "Ventas" finds the row "Ventas" but not "Ventas2".
+            If GroupsListView.Items(a).SubItems(0).Text = Objeto Then
 
                 existe = True
 
