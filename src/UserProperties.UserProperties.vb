@@ -178,7 +178,7 @@ Partial Public Class UserProperties
             End If
 
             'nombre de display
-            If Not Me.DisplayNameTextBox.Text = displayname And Not Me.FirstNameTextBox.Text = "" Then
+            If Not Me.DisplayNameTextBox.Text = displayname And Not Me.DisplayNameTextBox.Text = "" Then
 
                 Try
                     UserClass.SetUserProperty(Usuario, "DisplayName", Me.DisplayNameTextBox.Text)
