@@ -1082,7 +1082,7 @@ Partial Public Class UserProperties
                     ' homeDirectory itself receives the TextBox3 text alone.
                     If AddressCheck(Me.HConnComboBox1.SelectedItem.ToString & Me.TextBox3.Text, "shared") Then
 
-                        Logstring &= Chr(13) & Chr(10) & "Cambio en la dirección del directorio home" & Me.HlocPathTextBox.Text
+                        Logstring &= Chr(13) & Chr(10) & "Cambio en la dirección del directorio home" & Me.TextBox3.Text
                         Try
 
                             UserClass.SetUserProperty(Usuario, "homeDirectory", Me.TextBox3.Text)
