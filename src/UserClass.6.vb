@@ -25,7 +25,7 @@ Partial Public Class UserClass
             uoDE = uoContainer.Children
 
             'Get target OU
-            uoCurrentOU = uoDE.Find(addOUarray(0))
+            uoCurrentOU = New DirectoryEntry("LDAP://" + Settings.ldapServerName + "/" + OU_AC)
             uoCurrentOU.Username = Settings.adminLogon
             uoCurrentOU.Password = Settings.adminPassword
             uoCurrentOU.AuthenticationType = AuthenticationTypes.Delegation
