@@ -154,18 +154,11 @@ Public Class groupClass
 
             Dim returnGroup As DirectoryEntry
 
-            ' Only the first comma-separated part of OU_AC is used, and Children.Find searches
-            ' only the direct children of the domain root that an entry with no Path binds to.
-            ' Example: "OU=B,OU=A,DC=corp,DC=local" looks up "OU=B" directly under the root, so it
-            ' is found only if that OU sits at the root.
             Dim SplitOU() As String = OU_AC.Split(","c)
 
-            ' entryParent has no credentials set, so finding the OU runs under the account that
-            ' runs the program. The Settings credentials are set only on Entry_p, after it has
-            ' been found.
             Dim entryParent As New System.DirectoryServices.DirectoryEntry
             Dim Entry_p As DirectoryEntry
-            Entry_p = entryParent.Children.Find(SplitOU(0))
+            Entry_p = New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & OU_AC)
             Entry_p.Username = Settings.adminLogon
             Entry_p.Password = Settings.adminPassword
             Entry_p.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
