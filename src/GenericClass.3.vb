@@ -1,11 +1,6 @@
 Imports System.DirectoryServices
 
 Partial Public Class GenericClass
-    ''' <summary>
-    ''' Only the first comma-separated part of OU is passed to Find on an entry with no path, so the
-    ''' unit must be a direct child of the default root. For "OU=Equipos,DC=x,DC=y" the search is
-    ''' for "OU=Equipos".
-    ''' </summary>
     Public Shared Sub CreateComputer(ByVal Name As String, ByVal OU As String)
         Try
             Dim temp() As String = OU.Split(","c)
@@ -14,7 +9,7 @@ Partial Public Class GenericClass
                 Ruta = Ruta + ";" + temp(i)
             Next
             Dim newOU As New System.DirectoryServices.DirectoryEntry()
-            Dim baseOU As DirectoryEntry = newOU.Children.Find(temp(0))
+            Dim baseOU As New DirectoryEntry("LDAP://" + Settings.ldapServerName + "/" + OU)
             baseOU.Username = Settings.adminLogon
             baseOU.Password = Settings.adminPassword
             ' The administrator credentials are set on the unit before the child is added under
