@@ -443,7 +443,7 @@ Public Class NuevoUsuario
     Private Sub MailboxStoreComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MailboxStoreComboBox.SelectedIndexChanged
         ' The value derived from server and store is kept in MailBoxStore, which feeds HomeMDB and
         ' the log.
-        MailBoxStore = GenericClass.GetMailBoxStoreName(ServerComboBox.SelectedItem.ToString, MailboxStoreComboBox.SelectedItem.ToString)
+        MailBoxStore = GenericClass.GetMailBoxStoreName(ServerComboBox.SelectedItem.ToString, MailboxStoreComboBox.SelectedItem.ToString.Split("/"c)(1))
 
     End Sub
     ''' <summary>
