@@ -582,6 +582,8 @@ Public Class NuevoUsuario
                 'Se comprueba por el sAMAccountName que el usuario se ha creado
                 If UserClass.UserExists(LogonNameTextBox.Text) Then
                     log = log & vbCrLf & "Usuario creado"
+                    If LastNameTextBox.Text <> "" Then UserClass.SetUserProperty(LogonNameTextBox.Text, "sn", prpList("sn"))
+                    UserClass.SetUserProperty(LogonNameTextBox.Text, "displayName", prpList("displayName"))
 
                     If MailBoxCheckBox.Checked Then
                         log = log & vbCrLf & "Estableciendo mail del usuario y creando el buzón..."
@@ -591,6 +593,7 @@ Public Class NuevoUsuario
                             ' with no "/" makes index 1 throw, which lands in one of the catches
                             ' below.
                             Dim SplitMailBoxStore() As String = MailboxStoreComboBox.SelectedItem.ToString.Split("/"c)
+                            UserClass.SetUserProperty(LogonNameTextBox.Text, "mailNickname", prpList("mailNickname"))
                             MailClass.User_MailEnable(LogonNameTextBox.Text, SplitMailBoxStore(1), ServerComboBox.SelectedItem.ToString)
                         Catch exp As Exception When (LogonNameTextBox.Text = "")
                             MsgBox("Error al habilitar el correo y crear el buzón del usuario, el nombre de login debe tener algun valor " + exp.Message)
