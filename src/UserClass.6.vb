@@ -37,7 +37,7 @@ Partial Public Class UserClass
             uoLatestUser.Password = Settings.adminPassword
             uoLatestUser.AuthenticationType = AuthenticationTypes.Delegation
 
-            uoLatestUser.Properties("givenname").Value = sFirstName
+            If sFirstName <> "" Then uoLatestUser.Properties("givenname").Value = sFirstName
 
             uoLatestUser.Properties("SAMAccountName").Value = sUserName
             uoLatestUser.Properties("userPrincipalName").Value = sUserName + "@" + Settings.userDNSDomain
