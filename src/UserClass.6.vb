@@ -25,7 +25,7 @@ Partial Public Class UserClass
             uoDE = uoContainer.Children
 
             'Get target OU
-            uoCurrentOU = uoDE.Find(addOUarray(0))
+            uoCurrentOU = New DirectoryEntry("LDAP://" + Settings.ldapServerName + "/" + OU_AC)
             uoCurrentOU.Username = Settings.adminLogon
             uoCurrentOU.Password = Settings.adminPassword
             uoCurrentOU.AuthenticationType = AuthenticationTypes.Delegation
@@ -37,7 +37,7 @@ Partial Public Class UserClass
             uoLatestUser.Password = Settings.adminPassword
             uoLatestUser.AuthenticationType = AuthenticationTypes.Delegation
 
-            uoLatestUser.Properties("givenname").Value = sFirstName
+            If sFirstName <> "" Then uoLatestUser.Properties("givenname").Value = sFirstName
 
             uoLatestUser.Properties("SAMAccountName").Value = sUserName
             uoLatestUser.Properties("userPrincipalName").Value = sUserName + "@" + Settings.userDNSDomain
