@@ -1,6 +1,6 @@
 ' Stand-in for Microsoft.VisualBasic.PowerPacks (Visual Basic Power Packs), which is not on this
-' machine: only the shapes the forms' designers use. A ShapeContainer is a transparent control that
-' fills its parent behind its other controls and draws its shapes; a LineShape draws a line from (X1, Y1) to (X2, Y2).
+' machine: only the shapes the forms' designers use. A ShapeContainer fills its parent and draws its
+' shapes on the parent's surface, behind its other controls; a LineShape draws a line from (X1, Y1) to (X2, Y2).
 Imports System.Drawing
 Imports System.Windows.Forms
 
@@ -52,18 +52,17 @@ Namespace Microsoft.VisualBasic.PowerPacks
         Public Sub New()
             Shapes = New ShapeCollection(Me)
             Dock = DockStyle.Fill
-            SetStyle(ControlStyles.SupportsTransparentBackColor, True)
-            BackColor = Color.Transparent
+            Visible = False
         End Sub
 
-        ' Behind its sibling controls, as the shapes are drawn on the parent's surface.
-        Protected Overrides Sub OnCreateControl()
-            MyBase.OnCreateControl()
-            SendToBack()
+        ' The shapes are drawn on the parent's surface, under its controls; the container itself
+        ' stays hidden, since under Mono a window over its siblings covers them whatever its z-order.
+        Protected Overrides Sub OnParentChanged(ByVal e As EventArgs)
+            MyBase.OnParentChanged(e)
+            If Parent IsNot Nothing Then AddHandler Parent.Paint, AddressOf PintarEnPadre
         End Sub
 
-        Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-            MyBase.OnPaint(e)
+        Private Sub PintarEnPadre(ByVal sender As Object, ByVal e As PaintEventArgs)
             For Each s As Shape In Shapes
                 s.Draw(e.Graphics)
             Next
