@@ -118,6 +118,7 @@ Public Class SeguridadCarpeta
         Catch ex As Exception
             MsgBox("Error al obtener los objetos que poseen permisos sobre la carpeta " & ex.Message)
             errores = True
+            Me.Close()
             Exit Sub
         End Try
         ' Entries may carry a prefix before "\". Only the part after the first "\" is shown, so
