@@ -4,7 +4,7 @@ Public Class WMIClass
     'Este método obtiene una lista de strings con las carpetas compartidas del servidor indicado 
     Public Shared Function getSharedElements(ByVal server As String) As List(Of String)
         ' Returns share names only, not paths, and connects with the stored admin logon. On a WMI
-        ' or access error the message is shown and Nothing is returned. Other exception types
+        ' or access error the message is shown and the list comes back empty. Other exception types
         ' reach the caller.
         Try
             Dim SharedElements As New List(Of String)
@@ -32,6 +32,7 @@ Public Class WMIClass
         Catch e As System.UnauthorizedAccessException
             MessageBox.Show("Connection error (user name or password might be incorrect): " & e.Message)
         End Try
+        Return New List(Of String)
     End Function
 
     'Obtiene el usuario de windows actual
