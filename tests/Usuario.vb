@@ -38,6 +38,8 @@ Public Class Usuario
     Private Sub reloj_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles reloj.Tick
         Dim abiertos = Application.OpenForms.Cast(Of Form)().ToList()
         vistos.RemoveWhere(Function(f) Not abiertos.Contains(f) OrElse Not f.Visible)
+        ' While a message box is open the user answers it first (one raised in a Load comes before its form is ready).
+        Dim hayMensaje = abiertos.Any(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
         For Each f In abiertos
             If vistos.Contains(f) OrElse Not f.Visible Then Continue For
             If f.GetType().Name = "MessageBoxForm" Then
@@ -46,12 +48,19 @@ Public Class Usuario
                 Dim botones = f.Controls.OfType(Of Button)().ToList()
                 Dim boton = If(botones.FirstOrDefault(Function(b) b.Text = Respuesta), If(botones.FirstOrDefault(Function(b) b.Text = "OK"), botones(0)))
                 f.BeginInvoke(New Action(AddressOf boton.PerformClick))
-            ElseIf acciones.ContainsKey(f.Name) Then
+            ElseIf Not hayMensaje AndAlso acciones.ContainsKey(f.Name) Then
                 vistos.Add(f)
+                ' A dialog shown again (a default instance) is acted on again, even with no tick between.
+                RemoveHandler f.VisibleChanged, AddressOf Oculto
+                AddHandler f.VisibleChanged, AddressOf Oculto
                 Dim accion = acciones(f.Name)
                 f.BeginInvoke(New Action(Sub() accion(f)))
             End If
         Next
+    End Sub
+
+    Private Sub Oculto(ByVal sender As Object, ByVal e As EventArgs)
+        If Not CType(sender, Form).Visible Then vistos.Remove(CType(sender, Form))
     End Sub
 
     ''' <summary>Clicks a control of the form by name, as the user would.</summary>
