@@ -46,7 +46,7 @@ Public Class HostsTests
         Return If(File.Exists(f), File.ReadAllText(f), "")
     End Function
 
-    Private Shared Sub Directorio(ByVal orden As String, ByVal entrada As String)
+    Private Shared Sub Ldap(ByVal orden As String, ByVal entrada As String)
         Dim p = Process.Start(New ProcessStartInfo(orden, "-x -H ldap://localhost -D Administrator@ejemplo.test -w Admin.Pass1") With {.UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True, .RedirectStandardError = True})
         p.StandardInput.WriteLine(entrada)
         p.StandardInput.Close()
@@ -225,7 +225,7 @@ Public Class HostsTests
     ''' <summary>A file server in the directory that does not answer, and a PC that is not there.</summary>
     <Fact>
     Public Sub AnUnreachableHostGivesTheProgramsMessage()
-        Directorio("ldapadd", "dn: CN=t10-FS09,CN=Computers,DC=ejemplo,DC=test" & vbLf & "objectClass: computer" & vbLf & "sAMAccountName: t10-FS09$" & vbLf & "operatingSystem: Windows Server 2003")
+        Ldap("ldapadd", "dn: CN=t10-FS09,CN=Computers,DC=ejemplo,DC=test" & vbLf & "objectClass: computer" & vbLf & "sAMAccountName: t10-FS09$" & vbLf & "operatingSystem: Windows Server 2003")
         Using u As New Usuario()
             Dim r As recursosCompartidosArbol = Nothing
             Dim ie As New IExplorer()
@@ -250,7 +250,7 @@ Public Class HostsTests
                 Cerrar(r)
                 ie.Close()
                 rp.Close()
-                Directorio("ldapdelete", "CN=t10-FS09,CN=Computers,DC=ejemplo,DC=test")
+                Ldap("ldapdelete", "CN=t10-FS09,CN=Computers,DC=ejemplo,DC=test")
             End Try
         End Using
     End Sub
