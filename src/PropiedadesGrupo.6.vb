@@ -76,9 +76,7 @@ Partial Public Class PropiedadesGrupo
                     ManagedByPanel.Visible = False
                     ObjectPanel.Visible = False
                     SecurityPanel.Visible = False
-                ElseIf checkRejexUName(NameTextBox.Text) = False Then
-                    ' checkRejexUName returns False for an acceptable name. Names it flags fall
-                    ' through to the Else branch.
+                ElseIf checkRejexUName(NameTextBox.Text) Then
                     log = log + vbNewLine + "nombre:" + NameTextBox.Text
                     ' The cn rename and the sAMAccountName write sit in separate Try blocks, so
                     ' the second is still attempted when the first fails. Me.Grupo keeps the old

@@ -59,10 +59,8 @@ Partial Public Class PropiedadesGrupo
                     ObjectPanel.Visible = False
                     SecurityPanel.Visible = False
                 Else
-                    ' checkRejexUName returns False for a name that may be used. True leads to the
-                    ' format error branch below.
                     Dim name As Boolean = checkRejexUName(NameTextBox.Text)
-                    If name = False Then
+                    If name Then
                         texto = texto & vbNewLine & "nombre:" & NameTextBox.Text
                         ' The cn rename and the sAMAccountName write run independently; a failure
                         ' of one does not skip the other.
