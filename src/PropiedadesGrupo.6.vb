@@ -122,6 +122,7 @@ Partial Public Class PropiedadesGrupo
                     ' Dn is refreshed here because the permission section builds its ACE calls
                     ' against it.
                     Dn = groupClass.GetGroupProperty(Me.Grupo, "distinguishedName")
+                    generalchange = False
                 Else 'El nombre del grupo tiene caracteres prohibidos
                     MsgBox("El nombre no tiene el formato adecuado")
                     log = log + vbNewLine + "Error: al asignar un nuevo nombre al grupo, el nombre no tiene el formato adecuado"
