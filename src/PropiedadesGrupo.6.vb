@@ -433,7 +433,7 @@ Partial Public Class PropiedadesGrupo
                 ' held through primaryGroupID rather than in that group's member attribute, so it
                 ' is never passed to RemoveMemberOfGroup.
                 Dim PrimaryGid As String = groupClass.GetGroupPropertyRefresh(Me.Grupo, "primaryGroupID")
-                Dim user_group As String = UserClass.GetPrimaryGroup(PrimaryGid, Me.Grupo)
+                Dim user_group As String = If(PrimaryGid = "", "", UserClass.GetPrimaryGroup(PrimaryGid, Me.Grupo))
                 Dim List As List(Of String) = groupClass.GetGroupGroups(Me.Grupo)
                 ' This Try wraps the whole loop, so the first failed removal skips all the
                 ' remaining removals. The insert loop below runs in any case.

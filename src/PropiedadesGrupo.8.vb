@@ -274,7 +274,7 @@ Partial Public Class PropiedadesGrupo
                 ' group left out of the removal. These lookups sit outside any Try, so a failure
                 ' here goes to the outer Catch.
                 Dim dnbu As String = groupClass.GetGroupPropertyRefresh(Grupo, "primaryGroupID")
-                Dim prim As String = UserClass.GetPrimaryGroup(dnbu, Grupo)
+                Dim prim As String = If(dnbu = "", "", UserClass.GetPrimaryGroup(dnbu, Grupo))
 
                 Dim Groups As List(Of String) = groupClass.GetGroupGroups(Grupo)
                 ' All removals share one Try. The first failure stops the remaining removals,
