@@ -130,12 +130,12 @@ Partial Public Class PropiedadesGrupo
     End Sub
 
     Private Sub ChangelistCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChangelistCheckBox.CheckedChanged
-        ' This handler does not check primera, so any change to the box marks managedbychanged,
-        ' even one made while the form is loading.
-        managedbychanged = True
-        ApplyButton.Enabled = True
-        AcceptButton.Enabled = True
-        CancelButton.Enabled = True
+        If Not primera Then
+            managedbychanged = True
+            ApplyButton.Enabled = True
+            AcceptButton.Enabled = True
+            CancelButton.Enabled = True
+        End If
     End Sub
 
     Private Sub AddPButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddPButton.Click
