@@ -1478,6 +1478,7 @@ Partial Public Class PropiedadesGrupo
                 ' The manager is changed only when its flag is set. An empty box clears managedBy.
                 If managedbychanged Then
                     If ManagerTextBox.Text = "" Then
+                        Dim anterior As String = groupClass.GetGroupProperty(Me.Grupo, "managedBy")
                         Try
                             groupClass.ClearGroupProperty(Me.Grupo, "managedBy")
                         Catch ex As Exception
@@ -1500,7 +1501,7 @@ Partial Public Class PropiedadesGrupo
                         ' attempt produced.
                         log = log + vbNewLine + "Eliminar el administrador del grupo"
                         If ChangelistCheckBox.Checked Then
-                            Dim user As String = UserClass.GetUserlogonN(ManagerTextBox.Text)
+                            Dim user As String = UserClass.GetUserlogonN(anterior)
                             Try
                                 MailClass.SetManagerCanChangeMembershipList(user, Me.Grupo, False)
                             Catch Ex As Exception When user = ""

@@ -1271,6 +1271,7 @@ Partial Public Class PropiedadesGrupo
             If Not primera Then
                 If managedbychanged = True Then
                     If ManagerTextBox.Text = "" Then
+                        Dim anterior As String = groupClass.GetGroupProperty(Grupo, "managedBy")
                         Try
                             groupClass.ClearGroupProperty(Grupo, "managedBy")
                         Catch ex As Exception
@@ -1290,10 +1291,10 @@ Partial Public Class PropiedadesGrupo
                         End Try
                         texto = texto & vbNewLine & "Eliminar el administrador del grupo"
                         If ChangelistCheckBox.Checked = True Then
-                            ' dnn is whatever GetUserlogonN returns for the text in
-                            ' ManagerTextBox. The filtered Catch reports an empty result as a user
+                            ' dnn is whatever GetUserlogonN returns for the manager the group
+                            ' had before. The filtered Catch reports an empty result as a user
                             ' that was not found.
-                            Dim dnn As String = UserClass.GetUserlogonN(ManagerTextBox.Text)
+                            Dim dnn As String = UserClass.GetUserlogonN(anterior)
                             Try
                                 MailClass.SetManagerCanChangeMembershipList(dnn, Grupo, False)
                             Catch ex As Exception When dnn = ""
