@@ -1862,7 +1862,7 @@ Partial Public Class PropiedadesGrupo
                 If usersremove Then 'Si eliminamos a alguien en el momento de actualizar eliminamos sus permisos
                     Dim byname_list As IList(Of String) = MailClass.GetDaclNamesNT(Me.Grupo)
                     Dim exists As Boolean = False
-                    Dim posicion As Integer
+                    Dim posicion As Integer = -1
                     log = log + vbNewLine + "Quitar todos los permisos respecto al grupo a:"
                     For i = 0 To UsersToRemove.Count - 1
                         exists = False
@@ -1897,7 +1897,7 @@ Partial Public Class PropiedadesGrupo
                                 ObjectPanel.Visible = False
                                 SecurityPanel.Visible = True
                             End Try
-                            TodosPermisos.RemoveAt(posicion)
+                            If posicion >= 0 Then TodosPermisos.RemoveAt(posicion)
                         End If
                     Next
                 End If

@@ -1629,7 +1629,7 @@ Partial Public Class PropiedadesGrupo
                 If usersremove = True Then
                     Dim totalDaclUser As IList(Of String) = MailClass.GetDaclNamesNT(Grupo) 'Obtiene el username de las entradas DACL del grupo
                     Dim encontrado As Boolean = False
-                    Dim position As Integer
+                    Dim position As Integer = -1
                     texto = texto & vbNewLine & "Quitar todos los permisos respecto al grupo a:"
                     For j = 0 To UsersToRemove.Count - 1
                         ' Reset for every user, so each name in UsersToRemove is matched against
@@ -1665,7 +1665,7 @@ Partial Public Class PropiedadesGrupo
                                 SecurityPanel.Visible = True
                             End Try
 
-                            TodosPermisos.RemoveAt(position)
+                            If position >= 0 Then TodosPermisos.RemoveAt(position)
                         End If
                     Next
                 End If
