@@ -28,9 +28,7 @@ Partial Public Class PropiedadesEquipo
             If Namechanged = True Then
                 If Not NameTextBox.Text = "" Then
                     If UserClass.UserNameExists(NameTextBox.Text) = False Or GenericClass.ComputerExists(NameTextBox.Text) Or groupClass.GroupExists(NameTextBox.Text) Then
-                        ' A result of False from checkRejexCName is the accepted case. True leads
-                        ' to the format error.
-                        If checkRejexCName(NameTextBox.Text) = False Then
+                        If checkRejexCName(NameTextBox.Text) Then
                             consol += vbCrLf & "nombre:" & NameTextBox.Text
                             Try
                                 GenericClass.Rename(Equipo, NameTextBox.Text, "computer")

@@ -35,7 +35,7 @@ Partial Public Class PropiedadesEquipo
 
                     'comprueba que no exista el nombre
                     If UserClass.UserNameExists(NameTextBox.Text) = False Or GenericClass.ComputerExists(NameTextBox.Text) Or groupClass.GroupExists(NameTextBox.Text) Then
-                        If checkRejexCName(NameTextBox.Text) = False Then
+                        If checkRejexCName(NameTextBox.Text) Then
 
                             'Si todos los campos son válidos
                             msg += vbNewLine & "nombre:" & NameTextBox.Text
