@@ -27,7 +27,7 @@ Partial Public Class PropiedadesEquipo
             'cambios generales
             If Namechanged = True Then
                 If Not NameTextBox.Text = "" Then
-                    If UserClass.UserNameExists(NameTextBox.Text) = False Or GenericClass.ComputerExists(NameTextBox.Text) Or groupClass.GroupExists(NameTextBox.Text) Then
+                    If Not (UserClass.UserNameExists(NameTextBox.Text) Or GenericClass.ComputerExists(NameTextBox.Text) Or groupClass.GroupExists(NameTextBox.Text)) Then
                         If checkRejexCName(NameTextBox.Text) Then
                             consol += vbCrLf & "nombre:" & NameTextBox.Text
                             Try

@@ -34,7 +34,7 @@ Partial Public Class PropiedadesEquipo
                 If NameTextBox.Text <> "" Then
 
                     'comprueba que no exista el nombre
-                    If UserClass.UserNameExists(NameTextBox.Text) = False Or GenericClass.ComputerExists(NameTextBox.Text) Or groupClass.GroupExists(NameTextBox.Text) Then
+                    If Not (UserClass.UserNameExists(NameTextBox.Text) Or GenericClass.ComputerExists(NameTextBox.Text) Or groupClass.GroupExists(NameTextBox.Text)) Then
                         If checkRejexCName(NameTextBox.Text) Then
 
                             'Si todos los campos son válidos
