@@ -191,7 +191,7 @@ Partial Public Class PropiedadesEquipo
             If TodosPermisos.Item(numPers).modificado = False Then
                 Dim pers As Permissions
                 pers.usuario = TodosPermisos.Item(numPers).usuario
-                pers.modificado = False
+                pers.modificado = True
                 pers.perms = TodosPermisos.Item(numPers).perms
                 TodosPermisos.RemoveAt(numPers)
                 TodosPermisos.Add(pers)
