@@ -454,6 +454,7 @@ Partial Public Class PropiedadesEquipo
 
             seleccionado = 0
             UGNameLabel.Text = UsersGroupsListView.Items.Item(0).Text
+            If TodosPermisos.Count > 0 Then
             For i As Integer = 0 To 19 Step 1
                 If TodosPermisos.Item(0).perms(i).allow = True Then
                     PermisListView.Items.Item(i).SubItems.Item(1).Text = Chr(254)
@@ -482,6 +483,7 @@ Partial Public Class PropiedadesEquipo
 
                 End If
             Next
+            End If
             AcceptButton.Enabled = True
             ApplyButton.Enabled = True
             CancelButton.Enabled = True
