@@ -560,7 +560,7 @@ Partial Public Class PropiedadesEquipo
             If usersremove = True Then
                 consol += vbCrLf & "Quitar todos los permisos a:"
                 Dim currentusers As List(Of String) = MailClass.GetDaclNamesNT(Equipo)
-                Dim index As Integer
+                Dim index As Integer = -1
                 Dim user As String
                 Dim igual As Boolean
                 Dim n As Integer
@@ -599,7 +599,7 @@ Partial Public Class PropiedadesEquipo
                             ObjectPanel.Visible = False
                         End Try
                         ' The local entry is dropped whether or not RemoveAces succeeded.
-                        TodosPermisos.RemoveAt(index)
+                        If index >= 0 Then TodosPermisos.RemoveAt(index)
                     End If
                 Next
                 usersremove = False

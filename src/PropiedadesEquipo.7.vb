@@ -14,7 +14,7 @@ Partial Public Class PropiedadesEquipo
     ''' if no step failed.
     ''' </summary>
     Private Sub AcceptButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AcceptButton.Click
-        Dim r As Integer
+        Dim r As Integer = -1
         Try
             ' Used by the permission calls. It is replaced after a rename so those calls reach
             ' the renamed object.
@@ -616,7 +616,7 @@ Partial Public Class PropiedadesEquipo
                             MemberOfPanel.Visible = False
                             ObjectPanel.Visible = False
                         End Try
-                        TodosPermisos.RemoveAt(r)
+                        If r >= 0 Then TodosPermisos.RemoveAt(r)
                     End If
                 Next
             End If
