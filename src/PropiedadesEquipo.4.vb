@@ -378,6 +378,7 @@ Partial Public Class PropiedadesEquipo
 
     Private Sub AddPButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddPButton.Click
         ' Objeto is read after the dialog closes. An empty value means nothing was chosen.
+        Añadir.Solo("vacio")
         Añadir.ShowDialog()
         If Objeto <> "" Then
             Dim listaz As Boolean = True

@@ -142,6 +142,7 @@ Partial Public Class PropiedadesGrupo
         Dim add As Boolean
         Dim i, j As Int32
 
+        Añadir.Solo("vacio")
         Añadir.ShowDialog()
         ' An empty Objeto after the dialog is treated as "nothing chosen".
         If Not Objeto = "" Then
