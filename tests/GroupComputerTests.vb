@@ -120,14 +120,14 @@ Public Class GroupComputerTests
     End Sub
 
     <Fact>
-    Public Sub GroupGeneralAceptarRenamesTheGroupAndSavesItsDescription()
+    Public Sub GroupGeneralAceptarRenamesTheGroupSavesItsDescriptionAndKeepsItsMail()
         Crear("t8-g1:-2147483646")
-        Ldif("dn: " & Dn("t8-g1") & "|changetype: modify|add: description|description: antes")
+        Ldif("dn: " & Dn("t8-g1") & "|changetype: modify|add: description|description: antes|-|add: mail|mail: t8-g1@ejemplo.test")
         Dim antes = Log(0).Length
         Using u As New Usuario()
             Try
                 Dim p = Abrir(Of PropiedadesGrupo)("t8-g1")
-                Assert.Equal({"t8-g1", "antes"}, {p.NameTextBox.Text, p.DescriptionTextBox.Text})
+                Assert.Equal({"t8-g1", "antes", "t8-g1@ejemplo.test"}, {p.NameTextBox.Text, p.DescriptionTextBox.Text, p.emailTextBox.Text})
                 Assert.True(p.DomGlobalRadioButton.Checked AndAlso p.SecurityRadioButton.Checked)
                 p.NameTextBox.Text = "t8-g1b"
                 p.DescriptionTextBox.Text = "despues"
@@ -136,6 +136,7 @@ Public Class GroupComputerTests
                 Assert.False(p.Visible)
                 Assert.Equal({Dn("t8-g1b")}, Valores("t8-g1b", "distinguishedName"))
                 Assert.Equal({"despues"}, Valores("t8-g1b", "description"))
+                Assert.Equal({"t8-g1@ejemplo.test"}, Valores("t8-g1b", "mail"))
                 Assert.Contains("nombre:t8-g1b", Log(antes))
             Finally
                 Cerrar()
