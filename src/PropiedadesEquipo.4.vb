@@ -191,7 +191,7 @@ Partial Public Class PropiedadesEquipo
             If TodosPermisos.Item(numPers).modificado = False Then
                 Dim pers As Permissions
                 pers.usuario = TodosPermisos.Item(numPers).usuario
-                pers.modificado = False
+                pers.modificado = True
                 pers.perms = TodosPermisos.Item(numPers).perms
                 TodosPermisos.RemoveAt(numPers)
                 TodosPermisos.Add(pers)
@@ -378,6 +378,7 @@ Partial Public Class PropiedadesEquipo
 
     Private Sub AddPButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddPButton.Click
         ' Objeto is read after the dialog closes. An empty value means nothing was chosen.
+        Añadir.Solo("vacio")
         Añadir.ShowDialog()
         If Objeto <> "" Then
             Dim listaz As Boolean = True
@@ -454,6 +455,7 @@ Partial Public Class PropiedadesEquipo
 
             seleccionado = 0
             UGNameLabel.Text = UsersGroupsListView.Items.Item(0).Text
+            If TodosPermisos.Count > 0 Then
             For i As Integer = 0 To 19 Step 1
                 If TodosPermisos.Item(0).perms(i).allow = True Then
                     PermisListView.Items.Item(i).SubItems.Item(1).Text = Chr(254)
@@ -482,6 +484,7 @@ Partial Public Class PropiedadesEquipo
 
                 End If
             Next
+            End If
             AcceptButton.Enabled = True
             ApplyButton.Enabled = True
             CancelButton.Enabled = True

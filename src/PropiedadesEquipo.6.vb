@@ -27,10 +27,8 @@ Partial Public Class PropiedadesEquipo
             'cambios generales
             If Namechanged = True Then
                 If Not NameTextBox.Text = "" Then
-                    If UserClass.UserNameExists(NameTextBox.Text) = False Or GenericClass.ComputerExists(NameTextBox.Text) Or groupClass.GroupExists(NameTextBox.Text) Then
-                        ' A result of False from checkRejexCName is the accepted case. True leads
-                        ' to the format error.
-                        If checkRejexCName(NameTextBox.Text) = False Then
+                    If Not (UserClass.UserNameExists(NameTextBox.Text) Or GenericClass.ComputerExists(NameTextBox.Text) Or groupClass.GroupExists(NameTextBox.Text)) Then
+                        If checkRejexCName(NameTextBox.Text) Then
                             consol += vbCrLf & "nombre:" & NameTextBox.Text
                             Try
                                 GenericClass.Rename(Equipo, NameTextBox.Text, "computer")
@@ -562,7 +560,7 @@ Partial Public Class PropiedadesEquipo
             If usersremove = True Then
                 consol += vbCrLf & "Quitar todos los permisos a:"
                 Dim currentusers As List(Of String) = MailClass.GetDaclNamesNT(Equipo)
-                Dim index As Integer
+                Dim index As Integer = -1
                 Dim user As String
                 Dim igual As Boolean
                 Dim n As Integer
@@ -601,7 +599,7 @@ Partial Public Class PropiedadesEquipo
                             ObjectPanel.Visible = False
                         End Try
                         ' The local entry is dropped whether or not RemoveAces succeeded.
-                        TodosPermisos.RemoveAt(index)
+                        If index >= 0 Then TodosPermisos.RemoveAt(index)
                     End If
                 Next
                 usersremove = False

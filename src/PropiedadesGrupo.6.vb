@@ -76,9 +76,7 @@ Partial Public Class PropiedadesGrupo
                     ManagedByPanel.Visible = False
                     ObjectPanel.Visible = False
                     SecurityPanel.Visible = False
-                ElseIf checkRejexUName(NameTextBox.Text) = False Then
-                    ' checkRejexUName returns False for an acceptable name. Names it flags fall
-                    ' through to the Else branch.
+                ElseIf checkRejexUName(NameTextBox.Text) Then
                     log = log + vbNewLine + "nombre:" + NameTextBox.Text
                     ' The cn rename and the sAMAccountName write sit in separate Try blocks, so
                     ' the second is still attempted when the first fails. Me.Grupo keeps the old
@@ -124,6 +122,7 @@ Partial Public Class PropiedadesGrupo
                     ' Dn is refreshed here because the permission section builds its ACE calls
                     ' against it.
                     Dn = groupClass.GetGroupProperty(Me.Grupo, "distinguishedName")
+                    generalchange = False
                 Else 'El nombre del grupo tiene caracteres prohibidos
                     MsgBox("El nombre no tiene el formato adecuado")
                     log = log + vbNewLine + "Error: al asignar un nuevo nombre al grupo, el nombre no tiene el formato adecuado"
@@ -434,7 +433,7 @@ Partial Public Class PropiedadesGrupo
                 ' held through primaryGroupID rather than in that group's member attribute, so it
                 ' is never passed to RemoveMemberOfGroup.
                 Dim PrimaryGid As String = groupClass.GetGroupPropertyRefresh(Me.Grupo, "primaryGroupID")
-                Dim user_group As String = UserClass.GetPrimaryGroup(PrimaryGid, Me.Grupo)
+                Dim user_group As String = If(PrimaryGid = "", "", UserClass.GetPrimaryGroup(PrimaryGid, Me.Grupo))
                 Dim List As List(Of String) = groupClass.GetGroupGroups(Me.Grupo)
                 ' This Try wraps the whole loop, so the first failed removal skips all the
                 ' remaining removals. The insert loop below runs in any case.
@@ -1479,6 +1478,7 @@ Partial Public Class PropiedadesGrupo
                 ' The manager is changed only when its flag is set. An empty box clears managedBy.
                 If managedbychanged Then
                     If ManagerTextBox.Text = "" Then
+                        Dim anterior As String = groupClass.GetGroupProperty(Me.Grupo, "managedBy")
                         Try
                             groupClass.ClearGroupProperty(Me.Grupo, "managedBy")
                         Catch ex As Exception
@@ -1501,7 +1501,7 @@ Partial Public Class PropiedadesGrupo
                         ' attempt produced.
                         log = log + vbNewLine + "Eliminar el administrador del grupo"
                         If ChangelistCheckBox.Checked Then
-                            Dim user As String = UserClass.GetUserlogonN(ManagerTextBox.Text)
+                            Dim user As String = UserClass.GetUserlogonN(anterior)
                             Try
                                 MailClass.SetManagerCanChangeMembershipList(user, Me.Grupo, False)
                             Catch Ex As Exception When user = ""
@@ -1862,7 +1862,7 @@ Partial Public Class PropiedadesGrupo
                 If usersremove Then 'Si eliminamos a alguien en el momento de actualizar eliminamos sus permisos
                     Dim byname_list As IList(Of String) = MailClass.GetDaclNamesNT(Me.Grupo)
                     Dim exists As Boolean = False
-                    Dim posicion As Integer
+                    Dim posicion As Integer = -1
                     log = log + vbNewLine + "Quitar todos los permisos respecto al grupo a:"
                     For i = 0 To UsersToRemove.Count - 1
                         exists = False
@@ -1897,7 +1897,7 @@ Partial Public Class PropiedadesGrupo
                                 ObjectPanel.Visible = False
                                 SecurityPanel.Visible = True
                             End Try
-                            TodosPermisos.RemoveAt(posicion)
+                            If posicion >= 0 Then TodosPermisos.RemoveAt(posicion)
                         End If
                     Next
                 End If

@@ -59,10 +59,8 @@ Partial Public Class PropiedadesGrupo
                     ObjectPanel.Visible = False
                     SecurityPanel.Visible = False
                 Else
-                    ' checkRejexUName returns False for a name that may be used. True leads to the
-                    ' format error branch below.
                     Dim name As Boolean = checkRejexUName(NameTextBox.Text)
-                    If name = False Then
+                    If name Then
                         texto = texto & vbNewLine & "nombre:" & NameTextBox.Text
                         ' The cn rename and the sAMAccountName write run independently; a failure
                         ' of one does not skip the other.
@@ -276,7 +274,7 @@ Partial Public Class PropiedadesGrupo
                 ' group left out of the removal. These lookups sit outside any Try, so a failure
                 ' here goes to the outer Catch.
                 Dim dnbu As String = groupClass.GetGroupPropertyRefresh(Grupo, "primaryGroupID")
-                Dim prim As String = UserClass.GetPrimaryGroup(dnbu, Grupo)
+                Dim prim As String = If(dnbu = "", "", UserClass.GetPrimaryGroup(dnbu, Grupo))
 
                 Dim Groups As List(Of String) = groupClass.GetGroupGroups(Grupo)
                 ' All removals share one Try. The first failure stops the remaining removals,
@@ -1273,6 +1271,7 @@ Partial Public Class PropiedadesGrupo
             If Not primera Then
                 If managedbychanged = True Then
                     If ManagerTextBox.Text = "" Then
+                        Dim anterior As String = groupClass.GetGroupProperty(Grupo, "managedBy")
                         Try
                             groupClass.ClearGroupProperty(Grupo, "managedBy")
                         Catch ex As Exception
@@ -1292,10 +1291,10 @@ Partial Public Class PropiedadesGrupo
                         End Try
                         texto = texto & vbNewLine & "Eliminar el administrador del grupo"
                         If ChangelistCheckBox.Checked = True Then
-                            ' dnn is whatever GetUserlogonN returns for the text in
-                            ' ManagerTextBox. The filtered Catch reports an empty result as a user
+                            ' dnn is whatever GetUserlogonN returns for the manager the group
+                            ' had before. The filtered Catch reports an empty result as a user
                             ' that was not found.
-                            Dim dnn As String = UserClass.GetUserlogonN(ManagerTextBox.Text)
+                            Dim dnn As String = UserClass.GetUserlogonN(anterior)
                             Try
                                 MailClass.SetManagerCanChangeMembershipList(dnn, Grupo, False)
                             Catch ex As Exception When dnn = ""
@@ -1630,7 +1629,7 @@ Partial Public Class PropiedadesGrupo
                 If usersremove = True Then
                     Dim totalDaclUser As IList(Of String) = MailClass.GetDaclNamesNT(Grupo) 'Obtiene el username de las entradas DACL del grupo
                     Dim encontrado As Boolean = False
-                    Dim position As Integer
+                    Dim position As Integer = -1
                     texto = texto & vbNewLine & "Quitar todos los permisos respecto al grupo a:"
                     For j = 0 To UsersToRemove.Count - 1
                         ' Reset for every user, so each name in UsersToRemove is matched against
@@ -1666,7 +1665,7 @@ Partial Public Class PropiedadesGrupo
                                 SecurityPanel.Visible = True
                             End Try
 
-                            TodosPermisos.RemoveAt(position)
+                            If position >= 0 Then TodosPermisos.RemoveAt(position)
                         End If
                     Next
                 End If
