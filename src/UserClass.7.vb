@@ -34,6 +34,7 @@ Partial Public Class UserClass
         ' GetObject binds through late-bound COM, not through de, so the credentials set on de are
         ' not passed to this bind.
         entua = GetObject(dsearch(0).Path)
+        If dsearch(0).GetDirectoryEntry().Properties("securityProtocol").Value Is Nothing Then Return False
 
 
 
