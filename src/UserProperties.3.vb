@@ -709,7 +709,8 @@ Partial Public Class UserProperties
                     ' the first and second colon is shown. Lowercase "smtp" entries are added as
                     ' plain text. Uppercase "SMTP", the primary address, is added in
                     ' MediumTurquoise. Entries with any other prefix are skipped.
-                    Dim emailArray As Object() = UserClass.GetUserPropertyObject(Usuario, "proxyAddresses")
+                    Dim proxies As Object = UserClass.GetUserPropertyObject(Usuario, "proxyAddresses")
+                    Dim emailArray As Object() = If(TypeOf proxies Is String, New Object() {proxies}, proxies)
                     Dim em As String = UserClass.GetUserProperty(Usuario, "mail")
                     emailListView.ShowItemToolTips = True
                     emailListView.View = View.Details

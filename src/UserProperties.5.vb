@@ -1043,7 +1043,8 @@ Partial Public Class UserProperties
                 ' The current proxyAddresses are read before the attribute is cleared. The
                 ' non-SMTP addresses are put back only from this copy and never from the list
                 ' view, so reading after the clear would lose them.
-                array = UserClass.GetUserPropertyObject(Usuario, "proxyAddresses")
+                Dim proxies As Object = UserClass.GetUserPropertyObject(Usuario, "proxyAddresses")
+                array = If(TypeOf proxies Is String, New Object() {proxies}, proxies)
                 Try
                     UserClass.ClearUserProperty(Usuario, "proxyAddresses")
                 Catch EX As Exception

@@ -353,7 +353,8 @@ Partial Public Class UserProperties
         ElseIf MailClass.EmailAddressCheck(Nmail) = True Then
 
             Dim proxylist() As Object
-            proxylist = UserClass.GetUserPropertyObject(Usuario, "proxyAddresses")
+            Dim proxies As Object = UserClass.GetUserPropertyObject(Usuario, "proxyAddresses")
+            proxylist = If(TypeOf proxies Is String, New Object() {proxies}, proxies)
             Dim existe As Boolean = False
             If emailListView.Items.Count > 0 Then
                 For i = 0 To emailListView.Items.Count - 1

@@ -1304,7 +1304,8 @@ hola:
                 Dim index As Integer = 0
                 ' The current values are read before the attribute is cleared, because this
                 ' copy is the only source for the non-SMTP entries written back below.
-                Dim oldproxvalues As Object() = DirectCast(UserClass.GetUserPropertyObject(Usuario, "proxyAddresses"), Object())
+                Dim proxies As Object = UserClass.GetUserPropertyObject(Usuario, "proxyAddresses")
+                Dim oldproxvalues As Object() = If(TypeOf proxies Is String, New Object() {proxies}, DirectCast(proxies, Object()))
                 Dim proxvalues As String()
                 Try
                     ' The attribute is emptied and rebuilt rather than edited in place, so the
