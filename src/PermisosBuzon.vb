@@ -853,10 +853,7 @@ Public Class PermisosBuzon
                         End If
                     Next
                     If encontrado = True Then
-                        For k = 0 To TodosPermisos.Count - 1
-                            If TodosPermisos(k).usuario = UsersToRemove(i) Then
                                 log = log + vbCrLf + UsersToRemove(i)
-                                indiceBorrar = k
                                 For j = 0 To 4
                                     ' Only rights currently held are removed, each as a separate
                                     ' Allow or Deny ACE.
@@ -880,10 +877,6 @@ Public Class PermisosBuzon
                                         End Try
                                     End If
                                 Next
-                            End If
-                        Next
-                        ' Removes the cached entry of the name whose rights were just removed.
-                        TodosPermisos.RemoveAt(indiceBorrar)
                     End If
                 Next
             End If
