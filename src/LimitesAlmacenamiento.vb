@@ -12,9 +12,9 @@ Public Class LimitesAlmacenamiento
     Private primero As Boolean
     Private UDN As String
     ''' <summary>
-    ''' These flags hold what the user did in this dialog, not the loaded values. defaultLimits
-    ''' marks that the default check box was clicked at all, and the others follow the last click on
-    ''' their own check box. AcceptButton_Click decides from them what to write or clear.
+    ''' defaultLimits marks that the default check box was clicked at all. The others start set for
+    ''' each limit Load found and then follow the last click on their own check box.
+    ''' AcceptButton_Click decides from them what to write or clear.
     ''' </summary>
     Private defaultLimits As Boolean = False
     Private deniedSendLimit As Boolean = False
@@ -71,6 +71,7 @@ Public Class LimitesAlmacenamiento
                     WarningIssueCheckBox.Enabled = True
                     WarningIssueTextBox.Enabled = True
                     WarningIssueCheckBox.Checked = True
+                    warningIssue = True
                     WarningIssueTextBox.Text = UserClass.GetUserPropertyInteger(Usuario, "mDBStorageQuota").ToString
                 End If
             Catch ex As Exception
@@ -85,6 +86,7 @@ Public Class LimitesAlmacenamiento
                     DeniedSendLimitCheckBox.Enabled = True
                     DeniedSendLimitTextBox.Enabled = True
                     DeniedSendLimitCheckBox.Checked = True
+                    deniedSendLimit = True
                     DeniedSendLimitTextBox.Text = UserClass.GetUserPropertyInteger(Usuario, "mDBOverQuotaLimit").ToString
                 End If
             Catch ex As Exception
@@ -99,6 +101,7 @@ Public Class LimitesAlmacenamiento
                     DeniedSendReciveLimitCheckBox.Enabled = True
                     DeniedSendRecieveLimitTextBox.Text = UserClass.GetUserPropertyInteger(Usuario, "mDBOverHardQuotaLimit").ToString
                     DeniedSendReciveLimitCheckBox.Checked = True
+                    deniedSendRecieveLimit = True
                 End If
             Catch ex As Exception
                 MsgBox("Error al obtener el dato que establece el límite para el buzón de correo en el que se prohibe el envío y recepción por excesiva carga para el usuario " & ex.Message)
