@@ -249,9 +249,8 @@ Partial Public Class MailClass
 
             Dim miembros As New List(Of String)
             For Each objectAttribute As String In entry.Properties("unauthOrig")
-                ' Here both sides are uppercased, so the match ignores case. It is made against
-                ' userDN2 itself rather than the DN looked up for it.
-                If Not UCase(objectAttribute).Contains(UCase(userDN2)) Then
+                ' Here both sides are uppercased, so the match ignores case.
+                If Not UCase(objectAttribute).Contains(UCase(UserClass.GetUserDN(userDN2))) Then
                     miembros.Add(objectAttribute)
                 End If
             Next
