@@ -556,7 +556,8 @@ Partial Public Class PropiedadesGrupo
                     SecurityPanel.Visible = False
                 End Try
                 Try
-                    Dim proxy As Object() = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                    Dim proxies As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                    Dim proxy As Object() = If(TypeOf proxies Is String, New Object() {proxies}, proxies)
                     Dim MailAdress As String = groupClass.GetGroupProperty(Grupo, "mail")
                     emailListView.ShowItemToolTips = True
                     emailListView.View = View.Details

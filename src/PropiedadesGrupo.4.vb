@@ -400,7 +400,8 @@ Partial Public Class PropiedadesGrupo
                 ' proxyAddresses entries are held as "type:address". Contains compares whole
                 ' strings exactly, so a difference in case is not seen as a duplicate. Only values
                 ' stored in the directory are checked, not unsaved list rows.
-                Dim emailArray() As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                Dim proxies As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                Dim emailArray() As Object = If(TypeOf proxies Is String, New Object() {proxies}, If(proxies, New Object() {}))
                 existe = emailArray.Contains(NType & ":" & Nmail)
                 If existe = True Then
                     MsgBox("El email ya pertenece al usuario")
