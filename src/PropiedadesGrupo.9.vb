@@ -357,6 +357,15 @@ Partial Public Class PropiedadesGrupo
         End If
     End Sub
 
+    Private Sub AuthentifiedOnlyCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AuthentifiedOnlyCheckBox.CheckedChanged
+        If primera = False Then
+            AcceptButton.Enabled = True
+            ApplyButton.Enabled = True
+            CancelButton.Enabled = True
+            exchgeneralres = True
+        End If
+    End Sub
+
     Private Sub OnlyFromRadioButton_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OnlyFromRadioButton.CheckedChanged
         If primera = False Then
             AddExGenButton.Enabled = True
