@@ -499,8 +499,8 @@ Partial Public Class PropiedadesGrupo
                             Dim adress As String = GenericClass.GetlogonN(groupClass.GetGroupPropertyObject(Grupo, "authOrig").ToString)
                             TempNode = New System.Windows.Forms.ListViewItem(adress)
                             UsersListView.Items.Add(TempNode)
-                            ExceptfromRadioButton.Checked = True
-                            OnlyFromRadioButton.Checked = False
+                            ExceptfromRadioButton.Checked = False
+                            OnlyFromRadioButton.Checked = True
                             AddExGenButton.Enabled = True
                             RemoveExGenButton.Enabled = False
                         Else
@@ -524,8 +524,8 @@ Partial Public Class PropiedadesGrupo
                                 Dim adress As String = GenericClass.GetlogonN(GetGroupPropertyObject(Grupo, "unauthOrig").ToString)
                                 TempNode = New System.Windows.Forms.ListViewItem(adress)
                                 UsersListView.Items.Add(TempNode)
-                                ExceptfromRadioButton.Checked = False
-                                OnlyFromRadioButton.Checked = True
+                                ExceptfromRadioButton.Checked = True
+                                OnlyFromRadioButton.Checked = False
                                 AddExGenButton.Enabled = True
                                 RemoveExGenButton.Enabled = False
                             Else
