@@ -401,6 +401,18 @@ Public Class ExchangeTests
     End Sub
 
     <Fact>
+    Public Sub UnGrupoQueSoloAceptaDeUnoLoConservaAlPedirAutenticacion()
+        Cambiar("t9-grupo", "add: authOrig", "authOrig: " & Dn("t9-otro"))
+        Propiedades(Of PropiedadesGrupo)("t9-grupo", "OpcionesGeneralesToolStripMenuItem")
+        Assert.True(CType(Usuario.Control(p, "OnlyFromRadioButton"), RadioButton).Checked)
+        Marcar(p, "AuthentifiedOnlyCheckBox")
+        Usuario.Pulsar(p, "ApplyButton")
+        Assert.Equal({"TRUE"}, Valor("t9-grupo", "msExchRequireAuthToSendTo"))
+        Assert.Equal({Dn("t9-otro")}, Valor("t9-grupo", "authOrig"))
+        Assert.Empty(Valor("t9-grupo", "unauthOrig"))
+    End Sub
+
+    <Fact>
     Public Sub UnGrupoConCorreoSinDireccionesRecibeLaPrimera()
         Cambiar("t9-grupo", "delete: proxyAddresses", "-", "delete: mail")
         Propiedades(Of PropiedadesGrupo)("t9-grupo", "DireccionesDeCorreoToolStripMenuItem")
