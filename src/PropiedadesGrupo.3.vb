@@ -499,8 +499,8 @@ Partial Public Class PropiedadesGrupo
                             Dim adress As String = GenericClass.GetlogonN(groupClass.GetGroupPropertyObject(Grupo, "authOrig").ToString)
                             TempNode = New System.Windows.Forms.ListViewItem(adress)
                             UsersListView.Items.Add(TempNode)
-                            ExceptfromRadioButton.Checked = True
-                            OnlyFromRadioButton.Checked = False
+                            ExceptfromRadioButton.Checked = False
+                            OnlyFromRadioButton.Checked = True
                             AddExGenButton.Enabled = True
                             RemoveExGenButton.Enabled = False
                         Else
@@ -524,8 +524,8 @@ Partial Public Class PropiedadesGrupo
                                 Dim adress As String = GenericClass.GetlogonN(GetGroupPropertyObject(Grupo, "unauthOrig").ToString)
                                 TempNode = New System.Windows.Forms.ListViewItem(adress)
                                 UsersListView.Items.Add(TempNode)
-                                ExceptfromRadioButton.Checked = False
-                                OnlyFromRadioButton.Checked = True
+                                ExceptfromRadioButton.Checked = True
+                                OnlyFromRadioButton.Checked = False
                                 AddExGenButton.Enabled = True
                                 RemoveExGenButton.Enabled = False
                             Else
@@ -556,7 +556,8 @@ Partial Public Class PropiedadesGrupo
                     SecurityPanel.Visible = False
                 End Try
                 Try
-                    Dim proxy As Object() = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                    Dim proxies As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                    Dim proxy As Object() = If(TypeOf proxies Is String, New Object() {proxies}, proxies)
                     Dim MailAdress As String = groupClass.GetGroupProperty(Grupo, "mail")
                     emailListView.ShowItemToolTips = True
                     emailListView.View = View.Details
