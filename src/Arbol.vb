@@ -904,6 +904,12 @@ Public Class Arbol
         'Para que seleccione al hacer click con el botón derecho
         If e.Button = Windows.Forms.MouseButtons.Right Then
             DataGridView1.CurrentCell = DataGridView1(e.ColumnIndex, e.RowIndex)
+            'Mono no pide el menú de la celda (CellContextMenuStripNeeded): se construye aquí y el grid lo muestra como suyo.
+            'El menú anterior se vacía antes, porque Mono no le quita los elementos compartidos al añadirlos al nuevo
+            If strip IsNot Nothing Then strip.Items.Clear()
+            Dim menu As New DataGridViewCellContextMenuStripNeededEventArgs(e.ColumnIndex, e.RowIndex)
+            DataGridView1_CellContextMenuStripNeeded(sender, menu)
+            DataGridView1.ContextMenuStrip = menu.ContextMenuStrip
         End If
     End Sub
 End Class
