@@ -19,7 +19,8 @@ Public Class Mover
     End Sub
 
     Private Sub Mover_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        'Carga la raíz del dominio y sus contenedores
+        'Carga la raíz del dominio y sus contenedores (sin destino elegido: Mono no lo quita al vaciar el árbol)
+        ContenedoresTreeView.SelectedNode = Nothing
         ContenedoresTreeView.Nodes.Clear()
         ContenedoresTreeView.Nodes.Add(My.Settings.ADRoot, My.Settings.userDNSDomain)
         crearArbol(My.Settings.ADRoot, ContenedoresTreeView.Nodes(My.Settings.ADRoot))
