@@ -630,6 +630,8 @@ Public Class Arbol
                 NuevoNombreUsuario.ShowDialog()
                 ActualizarContenedor(Actual_OU)
             ElseIf a = "GROUP" Or a = "COMPUTER" Then
+                nombre = ""
+                NuevoNombre.loadtipo(a)
                 NuevoNombre.ShowDialog()
                 If nombre = "" Then
                     'Se ha cerrado sin introducir nada

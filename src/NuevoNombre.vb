@@ -14,8 +14,7 @@ Public Class NuevoNombre
     Private Sub AcceptButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AcceptButton.Click
         If NombreTextBox.Text <> "" Then
             Dim nombre_OK As Boolean = True
-            ' Any value other than exactly "GROUP", including Nothing when loadtipo was never
-            ' called, is checked against the computer rules.
+            ' Any value other than exactly "GROUP" is checked against the computer rules.
             If tipoObjeto = "GROUP" Then
                 If Not checkRejexUName(NombreTextBox.Text) Then
                     nombre_OK = False
