@@ -678,7 +678,7 @@ Public Class Arbol
         'Deshabilita la cuenta de usuario
         Dim strL As String
         Try
-            strL = "-------Habilitar-------"
+            strL = "-------Deshabilitar-------"
 
             Dim fila As Integer = DataGridView1.SelectedCells.Item(0).RowIndex
             Dim a As String = DataGridView1.Item("objectCategory", fila).Value.ToString()
