@@ -7,6 +7,7 @@ Public Class EliminarAviso
     ''' </summary>
     Friend Sub loadObject(ByVal Elem As String, ByVal tipoobj As String, ByVal LogU As String, ByVal ActualOU As String)
         objeto = Elem
+        salida = "-------Eliminando-------"
         tipo = tipoobj
         Nlogin = LogU
         OU = ActualOU
@@ -27,6 +28,7 @@ Public Class EliminarAviso
             End If
             Try
                 GenericClass.RemoveFromOU(Nlogin, OU)
+                salida = salida & vbCrLf & "Se ha eliminado"
             Catch ex As Exception When Nlogin = ""
                 MsgBox("Error al eliminar un objeto del directorio activo, el objeto no puede ser vacío " & ex.Message)
                 salida = salida & vbCrLf & "Error: al eliminar un objeto del directorio activo, el objeto no puede ser vacío " & ex.Message
@@ -38,7 +40,6 @@ Public Class EliminarAviso
                 salida = salida & vbCrLf & "Error: al eliminar un objeto del directorio activo " & ex.Message
             End Try
 
-            salida = salida & vbCrLf & "Se ha eliminado"
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", salida, False, MessageBoxIcon.Information)
             Me.Close()
         Catch ex As Exception
