@@ -645,6 +645,7 @@ Public Class Arbol
                     strL = strL & vbNewLine & "Renombrar..."
                     Try
                         GenericClass.Rename(parameter, newn, a)
+                        strL = strL & vbNewLine & "Renombrado"
                     Catch ex As Exception When parameter = ""
                         MsgBox("Error al cambiar el nombre al objeto, el nombre de login del objeto no puede ser vacío " & ex.Message)
                         strL = strL & vbNewLine & "Error: al cambiar el nombre al objeto, el nombre de login del objeto no puede ser vacío " & ex.Message
@@ -659,7 +660,6 @@ Public Class Arbol
                         strL = strL & vbNewLine & "Error: al cambiar el nombre al objeto " & ex.Message
                     End Try
                     ActualizarContenedor(Actual_OU)
-                    strL = strL & vbNewLine & "Renombrado"
                 End If
                 
             End If
