@@ -492,6 +492,7 @@ Public Class Arbol
             Mover.LoadObject(parameter)
             Mover.ShowDialog()
             ActualizarContenedor(Actual_OU)
+            ActualizarInformacion(Actual_OU)
         End If
 
     End Sub
@@ -840,6 +841,7 @@ Public Class Arbol
             ActualizarContenedor(Actual_OU)
             Cursor = Cursors.Default
         End If
+        ActualizarInformacion(Actual_OU)
 
     End Sub
 
