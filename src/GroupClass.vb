@@ -206,7 +206,7 @@ Public Class groupClass
                 MsgBox("Error al crear el nuevo grupo, algún atributo es nulo " & exp.Message)
             End Try
         Catch exp As Exception
-            MsgBox(exp)
+            MsgBox(exp.Message)
         End Try
 
     End Sub
