@@ -450,6 +450,7 @@ Public Class Arbol
    
     Private Sub SearchToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchToolStripButton.Click
         'Buscador de Objetos
+        Añadir.Solo("vacio")
         Añadir.Show(Me)
     End Sub
 
