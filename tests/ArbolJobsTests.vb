@@ -112,6 +112,7 @@ Public Class ArbolJobsTests
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
+                WindowsApplication1.My.MyProject.Forms.Añadir.Solo("usergroup") ' as NuevoEquipo's Cambiar leaves it
                 Usuario.Menu(a, "SearchToolStripButton")
                 Dim f = a.OwnedForms.OfType(Of Añadir)().Single()
                 Usuario.Control(f, "ToSearchTextBox").Text = ""
