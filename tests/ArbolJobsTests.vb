@@ -138,6 +138,7 @@ Public Class ArbolJobsTests
                 u.Cuando("Mover", Sub(f)
                                       Arbolito(f, ou, destino)
                                       Usuario.Pulsar(f, "AceptarButton")
+                                      If f.Visible Then f.Close()
                                   End Sub)
                 Dim desde = Log().Length
                 For Each n In {"t5-mvu", "t5-mvg", "t5-mvpc"}
@@ -201,6 +202,7 @@ Public Class ArbolJobsTests
                     u.Cuando("NuevoNombre", Sub(f)
                                                 Usuario.Control(f, "NombreTextBox").Text = nuevo
                                                 Usuario.Pulsar(f, "AcceptButton")
+                                                If f.Visible Then f.Close()
                                             End Sub)
                     Elegir(a, viejo, "Cambiar nombre")
                     Assert.Equal("CN=" & nuevo & "," & ou, Valor(nuevo, "distinguishedName"))
@@ -224,6 +226,7 @@ Public Class ArbolJobsTests
                                                 Usuario.Control(f, "NombreTextBox").Text = n
                                                 Usuario.Pulsar(f, "AcceptButton")
                                             Next
+                                            If f.Visible Then f.Close()
                                         End Sub)
                 Dim desde = Log().Length
                 Elegir(a, "t5-rrpc", "Cambiar nombre")
