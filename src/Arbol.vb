@@ -450,6 +450,7 @@ Public Class Arbol
    
     Private Sub SearchToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchToolStripButton.Click
         'Buscador de Objetos
+        Añadir.Solo("vacio")
         Añadir.Show(Me)
     End Sub
 
@@ -492,6 +493,7 @@ Public Class Arbol
             Mover.LoadObject(parameter)
             Mover.ShowDialog()
             ActualizarContenedor(Actual_OU)
+            ActualizarInformacion(Actual_OU)
         End If
 
     End Sub
@@ -630,6 +632,8 @@ Public Class Arbol
                 NuevoNombreUsuario.ShowDialog()
                 ActualizarContenedor(Actual_OU)
             ElseIf a = "GROUP" Or a = "COMPUTER" Then
+                nombre = ""
+                NuevoNombre.loadtipo(a)
                 NuevoNombre.ShowDialog()
                 If nombre = "" Then
                     'Se ha cerrado sin introducir nada
@@ -643,6 +647,7 @@ Public Class Arbol
                     strL = strL & vbNewLine & "Renombrar..."
                     Try
                         GenericClass.Rename(parameter, newn, a)
+                        strL = strL & vbNewLine & "Renombrado"
                     Catch ex As Exception When parameter = ""
                         MsgBox("Error al cambiar el nombre al objeto, el nombre de login del objeto no puede ser vacío " & ex.Message)
                         strL = strL & vbNewLine & "Error: al cambiar el nombre al objeto, el nombre de login del objeto no puede ser vacío " & ex.Message
@@ -657,7 +662,6 @@ Public Class Arbol
                         strL = strL & vbNewLine & "Error: al cambiar el nombre al objeto " & ex.Message
                     End Try
                     ActualizarContenedor(Actual_OU)
-                    strL = strL & vbNewLine & "Renombrado"
                 End If
                 
             End If
@@ -676,7 +680,7 @@ Public Class Arbol
         'Deshabilita la cuenta de usuario
         Dim strL As String
         Try
-            strL = "-------Habilitar-------"
+            strL = "-------Deshabilitar-------"
 
             Dim fila As Integer = DataGridView1.SelectedCells.Item(0).RowIndex
             Dim a As String = DataGridView1.Item("objectCategory", fila).Value.ToString()
@@ -838,6 +842,7 @@ Public Class Arbol
             ActualizarContenedor(Actual_OU)
             Cursor = Cursors.Default
         End If
+        ActualizarInformacion(Actual_OU)
 
     End Sub
 
@@ -904,6 +909,12 @@ Public Class Arbol
         'Para que seleccione al hacer click con el botón derecho
         If e.Button = Windows.Forms.MouseButtons.Right Then
             DataGridView1.CurrentCell = DataGridView1(e.ColumnIndex, e.RowIndex)
+            'Mono no pide el menú de la celda (CellContextMenuStripNeeded): se construye aquí y el grid lo muestra como suyo.
+            'El menú anterior se vacía antes, porque Mono no le quita los elementos compartidos al añadirlos al nuevo
+            If strip IsNot Nothing Then strip.Items.Clear()
+            Dim menu As New DataGridViewCellContextMenuStripNeededEventArgs(e.ColumnIndex, e.RowIndex)
+            DataGridView1_CellContextMenuStripNeeded(sender, menu)
+            DataGridView1.ContextMenuStrip = menu.ContextMenuStrip
         End If
     End Sub
 End Class
