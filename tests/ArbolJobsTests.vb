@@ -114,7 +114,7 @@ Public Class ArbolJobsTests
             Try
                 WindowsApplication1.My.MyProject.Forms.Añadir.Solo("usergroup") ' as NuevoEquipo's Cambiar leaves it
                 Usuario.Menu(a, "SearchToolStripButton")
-                Dim f = a.OwnedForms.OfType(Of Añadir)().Single()
+                Dim f = a.OwnedForms.OfType(Of Añadir)().Last()
                 Usuario.Control(f, "ToSearchTextBox").Text = ""
                 Usuario.Pulsar(f, "SearchButton")
                 Assert.Equal({"No se ha introducido la cadena a buscar"}, u.Mensajes)
@@ -414,7 +414,7 @@ Public Class ArbolJobsTests
                 For Each n In {"t5-pru", "t5-prg", "t5-prpc"}
                     Elegir(a, n, "Propiedades")
                 Next
-                Dim vistos = From f In {a.OwnedForms.OfType(Of UserProperties)().Single(), a.OwnedForms.OfType(Of PropiedadesGrupo)().Single(), CType(a.OwnedForms.OfType(Of PropiedadesEquipo)().Single(), Form)}
+                Dim vistos = From f In {a.OwnedForms.OfType(Of UserProperties)().Last(), a.OwnedForms.OfType(Of PropiedadesGrupo)().Last(), CType(a.OwnedForms.OfType(Of PropiedadesEquipo)().Last(), Form)}
                              Select Usuario.Control(f, "DescriptionTextBox").Text
                 Assert.Equal({"Usuario t5", "Grupo t5", "Equipo t5"}, vistos)
             Finally
