@@ -17,7 +17,7 @@ out=tests/bin/Debug/net48
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472)
 rm -f tests/results.xml
 set +e
-(cd "$out" && MONO_IOMAP=all xvfb-run -a -s '-screen 0 1280x1024x24' \
+(cd "$out" && MONO_IOMAP=all timeout 1800 xvfb-run -a -s '-screen 0 1280x1024x24' \
   mono "$runner/xunit.console.exe" AdminTool.Tests.dll -noshadow -parallel none -xml ../../../results.xml "$@")
 code=$?
 set -e
