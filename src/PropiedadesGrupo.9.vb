@@ -35,6 +35,8 @@ Partial Public Class PropiedadesGrupo
     Private Sub ExchangeToolStripSplitButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExchangeToolStripSplitButton.Click
         If tieneMAilbox = False Then
             MsgBox("EL grupo no tiene correo")
+        Else
+            ExchangeToolStripSplitButton.ShowDropDown() ' under Mono a click on the split button does not open it
         End If
     End Sub
 

@@ -326,14 +326,15 @@ Partial Public Class UserProperties
     End Sub
 
     ''' <summary>
-    ''' Stops with a message when the user has no mailbox.
+    ''' Stops with a message when the user has no mailbox; else opens the Exchange menu (under Mono a
+    ''' click on the split button does not open it).
     ''' </summary>
     Private Sub ExchangeToolStripSplitButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExchangeToolStripSplitButton.Click
         If Not tieneMAilbox Then
             MsgBox("EL usuario no tiene buzón de correo")
             Exit Sub
         End If
-
+        ExchangeToolStripSplitButton.ShowDropDown()
     End Sub
 
     Private Sub AddPButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddPButton.Click

@@ -103,9 +103,17 @@ Public Class ExchangeTests
         ArbolTests.Seleccionar(Abrir(), nombre)
         Usuario.Menu(a, "Properties")
         p = Application.OpenForms.OfType(Of T)().Last()
-        Usuario.Menu(p, menu)
+        Exchange(p, menu)
         Return CType(p, T)
     End Function
+
+    ''' <summary>Clicks "Exchange" in the toolbar of the properties and, in the menu it opens, the item.</summary>
+    Private Shared Sub Exchange(ByVal f As Form, ByVal item As String)
+        Dim boton = CType(f.GetType().GetProperty("ExchangeToolStripSplitButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ToolStripSplitButton)
+        boton.PerformClick()
+        Assert.True(boton.DropDown.Visible)
+        boton.DropDownItems(item).PerformClick()
+    End Sub
 
     ''' <summary>The Exchange tasks of nombre: picks the task, fills its page, presses Siguiente to the end.</summary>
     Private Sub Tarea(ByVal nombre As String, ByVal tarea As String, Optional ByVal rellenar As Action(Of Form) = Nothing)
@@ -168,7 +176,7 @@ Public Class ExchangeTests
             Sub(f)
                 Usuario.Control(f, "AliasTextBox").Text = "t9alias"
                 Elegido(Usuario.Control(f, "ServerComboBox"), "EXCH01")
-                Elegido(Usuario.Control(f, "MailboxStoreComboBox"), 1)
+                Elegido(Usuario.Control(f, "MailboxStoreComboBox"), "Primer grupo de almacenamiento/Almacen de buzones 2 (EXCH01)")
             End Sub)
         Assert.Equal({Mdb.Replace("buzones (", "buzones 2 (")}, Valor("t9-nuevo", "homeMDB"))
         Assert.Equal({Ag & "/cn=Configuration/cn=Servers/cn=EXCH01"}, Valor("t9-nuevo", "msExchHomeServerName"))
@@ -339,7 +347,7 @@ Public Class ExchangeTests
         Propiedades(Of UserProperties)("t9-buzon", "CaracteristicasDeExchangeToolStripMenuItem")
         Assert.Empty(u.Mensajes) ' the load: one address, no X.400 setting
         Usuario.Control(p, "AliasTextBox").Text = "t9alias"
-        Usuario.Menu(p, "DireccionesDeCorreoToolStripMenuItem")
+        Exchange(p, "DireccionesDeCorreoToolStripMenuItem")
         Direccion("t9.buzon@ejemplo.test")
         Usuario.Pulsar(p, "NewmailButton")
         Lista(p, "emailListView").Items(1).Selected = True
@@ -349,10 +357,10 @@ Public Class ExchangeTests
         Assert.Equal({"t9.buzon@ejemplo.test"}, Valor("t9-buzon", "mail"))
         Assert.Equal({"t9alias"}, Valor("t9-buzon", "mailNickname"))
 
-        Usuario.Menu(p, "OpcionesGeneralesToolStripMenuItem")
+        Exchange(p, "OpcionesGeneralesToolStripMenuItem")
         Lista(p, "ExchFeaturesListView").Items(6).Selected = True ' POP3, then Deshabilitar
         GetType(UserProperties).GetMethod("ExchDisableLabel_LinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p, {Nothing, Nothing})
-        Usuario.Menu(p, "OpcionesAvanzadasToolStripMenuItem")
+        Exchange(p, "OpcionesAvanzadasToolStripMenuItem")
         Usuario.Control(p, "SimpleDisplayNameTextBox").Text = "T9 Buzon"
         Marcar(p, "HideEchCheckBox", "ALtaPX400CheckBox")
         Usuario.Pulsar(p, "AcceptButton")
@@ -386,11 +394,11 @@ Public Class ExchangeTests
         Assert.Equal({"TRUE"}, Valor("t9-grupo", "msExchRequireAuthToSendTo"))
         Assert.Equal({Dn("t9-otro")}, Valor("t9-grupo", "authOrig"))
 
-        Usuario.Menu(p, "DireccionesDeCorreoToolStripMenuItem")
+        Exchange(p, "DireccionesDeCorreoToolStripMenuItem")
         Assert.Equal({"t9-grupo@ejemplo.test"}, From i In Lista(p, "emailListView").Items.Cast(Of ListViewItem)() Select i.Text)
         Direccion("t9.grupo@ejemplo.test")
         Usuario.Pulsar(p, "NewmailButton")
-        Usuario.Menu(p, "OpcionesAvanzadasToolStripMenuItem")
+        Exchange(p, "OpcionesAvanzadasToolStripMenuItem")
         Usuario.Control(p, "SimpleDisplayNameTextBox").Text = "T9G"
         Marcar(p, "HideEchCheckBox")
         Usuario.Pulsar(p, "AcceptButton")
