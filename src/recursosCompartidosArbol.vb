@@ -61,6 +61,7 @@ Public Class recursosCompartidosArbol
         ContextMenuStrip1.Enabled = False
         Label2.Text = "Seleccione una carpeta para ver su dirección"
         Cursor = Cursors.WaitCursor
+        TreeView1.SelectedNode = Nothing ' Mono's Nodes.Clear keeps the removed node selected
         TreeView1.Nodes.Clear()
         TreeView1.Nodes.Add("server", ServerComboBox.SelectedItem.ToString())
         crearArbolR("server", TreeView1.Nodes.Item("server"))

@@ -91,7 +91,8 @@ Public Class HostsTests
                 Ir(r, "\\FS02\Proyectos", "\\FS02\Proyectos\t10-Sevilla2010")
                 Usuario.Pulsar(r, "deleteButton")
                 Assert.False(Directory.Exists("/FS02/Proyectos/t10-Sevilla2010"))
-                Assert.Empty(u.Mensajes)
+                Usuario.Pulsar(r, "deleteButton") ' again, no folder clicked in the rebuilt tree
+                Assert.Equal({"Se ha de seleccionar una carpeta dentro de los recursos compartidos del servidor"}, u.Mensajes)
                 Dim log = Registro().Substring(antes)
                 Dim lineas = {"-------Añadir carpeta en recurso compartido-------", "Nombre de nueva carpeta:t10-Sevilla", "dirección de nueva carpeta:\\FS02\Proyectos", "Carpeta creada",
                               "-------Renombrar carpeta en recurso compartido-------", "Nombre nuevo para la carpeta:t10-Sevilla2010", "dirección de la carpeta:\\FS02\Proyectos\t10-Sevilla", "Nombre de la carpeta cambiado",

@@ -4,7 +4,7 @@
 set -euo pipefail
 cd "$(dirname "$0")/.."
 need=""
-for p in mono-complete xvfb xauth samba ldap-utils libmono-ldap4.0-cil gcc; do
+for p in mono-complete xvfb xauth samba ldap-utils libmono-ldap4.0-cil; do
   dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
