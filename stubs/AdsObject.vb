@@ -125,12 +125,30 @@ Namespace ActiveDs
                 Bind.Add(New LdapEntry(Dn, attrs))
                 NewClass = Nothing
             ElseIf changed.Count > 0 Then
+                StampMail()
                 Dim mods = changed.Select(Function(n) If(cache(n).Count = 0,
                     New LdapModification(LdapModification.DELETE, New LdapAttribute(n)),
                     New LdapModification(LdapModification.REPLACE, Attr(n)))).ToArray()
                 Bind.Modify(Dn, mods, changed.Contains("nTSecurityDescriptor"))
             End If
             changed.Clear()
+        End Sub
+
+        ''' <summary>What Exchange's Recipient Update Service stamps at a write: an object given
+        ''' legacyExchangeDN and mailNickname but no mail gets alias@domain as mail and primary SMTP
+        ''' address; when proxyAddresses change, mail follows the primary SMTP address.</summary>
+        Private Sub StampMail()
+            If changed.Contains("proxyAddresses") Then
+                Dim primary = Values("proxyAddresses").Select(Function(p) CStr(p)).FirstOrDefault(Function(p) p.StartsWith("SMTP:", StringComparison.Ordinal))
+                If primary IsNot Nothing Then SetValue("mail", primary.Substring(5))
+            End If
+            If (changed.Contains("legacyExchangeDN") OrElse changed.Contains("mailNickname")) AndAlso Values("legacyExchangeDN").Count > 0 _
+                AndAlso Values("mailNickname").Count > 0 AndAlso Values("mail").Count = 0 Then
+                Dim smtp As String = CStr(Values("mailNickname")(0)) & "@" & Bind.Info().DnsDomain
+                SetValue("mail", smtp)
+                Values("proxyAddresses").Add("SMTP:" & smtp)
+                changed.Add("proxyAddresses")
+            End If
         End Sub
 
         ''' <summary>Moves this entry under another parent (DirectoryEntry.MoveTo).</summary>
