@@ -849,6 +849,7 @@ Public Class Arbol
     Private Sub DataGridView1_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
         'Al entrar con doble click en un objeto, seleciono el treeview el nodo que toca, y al hacer esto ya se actualiza el datagrida
         Dim dname As String
+        If e.RowIndex < 0 Then Exit Sub
         dname = DataGridView1.Item("distinguishedName", e.RowIndex).Value.ToString
 
         ' Container-type rows navigate through the tree. Setting SelectedNode raises AfterSelect,
@@ -907,7 +908,7 @@ Public Class Arbol
     ''' </summary>
     Private Sub DataGridView1_CellMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseDown
         'Para que seleccione al hacer click con el botón derecho
-        If e.Button = Windows.Forms.MouseButtons.Right Then
+        If e.Button = Windows.Forms.MouseButtons.Right AndAlso e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then
             DataGridView1.CurrentCell = DataGridView1(e.ColumnIndex, e.RowIndex)
             'Mono no pide el menú de la celda (CellContextMenuStripNeeded): se construye aquí y el grid lo muestra como suyo.
             'El menú anterior se vacía antes, porque Mono no le quita los elementos compartidos al añadirlos al nuevo

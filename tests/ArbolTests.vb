@@ -56,6 +56,9 @@ Public Class ArbolTests
             clic.Invoke(a, {a.DataGridView1, New DataGridViewCellMouseEventArgs(0, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
             Dim vistos = (From fila As DataGridViewRow In a.DataGridView1.Rows Select CStr(fila.Cells(0).FormattedValue)).ToList()
             Assert.Equal(ventas.Keys.OrderBy(Function(n) n, StringComparer.CurrentCulture), vistos)
+            ' A double click on the header row opens nothing and leaves the container as it is.
+            GetType(Arbol).GetMethod("DataGridView1_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(a, {a.DataGridView1, New DataGridViewCellEventArgs(0, -1)})
+            Assert.Equal(OuVentas & " " & a.DataGridView1.Rows.Count, a.Label1.Text)
         Finally
             a.Close()
         End Try
