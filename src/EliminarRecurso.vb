@@ -15,6 +15,8 @@ Public Class EliminarRecurso
     Private Sub ServerComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ServerComboBox.SelectedIndexChanged
         Dim recursos As New List(Of String)
         recursos = WMIClass.getSharedElements(ServerComboBox.SelectedItem.ToString)
+        SharedElementsComboBox.Items.Clear()
+        ElementsComboBox.Items.Clear()
         For j = 0 To recursos.Count - 1
             SharedElementsComboBox.Items.Add(recursos(j))
         Next
@@ -31,6 +33,7 @@ Public Class EliminarRecurso
         Dim elementos As New List(Of String)
         ' Builds a UNC path: server SRV and share DATOS give \\SRV\DATOS.
         elementos = WMIClass.SFolderelements3("\\" + ServerComboBox.SelectedItem.ToString + "\" + SharedElementsComboBox.SelectedItem.ToString)
+        ElementsComboBox.Items.Clear()
         For i = 0 To elementos.Count - 1
             ElementsComboBox.Items.Add(elementos(i))
         Next
