@@ -10,7 +10,7 @@ Partial Public Class GenericClass
             Dim myDe As New DirectoryServices.DirectoryEntry
             myDe.Username = Settings.adminLogon
             myDe.Password = Settings.adminPassword
-            myDe.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+            myDe.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation Or DirectoryServices.AuthenticationTypes.Secure
 
             Dim dsFinder As New DirectoryServices.DirectorySearcher
 
@@ -25,7 +25,14 @@ Partial Public Class GenericClass
 
             'se filtra por los objetos.
             colResults = dsFinder.FindAll()
-            If colResults.Count = 0 Then
+            Try
+                Result = colResults.Count > 0
+            Finally
+                colResults.Dispose()
+                dsFinder.Dispose()
+                myDe.Dispose()
+            End Try
+            If Not Result Then
                 Result = False
                 ' Exit Function returns the default value, False.
                 Exit Function
@@ -157,9 +164,9 @@ Partial Public Class GenericClass
 
             de.RefreshCache(New String() {CProperty})
             ' ToByteArray stores the first three groups little-endian, so the bytes written differ
-            ' in order from the hex text in Datos. Loading the current values with RefreshCache
-            ' first makes Add append to them, so the commit keeps them.
-            de.Properties(CProperty).Add(guidy.ToByteArray())
+            ' in order from the hex text in Datos. Assigning Value replaces any current values,
+            ' so the commit keeps only this one.
+            de.Properties(CProperty).Value = guidy.ToByteArray()
 
 
             Try
@@ -201,6 +208,8 @@ Partial Public Class GenericClass
             ' The function then returns Nothing, not an empty list.
             Dim deu As New DirectoryServices.DirectoryEntry(resco.Item(0).Path)
             DisName = deu.Properties("distinguishedName").Value.ToString
+            deu.Dispose()
+            resco.Dispose()
 
             '********************************************************************************************
 
@@ -227,11 +236,13 @@ Partial Public Class GenericClass
 
             For Each result In resc
 
-                Dim de As New DirectoryServices.DirectoryEntry(result.Path)
-                listo.Add(de.Properties("sAMAccountName").Value.ToString)
+                Using de As New DirectoryServices.DirectoryEntry(result.Path)
+                    listo.Add(de.Properties("sAMAccountName").Value.ToString)
+                End Using
 
 
             Next
+            resc.Dispose()
 
             ' The list holds the sAMAccountName of each group, in the order the search returned
             ' them.
@@ -281,11 +292,11 @@ Partial Public Class GenericClass
             ' This entry has no explicit credentials, so it is read with those of the process.
             Dim de As New DirectoryServices.DirectoryEntry(resc.Item(0).Path)
             If de.Properties(GProperty).Value IsNot Nothing Then
-                ' Value is an Object() array only when the attribute holds more than one value, so
-                ' this path expects at least two values. The last element is returned.
-                Dim PropertyCollection As Object() = de.Properties(GProperty).Value
+                ' The collection is indexed directly, so one value or several both work. The last
+                ' element is returned.
+                Dim PropertyCollection As DirectoryServices.PropertyValueCollection = de.Properties(GProperty)
 
-                GetComputerPropertyOIdentifier = PropertyCollection(PropertyCollection.Length - 1).ToString
+                GetComputerPropertyOIdentifier = PropertyCollection(PropertyCollection.Count - 1).ToString
 
             Else
                 Return ""

@@ -328,7 +328,7 @@ Namespace System.DirectoryServices
     End Class
 
     Public Class SearchResultCollection
-        Implements IEnumerable
+        Implements IEnumerable, IDisposable
 
         Private ReadOnly list As New List(Of SearchResult)
 
@@ -351,6 +351,9 @@ Namespace System.DirectoryServices
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return list.GetEnumerator()
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 
     Public Class SearchResult
