@@ -14,7 +14,7 @@ Partial Public Class GenericClass
             baseOU.Password = Settings.adminPassword
             ' The administrator credentials are set on the unit before the child is added under
             ' it.
-            baseOU.AuthenticationType = AuthenticationTypes.Delegation
+            baseOU.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim equipo As DirectoryEntry = baseOU.Children.Add("CN=" + Name, "Computer")
             ' The "$" suffix is the computer-account form of the name. CopyComputer relies on it
@@ -57,6 +57,12 @@ Partial Public Class GenericClass
             MsgBox("El equipo " + NameComputer + "ya existe")
         Else
             CreateComputer(NameComputer, OU_AC)
+            If Not ComputerExists(NameComputer) Then
+                MsgBox("No se pudo crear el equipo " + NameComputer)
+                LogCopiar += vbNewLine + "Error: no se pudo crear el equipo " + NameComputer
+                GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", LogCopiar, False, MessageBoxIcon.Information)
+                Exit Sub
+            End If
             ' From here on the copy is looked up by sAMAccountName, which CreateComputer stored
             ' with the "$".
             NameComputer = NameComputer + "$"
@@ -140,9 +146,9 @@ Partial Public Class GenericClass
             ' This call is outside any handler, so an exception here leaves the method before the
             ' log is written.
             MailClass.CopyAces(Computer, NameComputer)
+            LogCopiar += vbNewLine + "equipo copiado"
         End If
-        ' This line is added in every branch, including when the copy was refused above.
-        LogCopiar += vbNewLine + "equipo copiado"
+        ' The log is written in every branch, including when the copy was refused above.
         GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", LogCopiar, False, MessageBoxIcon.Information)
     End Sub
 
@@ -151,7 +157,7 @@ Partial Public Class GenericClass
         Dim DirEntry As New System.DirectoryServices.DirectoryEntry()
         DirEntry.Username = Settings.adminLogon
         DirEntry.Password = Settings.adminPassword
-        DirEntry.AuthenticationType = AuthenticationTypes.Delegation
+        DirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim mySearcher As New System.DirectoryServices.DirectorySearcher(DirEntry)
         Dim searchValue As String = EscapeLdapFilterValue(ToSearch)
         ' The escaped text is followed by "*", so this is a prefix match and any "*" the user
@@ -190,6 +196,9 @@ Partial Public Class GenericClass
             End Try
 
         End If
+        resultCollection.Dispose()
+        mySearcher.Dispose()
+        DirEntry.Dispose()
         Return Propertys
     End Function
 
@@ -201,7 +210,7 @@ Partial Public Class GenericClass
         Dim DirEntry As New System.DirectoryServices.DirectoryEntry()
         DirEntry.Username = Settings.adminLogon
         DirEntry.Password = Settings.adminPassword
-        DirEntry.AuthenticationType = AuthenticationTypes.Delegation
+        DirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim mySearcher As New System.DirectoryServices.DirectorySearcher(DirEntry)
         mySearcher.Filter = "(&(sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
         mySearcher.SearchScope = System.DirectoryServices.SearchScope.Subtree
@@ -210,6 +219,9 @@ Partial Public Class GenericClass
         resultCollection = mySearcher.FindAll()
 
         If resultCollection.Count = 0 Then
+            resultCollection.Dispose()
+            mySearcher.Dispose()
+            DirEntry.Dispose()
             Return Nothing
         End If
 
@@ -240,6 +252,10 @@ Partial Public Class GenericClass
             MsgBox("Error al obtener el valor del atributo del equipo, Error al acceder a al ubicación física del dato " + ex.Message)
         Catch ex As MissingFieldException
             MsgBox("Error al obtener el valor del atributo del equipo, Error al acceder a al ubicación física del dato, no existe " + ex.Message)
+        Finally
+            resultCollection.Dispose()
+            mySearcher.Dispose()
+            DirEntry.Dispose()
         End Try
 
     End Function
