@@ -11,13 +11,13 @@ Partial Public Class GenericClass
         Dim rootEntry As New DirectoryEntry("LDAP://RootDSE")
         rootEntry.Username = Settings.adminLogon
         rootEntry.Password = Settings.adminPassword
-        rootEntry.AuthenticationType = AuthenticationTypes.Delegation
+        rootEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Exchange server and administrative group objects live in the configuration partition.
         ' Its distinguished name is read from RootDSE so no domain name is hard-coded.
         Dim Adrdesa As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
 
-        searchEntry = New DirectoryEntry(Adrdesa)
+        searchEntry = New DirectoryEntry(Adrdesa, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim ADSearcher As New DirectorySearcher(searchEntry)
         ' Both classes are required, so only server objects that are also Exchange servers are
@@ -49,6 +49,10 @@ Partial Public Class GenericClass
                 MsgBox("Error del acceso a los servidores directorio activo, Error al acceder a al ubicación física del dato, no existe " & exMissField.Message)
             End Try
         Next
+        searchResultCol.Dispose()
+        ADSearcher.Dispose()
+        searchEntry.Dispose()
+        rootEntry.Dispose()
         Return ListServidores
     End Function
 
@@ -59,7 +63,7 @@ Partial Public Class GenericClass
         Dim searchEntry As New DirectoryEntry
         searchEntry.Username = Settings.adminLogon
         searchEntry.Password = Settings.adminPassword
-        searchEntry.AuthenticationType = AuthenticationTypes.Delegation
+        searchEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim ADSearcher As New DirectorySearcher(searchEntry)
         ' This is a prefix search on cn with the typed text escaped, e.g. "SRV(1" gives
         ' "(cn=SRV\281*)". Any *, (, ), \ or NUL in the input is matched literally and cannot
@@ -92,6 +96,7 @@ Partial Public Class GenericClass
                 End Try
             Next
         End If
+        searchResultCol.Dispose()
 
 
         Return ListServidores
@@ -158,6 +163,7 @@ Partial Public Class GenericClass
                 MsgBox("Error del acceso a los servidores Exchange directorio activo, Error al acceder a al ubicación física del dato, no existe " & exMissField.Message)
             End Try
         End If
+        searchResultCol.Dispose()
 
         Return ListServidores
     End Function
@@ -189,7 +195,7 @@ Partial Public Class GenericClass
         searchExch2007 = ADSearcher.FindOne()
         ' A True msExchMixedMode means mixed mode, and only the servers under the group named
         ' AdminGroup are returned.
-        If CBool(searchExch2007.GetDirectoryEntry.Properties("msExchMixedMode").Value) Then
+        If searchExch2007 IsNot Nothing AndAlso CBool(searchExch2007.GetDirectoryEntry.Properties("msExchMixedMode").Value) Then
             'Estamos en mixto Exch2003/Exch2007
             Dim searchResultAdmin As SearchResult
             Dim searchResultColAdmin As SearchResultCollection
@@ -233,8 +239,13 @@ Partial Public Class GenericClass
                     Catch exMissField As MissingFieldException
                         MsgBox("Error del acceso a los servidores Exchange directorio activo, Error al acceder a al ubicación física del dato, no existe " & exMissField.Message)
                     End Try
+                    searchResultServer.Dispose()
+                    ADSearcherServer.Dispose()
+                    UnidadOrganizativaEntry.Dispose()
                 End If
             Next
+            searchResultColAdmin.Dispose()
+            ADSearcherAdmin.Dispose()
         Else
             ' When not in mixed mode, AdminGroup is ignored and all servers matching
             ' CargarServidoresExch's filter are returned.
