@@ -5,6 +5,7 @@ Imports System.DirectoryServices
 Imports System.Management
 Imports System.IO
 Imports System.Security.AccessControl
+Imports System.Text.RegularExpressions
 Imports Microsoft.VisualBasic
 
 Partial Public Class GenericClass
@@ -22,12 +23,12 @@ Partial Public Class GenericClass
         ' read.
         ldapRootDSE.Username = Settings.adminLogon
         ldapRootDSE.Password = Settings.adminPassword
-        ldapRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        ldapRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' The search starts at the configuration naming context read from RootDSE. Exchange server
         ' objects live there, not in the domain partition.
         Dim dc As String = "LDAP://" + ldapRootDSE.Properties("configurationNamingContext").Value
-        Dim dirEntry As New DirectoryEntry(dc)
+        Dim dirEntry As New DirectoryEntry(dc, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
         Dim mailSearch As New DirectorySearcher(dirEntry)
         mailSearch.Filter = ("(&(objectCategory=msExchExchangeServer))")
         ' Subtree scope is needed because server objects sit several containers below the
@@ -76,6 +77,11 @@ Partial Public Class GenericClass
             'Cachamos la excepcion especial MissingFieldException
             MsgBox("Error del acceso a los almacenes de buzones, Error al acceder a al ubicación física del dato, no existe " + mf.Message)
         End Try
+        mySearchResultColl.Dispose()
+        mailSearch.Dispose()
+        dirEntry.Dispose()
+        ldapRootDSE.Dispose()
+        If ResultMailBoxStores Is Nothing Then Return listadoBuzones
 
         For Each ResultMailBoxStore As SearchResult In ResultMailBoxStores
 
@@ -93,13 +99,14 @@ Partial Public Class GenericClass
 
                     ' Elements 0 and 1 are the store's own RDN and its parent's RDN. The DN needs
                     ' at least two components.
-                    Dim ArrayFolders() As String = StoresDN.Split(",")
+                    Dim ArrayFolders() As String = Regex.Split(StoresDN, "(?<=(?<!\\)(?:\\\\)*),")
 
 
-                    ' Substring(3) removes an assumed three-character "CN=" prefix. Example:
+                    ' Substring(3) removes an assumed three-character "CN=" prefix, and the
+                    ' escapes of the RDN values are taken out. Example:
                     ' "CN=Mailbox Database,CN=First Storage Group,..." gives "First Storage
                     ' Group/Mailbox Database", so the parent container comes first.
-                    Dim include As String = ArrayFolders(1).Substring(3) + "/" + ArrayFolders(0).Substring(3)
+                    Dim include As String = Regex.Replace(ArrayFolders(1).Substring(3), "\\(.)", "$1") + "/" + Regex.Replace(ArrayFolders(0).Substring(3), "\\(.)", "$1")
 
                     listadoBuzones.Add(include)
                 End If
@@ -129,6 +136,7 @@ Partial Public Class GenericClass
                 MsgBox("Error del acceso a los buzones, Error al acceder a al ubicación física del dato, no existe " + mf.Message)
             End Try
         Next
+        ResultMailBoxStores.Dispose()
         Return listadoBuzones
     End Function
 
@@ -143,10 +151,10 @@ Partial Public Class GenericClass
         Dim ldapRootDSE As New DirectoryEntry("LDAP://RootDSE")
         ldapRootDSE.Username = Settings.adminLogon
         ldapRootDSE.Password = Settings.adminPassword
-        ldapRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        ldapRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim dc As String = "LDAP://" + ldapRootDSE.Properties("configurationNamingContext").Value
-        Dim dirEntry As New DirectoryEntry(dc)
+        Dim dirEntry As New DirectoryEntry(dc, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
         Dim mailSearch As New DirectorySearcher(dirEntry)
         mailSearch.Filter = ("(&(objectCategory=msExchExchangeServer))")
         mailSearch.SearchScope = SearchScope.Subtree
@@ -190,9 +198,16 @@ Partial Public Class GenericClass
             MsgBox("Error del acceso a los buzones, Error al acceder a al ubicación física del dato, no existe " + mf.Message)
         End Try
 
+        mySearchResultColl.Dispose()
+        mailSearch.Dispose()
+        dirEntry.Dispose()
+        ldapRootDSE.Dispose()
+        If ResultMailBoxStores Is Nothing Then Return 0
         ' Nothing is filtered here. The count is the raw size of the collection that
         ' GetMailBoxStores returned.
-        Return ResultMailBoxStores.Count
+        Dim numeroStores As Integer = ResultMailBoxStores.Count
+        ResultMailBoxStores.Dispose()
+        Return numeroStores
     End Function
 
     ''' <summary>
@@ -205,10 +220,10 @@ Partial Public Class GenericClass
         Dim ldapRootDSE As New DirectoryEntry("LDAP://RootDSE")
         ldapRootDSE.Username = Settings.adminLogon
         ldapRootDSE.Password = Settings.adminPassword
-        ldapRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        ldapRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim dc As String = "LDAP://" + ldapRootDSE.Properties("configurationNamingContext").Value
-        Dim dirEntry As New DirectoryEntry(dc)
+        Dim dirEntry As New DirectoryEntry(dc, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
         Dim mailSearch As New DirectorySearcher(dirEntry)
         ' Backslash must be replaced first. Otherwise the backslashes added for "*", "(", ")" and
         ' NUL would be escaped a second time. Example: "a*b" becomes "a\2ab" and matches the
@@ -229,7 +244,7 @@ Partial Public Class GenericClass
             Dim Server As DirectoryEntry = New DirectoryEntry(mySearchResultColl(0).Path)
             Server.Username = Settings.adminLogon
             Server.Password = Settings.adminPassword
-            Server.AuthenticationType = AuthenticationTypes.Delegation
+            Server.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             ' Only the first value of legacyExchangeDN is read.
             msg = Server.Properties("legacyExchangeDN").Value
         Catch ex As FormatException
@@ -258,6 +273,10 @@ Partial Public Class GenericClass
             MsgBox("Error del acceso al servidor, Error al acceder a al ubicación física del dato, no existe " + mf.Message)
         End Try
 
+        mySearchResultColl.Dispose()
+        mailSearch.Dispose()
+        dirEntry.Dispose()
+        ldapRootDSE.Dispose()
         Return msg
     End Function
 
@@ -267,7 +286,7 @@ Partial Public Class GenericClass
         Dim serversContainer As New DirectoryEntry(ldap2)
         serversContainer.Username = Settings.adminLogon
         serversContainer.Password = Settings.adminPassword
-        serversContainer.AuthenticationType = AuthenticationTypes.Delegation
+        serversContainer.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Try
             Dim mailSearch2 As New DirectorySearcher(serversContainer)
             ' msExchPrivateMDB selects mailbox databases only, and the subtree scope finds them in
