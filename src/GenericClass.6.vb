@@ -29,7 +29,7 @@ Partial Public Class GenericClass
         ConfigurationContainerEntry = New dmn.DirectoryEntry("LDAP://RootDSE")
         ConfigurationContainerEntry.Username = adminLogon
         ConfigurationContainerEntry.Password = adminPassword
-        ConfigurationContainerEntry.AuthenticationType = dmn.AuthenticationTypes.Delegation
+        ConfigurationContainerEntry.AuthenticationType = dmn.AuthenticationTypes.Secure Or dmn.AuthenticationTypes.Delegation
 
 
         ' The configuration naming context is read from RootDSE, so the search runs in the
@@ -37,12 +37,13 @@ Partial Public Class GenericClass
         newldapSearchAddres = "LDAP://" + ConfigurationContainerEntry.Properties _
             ("configurationNamingContext").Value()
 
-        dsPathContainerEntry = New dmn.DirectoryEntry(newldapSearchAddres)
+        dsPathContainerEntry = New dmn.DirectoryEntry(newldapSearchAddres, adminLogon, adminPassword, dmn.AuthenticationTypes.Secure Or dmn.AuthenticationTypes.Delegation)
 
         configurationContainerSearcher = New dmn.DirectorySearcher(dsPathContainerEntry)
         configurationContainerSearcher.Filter = "(&(objectCategory=msExchExchangeServer))"
         configurationContainerSearcher.SearchScope = dmn.SearchScope.Subtree
         resultSearchConfigurationAllServers = configurationContainerSearcher.FindAll()
+        Try
 
         Dim DNServer As String
         ' Each server is checked inside its own Try. If one server raises a caught error, a
@@ -84,6 +85,12 @@ Partial Public Class GenericClass
 
             End Try
         Next
+        Finally
+            DirectCast(resultSearchConfigurationAllServers, IDisposable).Dispose()
+            configurationContainerSearcher.Dispose()
+            dsPathContainerEntry.Dispose()
+            ConfigurationContainerEntry.Dispose()
+        End Try
         ' This line is reached when no server and store pair matches, or after a caught error. DN
         ' was never assigned in either case, so the result is Nothing rather than an empty string.
         Return DN
@@ -99,7 +106,7 @@ Partial Public Class GenericClass
         Dim serverEntry As New dmn.DirectoryEntry
         serverEntry.Username = adminLogon
         serverEntry.Password = adminPassword
-        serverEntry.AuthenticationType = dmn.AuthenticationTypes.Delegation
+        serverEntry.AuthenticationType = dmn.AuthenticationTypes.Secure Or dmn.AuthenticationTypes.Delegation
         Dim serverSearcher As New dmn.DirectorySearcher(serverEntry)
         serverSearcher.Filter = "(&(canonicalName=" & EscapeLdapFilterValue(Name) & "))"
         serverSearcher.SearchScope = dmn.SearchScope.Subtree
@@ -109,6 +116,7 @@ Partial Public Class GenericClass
         ' An empty string means no match. It is also returned when the object has no
         ' distinguishedName.
         If serverResults.Count = 0 Then
+            serverResults.Dispose()
             Return ""
         End If
         Try
@@ -137,6 +145,8 @@ Partial Public Class GenericClass
             MsgBox("Error del acceso al nombre canónico del objeto, Error al acceder a al ubicación física del dato " & ex6.Message)
         Catch ex7 As MissingFieldException
             MsgBox("Error del acceso al nombre canónico del objeto, Error al acceder a al ubicación física del dato, no existe " & ex7.Message)
+        Finally
+            serverResults.Dispose()
         End Try
         ' If one of the caught exceptions occurs, DN is never assigned and Nothing is returned
         ' instead of "".
@@ -151,7 +161,7 @@ Partial Public Class GenericClass
         Dim serverEntry As New dmn.DirectoryEntry
         serverEntry.Username = adminLogon
         serverEntry.Password = adminPassword
-        serverEntry.AuthenticationType = dmn.AuthenticationTypes.Delegation
+        serverEntry.AuthenticationType = dmn.AuthenticationTypes.Secure Or dmn.AuthenticationTypes.Delegation
         Dim serverSearcher As New dmn.DirectorySearcher(serverEntry)
         serverSearcher.Filter = "(distinguishedName=" & EscapeLdapFilterValue(ElementDN) & ")"
         serverSearcher.SearchScope = dmn.SearchScope.Subtree
@@ -161,6 +171,7 @@ Partial Public Class GenericClass
         If serverResults.Count = 0 Then
             ' "No hay Datos" is returned both when no object has this DN and when the object has
             ' no sAMAccountName. Callers must test for that text, not for an empty string.
+            serverResults.Dispose()
             Return "No hay Datos"
         End If
         Try
@@ -189,6 +200,8 @@ Partial Public Class GenericClass
             MsgBox("Error del acceso al nombre de login del objeto, Error al acceder a al ubicación física del dato " & ex6.Message)
         Catch ex7 As MissingFieldException
             MsgBox("Error al acceder a al ubicación física del dato, no existe " & ex7.Message)
+        Finally
+            serverResults.Dispose()
         End Try
         ' After a caught exception, login stays Nothing, which is a different result from "No hay
         ' Datos".
@@ -205,7 +218,7 @@ Partial Public Class GenericClass
         Dim serverEntry As New dmn.DirectoryEntry
         serverEntry.Username = adminLogon
         serverEntry.Password = adminPassword
-        serverEntry.AuthenticationType = dmn.AuthenticationTypes.Delegation
+        serverEntry.AuthenticationType = dmn.AuthenticationTypes.Secure Or dmn.AuthenticationTypes.Delegation
         Dim serverSearcher As New dmn.DirectorySearcher(serverEntry)
         ' sAMAccountName is unique within a domain, so taking the first result loses nothing
         ' there.
@@ -215,6 +228,7 @@ Partial Public Class GenericClass
         Dim serverResults As dmn.SearchResultCollection = serverSearcher.FindAll()
         Dim result As dmn.SearchResult
         If serverResults.Count = 0 Then
+            serverResults.Dispose()
             Return ""
         End If
         Try
@@ -244,6 +258,8 @@ Partial Public Class GenericClass
             MsgBox("Error del acceso a la dirección del objeto, Error al acceder a al ubicación física del dato " & ex6.Message)
         Catch ex7 As MissingFieldException
             MsgBox("Error del acceso a la dirección del objeto, Error al acceder a al ubicación física del dato, no existe " & ex7.Message)
+        Finally
+            serverResults.Dispose()
         End Try
         ' After a caught exception, DN stays Nothing instead of "".
         Return DN
@@ -255,9 +271,9 @@ Partial Public Class GenericClass
         Dim objent As New dmn.DirectoryEntry("LDAP://" & ldapServerName & "/" & ElementDN, adminLogon, adminPassword, dmn.AuthenticationTypes.Secure)
         objent.Username = adminLogon
         objent.Password = adminPassword
-        ' This assignment replaces the Secure type passed to the constructor, so the bind uses
-        ' Delegation.
-        objent.AuthenticationType = dmn.AuthenticationTypes.Delegation
+        ' This assignment adds Delegation to the Secure type passed to the constructor, so the bind
+        ' uses both.
+        objent.AuthenticationType = dmn.AuthenticationTypes.Secure Or dmn.AuthenticationTypes.Delegation
 
         Try
             ' Reading Properties binds to the server. If no object exists at the path, a
@@ -292,7 +308,7 @@ Partial Public Class GenericClass
         Dim searchRoot As New dmn.DirectoryEntry
         searchRoot.Username = adminLogon
         searchRoot.Password = adminPassword
-        searchRoot.AuthenticationType = dmn.AuthenticationTypes.Delegation
+        searchRoot.AuthenticationType = dmn.AuthenticationTypes.Secure Or dmn.AuthenticationTypes.Delegation
         Dim Searcher As New dmn.DirectorySearcher
         Searcher.SearchRoot = searchRoot
         ' No SearchScope is set, so the searcher's default subtree scope applies from the domain
@@ -304,10 +320,11 @@ Partial Public Class GenericClass
             ' A missing account is only written to the console. No message box is shown and the
             ' caller is not told.
             Console.WriteLine("usuario no existe")
+            Results.Dispose()
         Else
 
             ' Only the first matching account is moved.
-            Dim entrada As New dmn.DirectoryEntry(Results(0).Path)
+            Dim entrada As New dmn.DirectoryEntry(Results(0).Path, adminLogon, adminPassword, dmn.AuthenticationTypes.Secure Or dmn.AuthenticationTypes.Delegation)
 
             Try
                 ' newOU is joined to ldapServerName to form the target bind path. Exceptions other
@@ -319,6 +336,8 @@ Partial Public Class GenericClass
                 MsgBox("Error al mover un objeto del directorio activo, el formato de la dirección a la que moverlo no es válido " & ex2.Message)
             Catch ex3 As ArgumentNullException
                 MsgBox("Error al mover un objeto del directorio activo, el formato de la dirección a la que moverlo no puede ser nulo " & ex3.Message)
+            Finally
+                Results.Dispose()
             End Try
 
         End If
