@@ -35,9 +35,13 @@ Partial Public Class GenericClass
             ' Finds the parent container by dropping the first RDN. Example:
             ' "CN=Ana,OU=Ventas,DC=x,DC=y" becomes "OU=Ventas,DC=x,DC=y".
             Dim largo() As String = newDEntry.Split(",")
-            newDEntry = largo(1)
+            Dim primero As Integer = 1
+            Do While (largo(primero - 1).Length - largo(primero - 1).TrimEnd("\"c).Length) Mod 2 = 1
+                primero = primero + 1
+            Loop
+            newDEntry = largo(primero)
             Dim cont As Integer
-            For cont = 2 To largo.Length - 1
+            For cont = primero + 1 To largo.Length - 1
                 newDEntry = newDEntry & "," & largo(cont)
             Next
             Dim objUser = GetObject("LDAP://" & ldapServerName & "/" & newDEntry, Nothing)
@@ -54,6 +58,7 @@ Partial Public Class GenericClass
             End Try
 
         End If
+        SearchResultado.Dispose()
     End Sub
     ''' <summary>
     ''' The search is rooted at the given OU, so only objects inside that OU are found and deleted.
@@ -74,9 +79,9 @@ Partial Public Class GenericClass
             ' An object without isCriticalSystemObject has a Value of Nothing. That converts to
             ' False here, so such an object counts as not critical and is removed.
             If Not SearchResultado(0).GetDirectoryEntry.Properties("isCriticalSystemObject").Value Then
-                Dim entry As New DirectoryEntry(SearchResultado(0).Path)
+                Dim entry As New DirectoryEntry(SearchResultado(0).Path, adminLogon, adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
                 Try
-                    adRoot.Children.Remove(entry)
+                    entry.Parent.Children.Remove(entry)
                 Catch exc As System.AccessViolationException
                     MsgBox("Error al eliminar el objeto, no tiene permisos para eliminar objeto s del directorio activo " & exc.Message)
                 Catch exc1 As System.ArgumentNullException
@@ -89,6 +94,7 @@ Partial Public Class GenericClass
                 MsgBox("Ese objeto no se puede eliminar porque es crítico para el buen funcionamiento del directorio activo")
             End If
         End If
+        SearchResultado.Dispose()
     End Sub
     ''' <summary>
     ''' Sets the user's primaryGroupID to the RID of the group. Both the group and the user are
@@ -105,6 +111,10 @@ Partial Public Class GenericClass
         root.Filter = "(&(objectClass=group) (cn=" & EscapeLdapFilterValue(grupo) & "))"
         root.SearchScope = SearchScope.Subtree
         Dim resultadoPadre As SearchResult = root.FindOne
+        If resultadoPadre Is Nothing Then
+            MsgBox("Grupo no existe")
+            Return
+        End If
         Dim dePadre As New DirectoryEntry(resultadoPadre.Path)
         dePadre.Username = adminLogon
         dePadre.Password = adminPassword
@@ -120,6 +130,10 @@ Partial Public Class GenericClass
         root.Filter = "(sAMAccountName=" & EscapeLdapFilterValue(Name) & ")"
         root.SearchScope = SearchScope.Subtree
         Dim resultadoHijo As SearchResult = root.FindOne
+        If resultadoHijo Is Nothing Then
+            MsgBox("Usuario no existe")
+            Return
+        End If
         Dim deHijo As New DirectoryEntry(resultadoHijo.Path)
         deHijo.Username = adminLogon
         deHijo.Password = adminPassword
@@ -156,7 +170,13 @@ Partial Public Class GenericClass
         deSearchRoot1.SearchScope = SearchScope.Subtree
 
         Dim srResults As SearchResultCollection = deSearchRoot1.FindAll
+        If srResults.Count = 0 Then
+            srResults.Dispose()
+            MsgBox("Usuario no existe")
+            Return
+        End If
         administratorsGroup = New DirectoryEntry(srResults(0).Path)
+        srResults.Dispose()
 
         ' This is the member DN to strip. It is the user's entry, despite the variable name.
         Dim propertyDn = administratorsGroup.Properties("distinguishedName").Value.ToString
@@ -172,6 +192,7 @@ Partial Public Class GenericClass
 
                 Dim Padre As New DirectoryEntry(srResult1.Path)
                 Padre.RefreshCache(New String() {"member"})
+                If Padre.Properties("member").Value Is Nothing Then Continue For
 
                 'si el atributo member es un string lo elimina sin itera.
                 'Si no hace otras cosas, Si ese unico objeto es en sí el que pasado como parámetro, se queda vacío.
@@ -193,7 +214,7 @@ Partial Public Class GenericClass
                             End If
                         Next
                     End If
-                Else
+                ElseIf Padre.Properties("member").Value.ToString() = propertyDn Then
                     Padre.Properties("member").Clear()
                 End If
 
@@ -210,6 +231,7 @@ Partial Public Class GenericClass
         Else
             MsgBox("No encuentro grupo")
         End If
+        srResults1.Dispose()
     End Sub
     ''' <summary>
     ''' Clears every value of the named attribute on the first matching account. Clear only changes
@@ -246,6 +268,7 @@ Partial Public Class GenericClass
 
             objUser.Close()
         End If
+        srResults.Dispose()
     End Sub
     ''' <summary>
     ''' Enables an account with two separate read-modify-write commits on the same entry. The second
@@ -266,7 +289,7 @@ Partial Public Class GenericClass
             de.Username = adminLogon
             de.Password = adminPassword
             Dim valor As Integer = de.Properties("userAccountControl").Value
-            de.Properties("userAccountControl").Value = valor Or &H1
+            de.Properties("userAccountControl").Value = valor And Not &H2
             Try
                 de.CommitChanges()
             Catch exc As System.AccessViolationException

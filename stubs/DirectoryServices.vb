@@ -118,6 +118,15 @@ Namespace System.DirectoryServices
             End Get
         End Property
 
+        Public ReadOnly Property Parent As DirectoryEntry
+            Get
+                Dim e As New DirectoryEntry(CObj(New ActiveDs.ADsObject(Native().Bind, ActiveDs.ADsObject.SplitDn(Native().Dn)(1), Nothing)))
+                e.Username = Username
+                e.Password = Password
+                Return e
+            End Get
+        End Property
+
         ''' <summary>The ADSI object, bound (read) on first use.</summary>
         Public ReadOnly Property NativeObject As Object
             Get
