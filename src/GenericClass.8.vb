@@ -16,9 +16,9 @@ Partial Public Class GenericClass
         Dim dir = New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & dname, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure)
         dir.Username = Settings.adminLogon
         dir.Password = Settings.adminPassword
-        ' Setting the property replaces the Secure flag passed to the constructor, so this entry
-        ' binds with Delegation only.
-        dir.AuthenticationType = AuthenticationTypes.Delegation
+        ' Setting the property replaces the flags passed to the constructor, so Secure is set
+        ' again here together with Delegation.
+        dir.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim ds As DirectorySearcher = Nothing
 
@@ -28,8 +28,8 @@ Partial Public Class GenericClass
             .PropertiesToLoad.Add("objectCategory")
             .PropertiesToLoad.Add("distinguishedName")
             .PropertiesToLoad.Add("Name")
-            ' Results carry property names only, so every value below is read through
-            ' GetDirectoryEntry, which binds to the object once per call.
+            ' Results carry property names only, so every value below is read through the
+            ' entry that GetDirectoryEntry returns, which binds to the object.
             .PropertyNamesOnly = True
             ' An object passes when showInAdvancedViewOnly is absent or is anything other than
             ' TRUE.
@@ -55,7 +55,8 @@ Partial Public Class GenericClass
 
 
             Try
-                Dim contenedor As String = searchResult.GetDirectoryEntry.Properties("objectCategory").Value.ToString
+                Using entrada As DirectoryEntry = searchResult.GetDirectoryEntry
+                Dim contenedor As String = entrada.Properties("objectCategory").Value.ToString
 
 
                 ' The comma is found before ToUpper, which keeps the length, so the index still
@@ -72,10 +73,11 @@ Partial Public Class GenericClass
                 Dim contenedorParaLaTabla As String = contenedor
                 ' A property with no value makes Value Nothing. The NullReferenceException that
                 ' follows is not among the caught types and ends the method.
-                myRow("HiddenName") = searchResult.GetDirectoryEntry.Properties("Name").Value.ToString
+                myRow("HiddenName") = entrada.Properties("Name").Value.ToString
                 myRow("objectCategory") = contenedorParaLaTabla
-                myRow("distinguishedName") = searchResult.GetDirectoryEntry.Properties("distinguishedName").Value.ToString
+                myRow("distinguishedName") = entrada.Properties("distinguishedName").Value.ToString
                 myTable.Rows.Add(myRow)
+                End Using
 
             Catch ex As FormatException
                 MsgBox("Error datatable, Error de formato al obtener los datos del objeto a incluir en el contenedor  " & dname & ex.Message)
@@ -97,6 +99,10 @@ Partial Public Class GenericClass
 
         Next
 
+        searchResultCollection.Dispose()
+        ds.Dispose()
+        dir.Dispose()
+
         Return myTable
 
     End Function
@@ -112,7 +118,7 @@ Partial Public Class GenericClass
         Dim dir = New DirectoryEntry("LDAP://" & servername & "/" & dname, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure)
         dir.Username = Settings.adminLogon
         dir.Password = Settings.adminPassword
-        dir.AuthenticationType = AuthenticationTypes.Delegation
+        dir.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Try
             Dim ds As DirectorySearcher = Nothing
@@ -131,6 +137,8 @@ Partial Public Class GenericClass
 
             ' Count walks the whole result set, so the query runs here if it has not already.
             NumElementos = searchResultCollection.Count.ToString
+            searchResultCollection.Dispose()
+            ds.Dispose()
         Catch ex As FormatException
             MsgBox("Error info contenedor, Error de formato al obtener el número de objetos en el contenedor  " & dname & ex.Message)
         Catch ex As AccessViolationException
@@ -149,6 +157,7 @@ Partial Public Class GenericClass
             MsgBox("Error info contenedor, Error al acceder a al ubicación física del dato, no existe " & dname & ex.Message)
         End Try
 
+        dir.Dispose()
         Return NumElementos
 
     End Function
@@ -162,7 +171,7 @@ Partial Public Class GenericClass
         Dim dir2 As New DirectoryEntry("LDAP://" & servername & "/" & dn, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure)
         dir2.Username = Settings.adminLogon
         dir2.Password = Settings.adminPassword
-        dir2.AuthenticationType = AuthenticationTypes.Delegation
+        dir2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher2 As New DirectorySearcher(dir2)
         searcher2.PropertiesToLoad.Add("distinguishedName")
@@ -180,9 +189,11 @@ Partial Public Class GenericClass
 
         For Each searchResult As SearchResult In searchResultCollection2
             Try
-                Dim nododelistado As String = searchResult.GetDirectoryEntry().Properties("distinguishedName").Value.ToString
+                Using entradaNodo As DirectoryEntry = searchResult.GetDirectoryEntry()
+                Dim nododelistado As String = entradaNodo.Properties("distinguishedName").Value.ToString
 
                 Todoslosnodos.Add(nododelistado)
+                End Using
             Catch ex As FormatException
                 MsgBox("Error info nodo, Error de formato al obtener un nodo para el árbol general  " & dn & ex.Message)
             Catch ex As AccessViolationException
@@ -203,6 +214,10 @@ Partial Public Class GenericClass
 
 
         Next
+
+        searchResultCollection2.Dispose()
+        searcher2.Dispose()
+        dir2.Dispose()
 
         Return Todoslosnodos
 
