@@ -13,7 +13,7 @@ Partial Public Class GenericClass
         Dim domainEntry As DirectoryEntry = New DirectoryEntry()
         domainEntry.Username = Settings.adminLogon
         domainEntry.Password = Settings.adminPassword
-        domainEntry.AuthenticationType = AuthenticationTypes.Delegation
+        domainEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim computerSearcher As DirectorySearcher = New DirectorySearcher(domainEntry)
         computerSearcher.Filter = "(&(objectClass=computer))"
         computerSearcher.SearchScope = SearchScope.Subtree
@@ -51,11 +51,16 @@ Partial Public Class GenericClass
                     MsgBox("Error al obtener los nombres de los equipos, Error al acceder a al ubicación física del dato " & ex.Message)
                 Catch ex As MissingFieldException
                     MsgBox("Error al obtener los nombres de los equipos, Error al acceder a al ubicación física del dato, no existe " & ex.Message)
+                Finally
+                    computerEntry.Dispose()
                 End Try
             Next
 
         End If
 
+        results.Dispose()
+        computerSearcher.Dispose()
+        domainEntry.Dispose()
         Return memberNames
 
     End Function
@@ -72,7 +77,7 @@ Partial Public Class GenericClass
         Dim domainEntry As DirectoryEntry = New DirectoryEntry()
         domainEntry.Username = Settings.adminLogon
         domainEntry.Password = Settings.adminPassword
-        domainEntry.AuthenticationType = AuthenticationTypes.Delegation
+        domainEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim computerSearcher As DirectorySearcher = New DirectorySearcher(domainEntry)
         ' Matches on the full distinguished name. At most one object can carry a given DN, so the
         ' first result is the only one.
@@ -81,11 +86,12 @@ Partial Public Class GenericClass
         Dim results As SearchResultCollection = computerSearcher.FindAll()
         Dim onecycleResult As SearchResult
 
-        Dim Login As String
+        Dim Login As String = "No hay Datos"
 
         ' This method reports both "no match" and "no sAMAccountName" as the text "No hay Datos",
         ' not as "". Callers must test for that text.
         If results.Count = 0 Then
+            results.Dispose()
             Return "No hay Datos"
 
         Else
@@ -124,6 +130,7 @@ Partial Public Class GenericClass
 
         End If
 
+        results.Dispose()
         Return Login
 
     End Function
@@ -140,18 +147,19 @@ Partial Public Class GenericClass
         Dim domainEntry As DirectoryEntry = New DirectoryEntry()
         domainEntry.Username = Settings.adminLogon
         domainEntry.Password = Settings.adminPassword
-        domainEntry.AuthenticationType = AuthenticationTypes.Delegation
+        domainEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim computerSearcher As DirectorySearcher = New DirectorySearcher(domainEntry)
         ' sAMAccountName is unique within a domain, so results(0) is the only match.
         computerSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
         computerSearcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection = computerSearcher.FindAll()
         Dim userResult As SearchResult
-        Dim PCLoginAttribute As String
+        Dim PCLoginAttribute As String = ""
 
         ' An unknown computer gives the same "" as an attribute with no value. Callers cannot tell
         ' the two apart.
         If (results.Count = 0) Then
+            results.Dispose()
             Return ""
         End If
 
@@ -187,6 +195,7 @@ Partial Public Class GenericClass
             MsgBox("Error al obtener el valor del atributo del equipo, Error al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
 
+        results.Dispose()
         Return PCLoginAttribute
 
     End Function
@@ -202,21 +211,22 @@ Partial Public Class GenericClass
         Dim domainEntry As DirectoryEntry = New DirectoryEntry()
         domainEntry.Username = Settings.adminLogon
         domainEntry.Password = Settings.adminPassword
-        domainEntry.AuthenticationType = AuthenticationTypes.Delegation
+        domainEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim computerSearcher As DirectorySearcher = New DirectorySearcher(domainEntry)
         computerSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
         computerSearcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection = computerSearcher.FindAll()
 
-        Dim PCLoginAttribute As String
+        Dim PCLoginAttribute As String = ""
 
         If (results.Count = 0) Then
+            results.Dispose()
             Return ""
         End If
 
-        ' The entry is rebuilt from the result's Path. Unlike the search root, it is given no
-        ' Username or Password, so it binds with the process's own credentials.
-        Dim Computer As New DirectoryEntry(results(0).Path)
+        ' The entry is rebuilt from the result's Path, with the same credentials as the search
+        ' root.
+        Dim Computer As New DirectoryEntry(results(0).Path, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Try
 
@@ -252,6 +262,8 @@ Partial Public Class GenericClass
             MsgBox("Error al obtener el valor del atributo del equipo, Error al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
 
+        Computer.Dispose()
+        results.Dispose()
         Return PCLoginAttribute
 
     End Function
@@ -269,7 +281,7 @@ Partial Public Class GenericClass
         Dim domainEntry As DirectoryEntry = New DirectoryEntry()
         domainEntry.Username = Settings.adminLogon
         domainEntry.Password = Settings.adminPassword
-        domainEntry.AuthenticationType = AuthenticationTypes.Delegation
+        domainEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim computerSearcher As DirectorySearcher = New DirectorySearcher(domainEntry)
         ' cn is unique only within its container, so computers in different containers can share
         ' it.
@@ -278,11 +290,12 @@ Partial Public Class GenericClass
         Dim results As SearchResultCollection = computerSearcher.FindAll()
         Dim onecycleResult As SearchResult
 
-        Dim Nlogin As String
+        Dim Nlogin As String = ""
 
         ' No match returns "", unlike GetComputerlogonN, which returns "No hay Datos".
         If results.Count = 0 Then
 
+            results.Dispose()
             Return ""
         End If
 
@@ -318,6 +331,7 @@ Partial Public Class GenericClass
         End Try
 
 
+        results.Dispose()
         Return Nlogin
 
     End Function
