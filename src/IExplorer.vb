@@ -23,8 +23,9 @@ Public Class IExplorer
             Dim Matriz As New List(Of String)
             Me.Cursor = Cursors.WaitCursor
             ' The result is read as three entries: index 0 is the on/off flag, index 1 is the
-            ' proxy string and index 2 is the bypass list. Nothing leaves every control and
-            ' EquipoAceptado as they were.
+            ' proxy string and index 2 is the bypass list. Nothing leaves every control as it
+            ' was and EquipoAceptado False.
+            EquipoAceptado = False
             Matriz = WMIClass.IExplorerDatos(ComputerTextBox.Text)
 
             If Matriz IsNot Nothing Then
@@ -48,7 +49,7 @@ Public Class IExplorer
                 Dim p As String = Matriz(1)
                 ' "proxy:8080" splits into exactly 2 parts. A per-protocol list such as
                 ' "http=a:80;https=b:81" gives more than 2, so the whole string goes to
-                ' ProxyTextBox and PortTextBox keeps whatever it held.
+                ' ProxyTextBox and PortTextBox is cleared.
                 Dim tmp As String() = p.Split(":")
                 If tmp.Count = 2 Then
                     'Tiene formato Proxy:port
@@ -57,13 +58,14 @@ Public Class IExplorer
                 Else
                     'Tiene formato proxy:port;proxy2:port2
                     ProxyTextBox.Text = Matriz(1)
+                    PortTextBox.Text = ""
                 End If
 
                 'Actualiza el la variable global para saber si se han de poner en los datos para enviar
                 '<local> o no
                 local = False
                 Dim filterException As String = Matriz(2)
-                If Matriz(2).Contains(";<local>") Then
+                If Matriz(2).EndsWith(";<local>") Then
                     local = True
                     ' 8 is the length of ";<local>". For example, "*.corp;<local>" is shown as
                     ' "*.corp". The marker is added back on accept whenever local is True.
@@ -99,9 +101,9 @@ Public Class IExplorer
                 Else
                     enabled = 0
                 End If
-                ' By this point enabled always holds "1" or "0", so only an empty proxy box stops
-                ' the save here.
-                If enabled = -1 Or ProxyTextBox.Text = "" Then
+                ' By this point enabled always holds "1" or "0", so only an empty proxy or port box
+                ' stops the save here.
+                If enabled = -1 Or ProxyTextBox.Text = "" Or PortTextBox.Text = "" Then
                     Me.Cursor = Cursors.Default
                     MsgBox(" Se ha de establecer, por lo menos, si está habilitado, el proxy y su puerto")
                     Exit Sub
@@ -214,6 +216,10 @@ Public Class IExplorer
 
     Private Sub CancelButton_Click(sender As System.Object, e As System.EventArgs) Handles CancelButton.Click
         Me.Close()
+    End Sub
+
+    Private Sub ComputerTextBox_TextChanged(sender As Object, e As System.EventArgs) Handles ComputerTextBox.TextChanged
+        EquipoAceptado = False
     End Sub
 
     ''' <summary>
