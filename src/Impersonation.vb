@@ -29,6 +29,7 @@ Public Class Impersonation
     'variables privadas
 
     Private m_oImpersonationContext As WindowsImpersonationContext
+    Private m_oIdentity As WindowsIdentity
     Private m_bImpersonationActive As Boolean
     'propiedades
 
@@ -65,7 +66,9 @@ Public Class Impersonation
                 If DuplicateToken(phToken, SECURITY_IMPERSONATION_LEVEL.SecurityImpersonation, phDupToken) <> 0 Then
                     'ahora si se puede empezar a realizar el impersonation
                     oWI = New WindowsIdentity(phDupToken)
+                    EndImpersonation()
                     m_oImpersonationContext = oWI.Impersonate()
+                    m_oIdentity = oWI
                     ' The function returns False without throwing only if Impersonate gives
                     ' Nothing.
                     If m_oImpersonationContext IsNot Nothing Then
@@ -105,6 +108,11 @@ Public Class Impersonation
             m_oImpersonationContext = Nothing
             'reset  de las variables privadas
             m_bImpersonationActive = False
+        End If
+        ' The identity holding the duplicated token is released once it is no longer in use.
+        If m_oIdentity IsNot Nothing Then
+            m_oIdentity.Dispose()
+            m_oIdentity = Nothing
         End If
     End Sub
 End Class
