@@ -55,10 +55,11 @@ Partial Public Class MailClass
 
         ' logonU becomes the object part of the ADsPath on the configured server.
         de2 = New System.DirectoryServices.DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & logonU)
+        Try
 
         de2.Username = Settings.adminLogon
         de2.Password = Settings.adminPassword
-        de2.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        de2.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
 
         Dim PropValCol As System.DirectoryServices.PropertyValueCollection
@@ -147,6 +148,10 @@ Partial Public Class MailClass
         de2.Properties("ntSecurityDescriptor").Value = SecurityDescriptor
 
         de2.CommitChanges()
+
+        Finally
+            de2.Dispose()
+        End Try
 
     End Sub
 
