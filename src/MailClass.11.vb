@@ -133,10 +133,11 @@ Partial Public Class MailClass
 
         ' logonU is appended after the server name, so it must be the object's distinguished name.
         target = New System.DirectoryServices.DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & logonU)
+        Try
 
         target.Username = Settings.adminLogon
         target.Password = Settings.adminPassword
-        target.AuthenticationType = AuthenticationTypes.Delegation
+        target.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
         Dim targetSDProp As ActiveDs.IADsSecurityDescriptor
         ' The descriptor is edited in memory. Nothing reaches the directory until CommitChanges.
         targetSDProp = target.Properties("ntSecurityDescriptor").Value
@@ -241,7 +242,7 @@ Partial Public Class MailClass
                 newAce.AceType = &H6
             End If
         ElseIf pAceType = "public" Then
-            newAce.objectType = "{E48C0154-BCF8-11D1-8702-00C04FB96050}"
+            newAce.objectType = "{E48D0154-BCF8-11D1-8702-00C04FB96050}"
             If tipo = "Allow" Then
                 newAce.AceType = &H5
             Else
@@ -279,10 +280,15 @@ Partial Public Class MailClass
         ' from CommitChanges propagates to the caller.
         Try
             target.CommitChanges()
-        Catch ex As AccessViolationException
+        Catch ex As UnauthorizedAccessException
             MsgBox("No se poseen permisos para añadir permisos al usuario " & ex.Message)
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al conceder el permiso al usuario se viola una restricción " & ex.Message)
+        End Try
+
+        Finally
+            target.Dispose()
+            dEntry.Dispose()
         End Try
 
     End Sub
