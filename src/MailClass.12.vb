@@ -191,6 +191,7 @@ Partial Public Class MailClass
         ' Only the first match is used; with no match, Item(0) throws before anything is read or
         ' written.
         DE = New DirectoryEntry(ResultPtrc.Item(0).Path) 'my new object directory base DN 
+        ResultPtrc.Dispose()
 
         DE.Username = WindowsApplication1.Settings.adminLogon
         DE.Password = WindowsApplication1.Settings.adminPassword
@@ -203,31 +204,44 @@ Partial Public Class MailClass
         Dacl = Secure.DiscretionaryAcl()
         Ace = CreateObject("AccessControlEntry")
 
-        ' Only existing entries are edited and none is added, so for a user with no entry the
-        ' rights are written back unchanged.
+        Dim trust As String = GetTrustee(User)
+        Dim type
+        If Allow Then
+            type = 0
+        Else
+            type = 1
+        End If
+        Dim encontrado As Boolean = False
+
+        ' Entries of the same type for the trustee get the right added to their mask; when there
+        ' is none, a new entry is added.
         For Each Ace In Dacl
-            ' The trustee is matched by substring of its text, unlike the exact comparison in the
-            ' removal methods.
-            If Ace.trustee.contains(User) Then
-
-                If Allow Then
-                    ' The mask is replaced, not combined: an entry holding &H20000 given "Acceso
-                    ' total al buzón" ends with &H1 only.
-                    Ace.AccessMask = access
-                    Ace.AceType = 0
-                Else
-                    Ace.AccessMask = access
-                    Ace.AceType = 1
+            ' The trustee is matched exactly, as in the removal methods.
+            If Ace.trustee = trust Then
+                If Ace.AceType = type Then
+                    Ace.AccessMask = Ace.AccessMask Or access
+                    encontrado = True
                 End If
-
             End If
         Next
+        If Not encontrado AndAlso access IsNot Nothing Then
+            Ace = CreateObject("AccessControlEntry")
+            Ace.Trustee = trust
+            Ace.AccessMask = access
+            Ace.AceType = type
+            Ace.AceFlags = 2
+            Ace.Flags = 1
+            Dacl.AddAce(Ace)
+        End If
         Secure.DiscretionaryAcl = Dacl  'reasignamos los permisos, del buzon, del usuario
         ' The rights are reassigned to MailboxRights before the commit so the entry carries them
         ' when saved.
         ExchangeInfo.MailboxRights = Secure
         ' There is no handler here, so a failed commit raises to the caller.
         DE.CommitChanges()  'aplicar cambios
+        DE.Dispose()
+        Search.Dispose()
+        objRoot.Dispose()
 
 
     End Sub
@@ -292,16 +306,24 @@ Partial Public Class MailClass
         End If
 
         Dim trustee As String = GetTrustee(User)
+        Dim quitar As New List(Of Object)
         For Each Ace In Dacl
             If Ace.trustee = trustee Then
-                ' Any overlap of bits selects the entry, so "Permisos de lectura" (&H20000)
-                ' matches an entry with mask &H30000 and removes it whole.
+                ' Any overlap of bits selects the entry; only the requested bits are cleared, and
+                ' the entry is removed when no bits remain.
                 If Ace.accessMask And access Then
                     If Ace.AceType = type Then
-                        Dacl.RemoveAce(Ace)
+                        If (Ace.accessMask And Not access) = 0 Then
+                            quitar.Add(Ace)
+                        Else
+                            Ace.accessMask = Ace.accessMask And Not access
+                        End If
                     End If
                 End If
             End If
+        Next
+        For Each Ace In quitar
+            Dacl.RemoveAce(Ace)
         Next
 
         Secure.DiscretionaryAcl = Dacl  'reasignamos los permisos, del buzon, del usuario
@@ -407,6 +429,7 @@ Partial Public Class MailClass
 
         Dim trust As String
         trust = GetTrustee(User)
+        Dim quitar As New List(Of Object)
         For Each Ace In Dacl
             If Ace.trustee = trust Then
                 ' 983551 is &HF01FF in decimal, so "Control total" removes only entries whose mask
@@ -414,7 +437,7 @@ Partial Public Class MailClass
                 If access = 983551 Then
                     If Ace.accessMask = access Then
                         If Ace.AceType = type Then
-                            Dacl.RemoveAce(Ace)
+                            quitar.Add(Ace)
                         End If
                     End If
                 Else
@@ -422,11 +445,14 @@ Partial Public Class MailClass
                     ' whose mask is only &H10.
                     If Ace.accessMask And access Then
                         If Ace.AceType = type Then
-                            Dacl.RemoveAce(Ace)
+                            quitar.Add(Ace)
                         End If
                     End If
                 End If
             End If
+        Next
+        For Each Ace In quitar
+            Dacl.RemoveAce(Ace)
         Next
         Secure.DiscretionaryAcl = Dacl
         DE.Properties("ntSecurityDescriptor").Value = Secure
@@ -467,10 +493,14 @@ Partial Public Class MailClass
         Dim trust As String
         trust = GetTrustee(User)
         ' Every entry for the trustee is removed, whatever its type or mask.
+        Dim quitar As New List(Of Object)
         For Each Ace In Dacl
             If Ace.trustee = trust Then
-                Dacl.RemoveAce(Ace)
+                quitar.Add(Ace)
             End If
+        Next
+        For Each Ace In quitar
+            Dacl.RemoveAce(Ace)
         Next
 
         Secure.DiscretionaryAcl = Dacl
