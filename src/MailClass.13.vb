@@ -19,6 +19,7 @@ Partial Class MailClass
         Dim users2 As New List(Of String)
         ' Only the first match is used, so logonU is expected to name a single account.
         Dim group As New DirectoryServices.DirectoryEntry(results(0).Path)
+        results.Dispose()
         group.Username = adminLogon
         group.Password = adminPassword
         group.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
@@ -48,7 +49,7 @@ Partial Class MailClass
         Try
             ' Save changes to property
             group.CommitChanges()
-        Catch ex1 As System.AccessViolationException
+        Catch ex1 As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al usuario " & User & ex1.Message())
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar los permisos al usuario " & User & " se viola una restricción " & ex.Message())
@@ -264,7 +265,7 @@ Partial Class MailClass
             End If
         End If
         If guid = "public" Then
-            objectTypeGuid = "{E48C0154-BCF8-11D1-8702-00C04FB96050}"
+            objectTypeGuid = "{E48D0154-BCF8-11D1-8702-00C04FB96050}"
             If tipo = "Allow" Then
                 aceT = 5
             Else
@@ -327,6 +328,8 @@ Partial Class MailClass
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar el permiso al usuario se viola una restricción " & ex.Message())
         End Try
+        Group.Dispose()
+        Users.Dispose()
 
 
     End Sub
