@@ -77,6 +77,11 @@ Partial Public Class MailClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
+        Resultados.Dispose()
+        ResultsEntry.Dispose()
+        searcher.Dispose()
+        entry.Dispose()
+        If Acl Is Nothing Then Return retorno
 
         Ace = CreateObject("AccessControlEntry")
         If tipo = "Allow" Then
@@ -175,6 +180,12 @@ Partial Public Class MailClass
         userArray = user2.Split("@")
         userArray2 = userArray(1).Split(".")
         userADs = UCase(userArray2(0)) & "\" & userArray(0)
+        SearchResultGroup.Dispose()
+        Resultados.Dispose()
+        ResultsEntry.Dispose()
+        searcherGroup.Dispose()
+        entry.Dispose()
+        If Acl Is Nothing Then Return retorno
 
         For Each Ace In Acl
             If (Ace.trustee = userADs) Then
@@ -297,6 +308,12 @@ Partial Public Class MailClass
         Catch ex As MissingFieldException
             MsgBox("Error al añadir los permisos al administrador, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
+        SearchResultGroup.Dispose()
+        Resultados.Dispose()
+        ResultsEntry.Dispose()
+        entry2.Dispose()
+        searcherGroup.Dispose()
+        entry.Dispose()
 
     End Sub
 
