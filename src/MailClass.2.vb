@@ -6,7 +6,7 @@ Partial Public Class MailClass
     ' Purpose: Da permisos de email a un grupo.
     Public Shared Sub Group_MailEnable(ByVal GName As String, ByVal AdminGroup As String, ByVal GroupAlias As String)
 
-        ' Errors outside the commit only reach the console, so the user sees no message for them.
+        ' Errors outside the commit are written to the console and shown to the user.
         Try
             ' Primero obtener el nombre de ruta del grupo
             Dim entry2 As New DirectoryEntry
@@ -16,7 +16,7 @@ Partial Public Class MailClass
             entry2.Password = Settings.adminPassword
             ' Delegation allows the server to use these credentials on other servers when it
             ' handles the request.
-            entry2.AuthenticationType = AuthenticationTypes.Delegation
+            entry2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             mySearcher1 = New DirectorySearcher
             mySearcher1.SearchRoot = entry2
@@ -30,8 +30,14 @@ Partial Public Class MailClass
                 ruta = resultado1(0).Path
             Else
                 MsgBox("El grupo no existe")
+                resultado1.Dispose()
+                mySearcher1.Dispose()
+                entry2.Dispose()
                 Return
             End If
+            resultado1.Dispose()
+            mySearcher1.Dispose()
+            entry2.Dispose()
 
             Dim objRootDSE As New DirectoryEntry("LDAP://RootDSE")
 
@@ -57,13 +63,23 @@ Partial Public Class MailClass
                 For i = 0 To resultado3.Count - 1
                     ' Admin groups are compared by cn. If several share the same cn, the last one
                     ' in the results wins.
-                    If AdminGroup = resultado3(i).GetDirectoryEntry.Properties("cn").Value.ToString Then
-                        CompleteDN = resultado3(i).GetDirectoryEntry.Properties("legacyExchangeDN").value.ToString
+                    Dim adminEntry As DirectoryEntry = resultado3(i).GetDirectoryEntry
+                    If AdminGroup = adminEntry.Properties("cn").Value.ToString Then
+                        CompleteDN = adminEntry.Properties("legacyExchangeDN").value.ToString
                     End If
+                    adminEntry.Dispose()
                 Next
+                If CompleteDN Is Nothing Then MsgBox("Error con el Grupo Administrativo")
             Else
-                ' Execution continues after this message.
+                ' The procedure stops after this message.
                 MsgBox("Error con el Grupo Administrativo")
+            End If
+            resultado3.Dispose()
+            DS.Dispose()
+            DE.Dispose()
+            objRootDSE.Dispose()
+            If CompleteDN Is Nothing Then
+                Return
             End If
             'Asignar atributos legacyExchangeDN y mailNickname
 
@@ -91,16 +107,19 @@ Partial Public Class MailClass
                 ' Only these three exception types show a message. Any other exception from the
                 ' commit reaches the outer Catch.
                 entry.CommitChanges()
-            Catch objError As System.AccessViolationException
+            Catch objError As System.UnauthorizedAccessException
                 MsgBox("Error al habilitar el correo del nuevo grupo, No tiene permisos para poder hacerlo " & objError.Message)
             Catch objError As System.ArgumentNullException
                 MsgBox("Error al habilitar el correo del nuevo grupo, No se pueden introducir argumentos nulos " & objError.Message)
             Catch objError As System.FormatException
                 MsgBox("Error al habilitar el correo del nuevo grupo, El formato de los datos no es el adecuado " & objError.Message)
             End Try
+            entry.Dispose()
+            group.Dispose()
 
         Catch ex As Exception
             Console.WriteLine(ex)
+            MsgBox("Error al habilitar el correo del grupo " & ex.Message)
         End Try
 
     End Sub
@@ -110,7 +129,7 @@ Partial Public Class MailClass
     ' Purpose: elimina los permisos de correo electrónico de un grupo.
     Public Shared Sub Group_MailDisable(ByVal GName As String)
 
-        ' Errors outside the commit are written to the console only, not shown to the user.
+        ' Errors outside the commit are written to the console and shown to the user.
         Try
             ' First get the group path
             Dim entry2 As New DirectoryEntry
@@ -132,8 +151,14 @@ Partial Public Class MailClass
                 ruta = resultado1(0).Path
             Else
                 MsgBox("El grupo no existe")
+                resultado1.Dispose()
+                mySearcher.Dispose()
+                entry2.Dispose()
                 Return
             End If
+            resultado1.Dispose()
+            mySearcher.Dispose()
+            entry2.Dispose()
             Dim entry As New DirectoryEntry(ruta)
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
@@ -155,9 +180,11 @@ Partial Public Class MailClass
             Catch objError As System.FormatException
                 MsgBox("Error al deshabilitar el correo del nuevo grupo, El formato de los datos no es el adecuado " & objError.Message)
             End Try
+            entry.Dispose()
 
         Catch ex As Exception
             Console.WriteLine(ex)
+            MsgBox("Error al deshabilitar el correo del grupo " & ex.Message)
 
         End Try
     End Sub
@@ -183,11 +210,17 @@ Partial Public Class MailClass
         Dim resultado1 As SearchResultCollection = mySearcher.FindAll
 
         ' One or more matches gives True, so duplicates across objects are not detected.
-        If resultado1.Count > 0 Then
-            Return True
-        Else
-            Return False
-        End If
+        Try
+            If resultado1.Count > 0 Then
+                Return True
+            Else
+                Return False
+            End If
+        Finally
+            resultado1.Dispose()
+            mySearcher.Dispose()
+            entry.Dispose()
+        End Try
 
     End Function
 
@@ -500,6 +533,7 @@ Partial Public Class MailClass
 
         Finally
             de.Dispose()
+            deUser1.Dispose()
             deUser.Dispose()
             deSearch.Dispose()
             sr = Nothing
