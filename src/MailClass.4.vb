@@ -39,7 +39,7 @@ Partial Public Class MailClass
             ' running the tool.
             ADEntry.Username = Settings.adminLogon
             ADEntry.Password = Settings.adminPassword
-            ADEntry.AuthenticationType = AuthenticationTypes.Delegation
+            ADEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
 
             Dim newAuthList As New List(Of String)
             For Each user As String In ADEntry.Properties("authOrig")
@@ -61,7 +61,7 @@ Partial Public Class MailClass
 
                 ADEntry.CommitChanges()
 
-            Catch eAccess As System.AccessViolationException
+            Catch eAccess As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para quitar el usuario al conjunto de los que se pueden recibir mensajes " & eAccess.Message)
 
             Catch eFormat As System.FormatException
@@ -158,6 +158,7 @@ Partial Public Class MailClass
             ADEntry.Dispose()
             connection.Dispose()
             ADsearcher.Dispose()
+            ADEntry2.Dispose()
 
             sResult = Nothing
         End Try
@@ -257,16 +258,15 @@ Partial Public Class MailClass
             ADsearcher.PropertiesToLoad.Add("unauthOrig")
             sResult = ADsearcher.FindOne()
 
-            ADEntry = sResult.GetDirectoryEntry()
-            ADEntry.Username = Settings.adminLogon
-            ADEntry.Password = Settings.adminPassword
-            ADEntry.AuthenticationType = AuthenticationTypes.Delegation
-
             If sResult Is Nothing Then
                 ' Returning here still runs the Finally block, so the entries and searcher are
                 ' disposed.
                 Return False
             Else
+                ADEntry = sResult.GetDirectoryEntry()
+                ADEntry.Username = Settings.adminLogon
+                ADEntry.Password = Settings.adminPassword
+                ADEntry.AuthenticationType = AuthenticationTypes.Delegation
 
 
                 ADEntry = sResult.GetDirectoryEntry()
