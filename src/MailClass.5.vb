@@ -38,7 +38,7 @@ Partial Public Class MailClass
             ' account.
             userEntry.Password = Settings.adminPassword
             ' Perform delegation
-            userEntry.AuthenticationType = AuthenticationTypes.Delegation
+            userEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
 
             ' Change the value
             If size = -1 Then
@@ -97,7 +97,7 @@ Partial Public Class MailClass
             userEntry.Username = Settings.adminLogon
             userEntry.Password = Settings.adminPassword
             ' Perform delegation
-            userEntry.AuthenticationType = AuthenticationTypes.Delegation
+            userEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
 
             ' Change the value
             userEntry.Properties("mDBUseDefaults").Value = useDefaults
@@ -143,7 +143,7 @@ Partial Public Class MailClass
             userEntry.Username = Settings.adminLogon
             userEntry.Password = Settings.adminPassword
             ' Perform delegation
-            userEntry.AuthenticationType = AuthenticationTypes.Delegation
+            userEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
 
             ' Change the value
             userEntry.Properties("mDBStorageQuota").Value = warningLimit
@@ -189,7 +189,7 @@ Partial Public Class MailClass
             userEntry.Username = Settings.adminLogon
             userEntry.Password = Settings.adminPassword
             ' Perform delegation
-            userEntry.AuthenticationType = AuthenticationTypes.Delegation
+            userEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
 
             ' Change the value
             userEntry.Properties("mDBOverQuotaLimit").Value = deniedSendLimit
@@ -237,7 +237,7 @@ Partial Public Class MailClass
             userEntry.Username = Settings.adminLogon
             userEntry.Password = Settings.adminPassword
             ' Perform delegation
-            userEntry.AuthenticationType = AuthenticationTypes.Delegation
+            userEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
 
             ' Change the value
             userEntry.Properties("mDBOverHardQuotaLimit").Value = deniedSendAndReceiveLimit
@@ -281,10 +281,17 @@ Partial Public Class MailClass
         Dim resultados As DirectoryServices.SearchResultCollection = Searcher.FindAll
         Dim Lista As New List(Of String)
 
-        ' Only the first match is used, and an empty result throws here, outside the Try, so the
-        ' caller receives the error. GetObject returns a late-bound ADSI object, which is how
+        ' Only the first match is used, and an empty result throws here, outside the Catch handlers,
+        ' so the caller receives the error. GetObject returns a late-bound ADSI object, which is how
         ' MailboxRights is reached; DirectoryEntry does not expose that property.
-        Dim miCursor = GetObject(resultados.Item(0).Path)
+        Dim miCursor
+        Try
+            miCursor = GetObject(resultados.Item(0).Path)
+        Finally
+            resultados.Dispose()
+            Searcher.Dispose()
+            objRootDSE.Dispose()
+        End Try
         Dim usuario
         Try
             ' Reads the mailbox permissions, not the permissions on the directory object.
@@ -374,7 +381,14 @@ Partial Public Class MailClass
         Dim resultados As DirectoryServices.SearchResultCollection = Searcher.FindAll
         Dim Lista As New List(Of String)
 
-        Dim miCursor = GetObject(resultados.Item(0).Path)
+        Dim miCursor
+        Try
+            miCursor = GetObject(resultados.Item(0).Path)
+        Finally
+            resultados.Dispose()
+            Searcher.Dispose()
+            objRootDSE.Dispose()
+        End Try
         Dim usuario
         Try
             ' The ADSI security descriptor object has the same DiscretionaryAcl shape as
