@@ -25,6 +25,9 @@ Partial Public Class MailClass
         ' Only the first match is used. If no account matches, Item(0) fails before any rights are
         ' read or changed.
         Dim deUser As New DirectoryEntry(srcAllResults.Item(0).Path)
+        srcAllResults.Dispose()
+        dirSearch.Dispose()
+        dirEntry.Dispose()
         deUser.Username = Settings.adminLogon
         deUser.Password = Settings.adminPassword
         deUser.AuthenticationType = AuthenticationTypes.Delegation
@@ -33,10 +36,14 @@ Partial Public Class MailClass
         SD = objUser.MailboxRights
         DACL = SD.DiscretionaryAcl
         ACE = CreateObject("AccessControlEntry")
+        Dim acesToRemove As New List(Of Object)
         For Each ACE In DACL
             If Not ACE.trustee.contains("SELF") Then
-                DACL.RemoveAce(ACE)
+                acesToRemove.Add(ACE)
             End If
+        Next
+        For Each ACE In acesToRemove
+            DACL.RemoveAce(ACE)
         Next
 
         ' The trimmed DACL has to be put back into the descriptor, and the descriptor back into
@@ -63,6 +70,8 @@ Partial Public Class MailClass
             MsgBox("Error al eliminar los permisos,  acceder a al ubicación física del dato en el large integer " & ex_FieldAccesss.Message)
         Catch ex_md As MissingFieldException
             MsgBox("Error al eliminar los permisos, al acceder a al ubicación física del dato, no existe " & ex_md.Message)
+        Finally
+            deUser.Dispose()
         End Try
     End Sub
 
@@ -85,6 +94,9 @@ Partial Public Class MailClass
         ' GetObject binds without the admin logon that was set on the searcher, so the descriptor
         ' is read with the caller's own credentials.
         Dim UserEntry As Object = GetObject(srcAllResults.Item(0).Path)
+        srcAllResults.Dispose()
+        dirSearch.Dispose()
+        dirEntry.Dispose()
         SD = UserEntry.Get("ntSecurityDescriptor")
         DACL = SD.DiscretionaryAcl
         For Each ACE In DACL
@@ -150,6 +162,9 @@ Partial Public Class MailClass
         End If
         Dim MasterEntry, MasterSecurityDescriptor As Object
         MasterEntry = GetObject(srcAllResults.Item(0).Path)
+        srcAllResults.Dispose()
+        dirSearch.Dispose()
+        dirEntry.Dispose()
         ' If a listed exception is caught here, MasterSecurityDescriptor is still unset when the
         ' DACL is read below.
         Try
