@@ -67,6 +67,9 @@ Partial Public Class MailClass
         Catch ex As System.MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
+        If ntSD Is Nothing Then
+            Return AcePermision
+        End If
 
         DACL = ntSD.DiscretionaryAcl 'Paso 3: Obtener el array (DACL)
         ace = CreateObject("AccessControlEntry") 'Paso 4: Iterar
