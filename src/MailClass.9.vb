@@ -242,7 +242,11 @@ Partial Public Class MailClass
         End If
 
         ' Only the first match is used. If nothing matches, indexing the empty collection throws.
-        objDirectoryEntry = New DirectoryEntry(objUserPrincipalSearchResultCollection(0).Path)
+        Try
+            objDirectoryEntry = New DirectoryEntry(objUserPrincipalSearchResultCollection(0).Path)
+        Finally
+            objUserPrincipalSearchResultCollection.Dispose()
+        End Try
         objDirectoryEntry.Username = adminLogon
         objDirectoryEntry.Password = adminPassword
         objDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
