@@ -36,7 +36,7 @@ Partial Public Class MailClass
             src = New DirectoryEntry()
             src.Username = Settings.adminLogon
             src.Password = Settings.adminPassword
-            src.AuthenticationType = AuthenticationTypes.Delegation
+            src.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             ssrc = New DirectorySearcher()
             ssrc.SearchRoot = src
             ssrc.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilter(UName) + "))"
@@ -48,6 +48,7 @@ Partial Public Class MailClass
                 user = results2(0).Path
             Else
                 MsgBox("El usuario no existe")
+                Return
             End If
 
             Dim mailboxstore As String
@@ -99,6 +100,10 @@ Partial Public Class MailClass
             ' msExchMailboxGuid is only present once the account has a mailbox, so an existing
             ' mailbox is never created twice.
             If ent.Properties("msExchMailboxGuid").Value Is Nothing Then
+                If String.IsNullOrEmpty(mailboxstore) Then
+                    MsgBox("Error con el Mailbox")
+                    Return
+                End If
                 If ent.Properties("displayName").Value Is Nothing Then
                     ' displayName is added on ent, which is only written by the CommitChanges
                     ' after this block, after CreateMailbox has committed its own entry.
@@ -128,7 +133,7 @@ Partial Public Class MailClass
             End If
             Try
                 ent.CommitChanges()
-            Catch ax As System.AccessViolationException
+            Catch ax As System.UnauthorizedAccessException
                 MsgBox("Error al crear el buzón del usuario, no tiene permisos para hacerlo, No tiene permisos para poder hacerlo " & ax.Message)
             Catch ax As System.ArgumentNullException
                 MsgBox("Error al crear el buzón del usuario, no tiene permisos para hacerlo, No se pueden introducir argumentos nulos " & ax.Message)
@@ -136,9 +141,9 @@ Partial Public Class MailClass
                 MsgBox("Error al crear el buzón del usuario, no tiene permisos para hacerlo, El formato de los datos no es el adecuado " & fx.Message)
             End Try
         Catch e As Exception
-            ' Any exception other than the three handled around the commits ends here and is only
-            ' written to the console; no message box is shown.
-            Console.WriteLine(e)
+            ' Any exception other than the three handled around the commits ends here and is
+            ' shown in a message box.
+            MsgBox(e.Message & vbNewLine & e.ToString)
         End Try
     End Sub
     Public Shared Sub ModifyNickName(ByVal User As String, ByVal NicKName As String)
@@ -155,9 +160,12 @@ Partial Public Class MailClass
         Dim myUserSearchResult As SearchResult = myDirectorySearcher.FindOne
         'Si hay resultados
         If myUserSearchResult IsNot Nothing Then
-            ' This entry has no Username or Password set, so the commit runs with the current
-            ' user's credentials, not the admin logon.
+            ' The admin logon is set on this entry, so the commit runs with the admin
+            ' credentials, not the current user's.
             Dim myUser As New DirectoryEntry(myUserSearchResult.Path)
+            myUser.Username = Settings.adminLogon
+            myUser.Password = Settings.adminPassword
+            myUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             'Comprobamos que el usuario tenga mail
             If myUser.Properties("homemdb").Value IsNot Nothing Then
 
@@ -325,6 +333,10 @@ Partial Public Class MailClass
                 Next
             Else
                 MsgBox("Error con el Mailbox")
+            End If
+            If String.IsNullOrEmpty(mailboxstore) Then
+                MsgBox("Error con el Mailbox")
+                Return False
             End If
 
             Dim mbstorent As New DirectoryEntry(mailboxstore)
