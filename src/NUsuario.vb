@@ -36,7 +36,7 @@ Public Class NUsuario
         ' visible, or this chain picks the wrong step.
         If NamePanel.Visible = True Then
             Dim nombre As String = NameTextBox.Text
-            If ComputerExists(nombre) Then
+            If ComputerExists(nombre) OrElse ComputerExists(nombre + "$") Then
                 MsgBox("El nombre de equipo ya existe en el dominio." & vbCrLf & "Elija otro e intentelo de nuevo.", MsgBoxStyle.Exclamation, "Nuevo usuario")
             Else
                 NamePanel.Dock = DockStyle.None
@@ -162,10 +162,11 @@ Public Class NUsuario
                 ' The same "$"-suffixed name goes to CreateComputer, ComputerExists,
                 ' RightsComputer and SetComputerProperty, so all four calls must build it the same
                 ' way.
-                Call CreateComputer(NameTextBox.Text + "$", DN_OU)
+                If Not ComputerExists(NameTextBox.Text + "$") Then Call CreateComputer(NameTextBox.Text + "$", DN_OU)
             Catch ex As Exception When NameTextBox.Text = ""
                 MsgBox("Error al crear un nuevo equipo, el nombre del equipo no puede ser vacío " & ex.Message)
                 mensaje += vbCrLf & "Error: al crear un nuevo equipo, el nombre del equipo no puede ser vacío " & ex.Message
+                NextButton.Text = "Siguiente >"
                 HayError = True
                 NamePanel.Visible = True
                 NamePanel.Dock = DockStyle.Fill
@@ -176,6 +177,7 @@ Public Class NUsuario
             Catch ex As Exception When DN_OU = ""
                 MsgBox("Error al crear un nuevo equipo, la dirección en la que crear el equipo no puede ser vacío " & ex.Message)
                 mensaje += vbCrLf & "Error: al crear un nuevo equipo, la dirección en la que crear el equipo no puede ser vacío " & ex.Message
+                NextButton.Text = "Siguiente >"
                 HayError = True
                 NamePanel.Visible = True
                 NamePanel.Dock = DockStyle.Fill
@@ -186,6 +188,7 @@ Public Class NUsuario
             Catch ex As Exception
                 MsgBox("Error al crear un nuevo equipo " & ex.Message)
                 mensaje += vbCrLf & "Error: al crear un nuevo equipo " & ex.Message
+                NextButton.Text = "Siguiente >"
                 HayError = True
                 NamePanel.Visible = True
                 NamePanel.Dock = DockStyle.Fill
@@ -217,6 +220,7 @@ Public Class NUsuario
                     Catch ex As Exception When administrador = ""
                         MsgBox("Error al conceder permisos de administrador sobre el equipo a un objeto, el objeto al que conceder permisos de administración sobre el equipo no puede ser vacío " & ex.Message)
                         mensaje += vbCrLf & "Error: al conceder permisos de administrador sobre el equipo a un objeto, el objeto al que conceder permisos de administración sobre el equipo no puede ser vacío " & ex.Message
+                        ResumePanel.Visible = False
                         HayError = True
                         NamePanel.Dock = DockStyle.None
                         ManagedByPanel.Dock = DockStyle.Fill
@@ -226,6 +230,7 @@ Public Class NUsuario
                     Catch ex As Exception
                         MsgBox("Error al conceder permisos de administrador sobre el equipo a un objeto " & ex.Message)
                         mensaje += vbCrLf & "Error: al conceder permisos de administrador sobre el equipo a un objeto " & ex.Message
+                        ResumePanel.Visible = False
                         HayError = True
                         NamePanel.Dock = DockStyle.None
                         ManagedByPanel.Dock = DockStyle.Fill
@@ -251,6 +256,7 @@ Public Class NUsuario
                     Catch ex As Exception When GUIDTextBox.Text = ""
                         MsgBox("Error al asignar el GUID al equipo, el GUID del equipo no puede ser vacío " & ex.Message)
                         mensaje += vbCrLf & "Error: al asignar el GUID al equipo, el GUID del equipo no puede ser vacío " & ex.Message
+                        ResumePanel.Visible = False
                         HayError = True
                         NamePanel.Dock = DockStyle.None
                         ManagedByPanel.Dock = DockStyle.Fill
@@ -260,6 +266,7 @@ Public Class NUsuario
                     Catch ex As Exception
                         MsgBox("Error al asignar el GUID al equipo " & ex.Message)
                         mensaje += vbCrLf & "Error: al asignar el GUID al equipo " & ex.Message
+                        ResumePanel.Visible = False
                         HayError = True
                         NamePanel.Dock = DockStyle.None
                         ManagedByPanel.Dock = DockStyle.Fill
@@ -275,6 +282,7 @@ Public Class NUsuario
             End If
             ' The account is missing, so nothing is logged and HayError decides whether the form
             ' stays open.
+            HayError = True
             MsgBox("Error al crear al equipo.")
             crearequipo = False
 
