@@ -138,8 +138,8 @@ Public Class NuevoEquipo
     Private Sub ChangeButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChangeButton.Click
         Añadir.Solo("usergroup")
         Añadir.ShowDialog()
-        administrador = Añadir.logU
-        If administrador <> "" Then
+        If Añadir.logU <> "" Then
+            administrador = Añadir.logU
             UserMTextBox.ReadOnly = False
             UserMTextBox.Text = UserClass.GetUserPropertyRefresh(administrador, "canonicalName")
             If UserMTextBox.Text = "" Then
@@ -263,6 +263,9 @@ Public Class NuevoEquipo
                         MsgBox("Error al conceder permisos de administrador sobre el equipo a un objeto, el objeto al que conceder permisos de administración sobre el equipo no puede ser vacío " & ex.Message)
                         Log = Log + vbNewLine + "Error: al conceder permisos de administrador sobre el equipo a un objeto, el objeto al que conceder permisos de administración sobre el equipo no puede ser vacío " + ex.Message
                         HayError = True
+                        NextButton.Text = "Siguiente >"
+                        ResumePanel.Dock = DockStyle.None
+                        ResumePanel.Visible = False
                         NamePanel.Dock = DockStyle.None
                         ManagedByPanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = True
@@ -273,6 +276,9 @@ Public Class NuevoEquipo
                         MsgBox("Error al conceder permisos de administrador sobre el equipo a un objeto " & ex.Message)
                         Log = Log + vbNewLine + "Error: al conceder permisos de administrador sobre el equipo a un objeto " + ex.Message
                         HayError = True
+                        NextButton.Text = "Siguiente >"
+                        ResumePanel.Dock = DockStyle.None
+                        ResumePanel.Visible = False
                         NamePanel.Dock = DockStyle.None
                         ManagedByPanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = True
@@ -299,6 +305,9 @@ Public Class NuevoEquipo
                         MsgBox("Error al asignar el GUID al equipo, el GUID del equipo no puede ser vacío " & ex.Message)
                         Log = Log + vbNewLine + "Error: al asignar el GUID al equipo, el GUID del equipo no puede ser vacío " + ex.Message
                         HayError = True
+                        NextButton.Text = "Siguiente >"
+                        ResumePanel.Dock = DockStyle.None
+                        ResumePanel.Visible = False
                         NamePanel.Dock = DockStyle.None
                         ManagedByPanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = True
@@ -308,6 +317,9 @@ Public Class NuevoEquipo
                         MsgBox("Error al asignar el GUID al equipo " & ex.Message)
                         Log = Log + vbNewLine + "Error: al asignar el GUID al equipo " + ex.Message
                         HayError = True
+                        NextButton.Text = "Siguiente >"
+                        ResumePanel.Dock = DockStyle.None
+                        ResumePanel.Visible = False
                         NamePanel.Dock = DockStyle.None
                         ManagedByPanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = True
@@ -323,6 +335,7 @@ Public Class NuevoEquipo
                 Resultado = True
             Else
                 MsgBox("Error al crear al equipo.")
+                HayError = True
                 Resultado = False
             End If
             Return Resultado
