@@ -18,6 +18,9 @@ Public Class NuevoGrupo
 
     Private HayError As Boolean = False
 
+    ' True once the group has been created by this wizard, so a retry only repeats the mail step.
+    Private GrupoCreado As Boolean = False
+
 
     Private Sub NuevoGrupo_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Runs on every close: Cancel, a successful finish, or the window's close box.
@@ -179,6 +182,10 @@ Public Class NuevoGrupo
             DomUniversalRadioButton.Enabled = True
         Else ' else lo deshabilitamos
             DomUniversalRadioButton.Enabled = False
+            If DomUniversalRadioButton.Checked Then
+                DomUniversalRadioButton.Checked = False
+                DomLocalRadioButton.Checked = True
+            End If
         End If
     End Sub
 
@@ -221,7 +228,9 @@ Public Class NuevoGrupo
                 Resumen += vbNewLine + "Tipo de grupo:" + TipoGrupo
                 Resumen += vbNewLine + "Comienzo de la creación del grupo..."
                 Try
-                    groupClass.CreateGroup(GroupNameTextBox.Text, DominioGrupo, TipoGrupo, DN_OU)
+                    If Not GrupoCreado Then
+                        groupClass.CreateGroup(GroupNameTextBox.Text, DominioGrupo, TipoGrupo, DN_OU)
+                    End If
 
                 Catch ex As Exception When GroupNameTextBox.Text = ""
                     MsgBox("Error al crear el nuevo grupo, el nombre del grupo no puede ser vacío " & ex.Message)
@@ -287,6 +296,7 @@ Public Class NuevoGrupo
             ' The mail step runs only on that basis.
             If groupClass.GroupExists(GroupNameTextBox.Text) Then
                 Resumen += vbNewLine + "grupo creado correctamente"
+                GrupoCreado = True
                 ' Resumen is logged here, before mail setup, so a later mail error is shown in a
                 ' message box but is not in this log entry.
                 GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", Resumen, False, MessageBoxIcon.Information)
@@ -303,10 +313,14 @@ Public Class NuevoGrupo
                         MsgBox("Error al habilitar el correo al grupo " & ex.Message)
                         Resumen += vbNewLine + "Error: al habilitar el correo al grupo " & ex.Message
                         HayError = True
-                        NamePanel.Dock = DockStyle.Fill
+                        ' The group already exists, so the wizard returns to the mail page and
+                        ' Back is disabled to keep the same name.
+                        NextButton.Text = "Siguiente >"
+                        BackButton.Enabled = False
+                        MailPanel.Dock = DockStyle.Fill
                         ResumePanel.Dock = DockStyle.None
                         ResumePanel.Visible = False
-                        NamePanel.Visible = True
+                        MailPanel.Visible = True
                     End Try
 
                 End If

@@ -182,6 +182,11 @@ Public Class WizardTests
                     w.DomLocalRadioButton.Checked = (i Mod 2 = 0 And i < 4)
                     w.DomGlobalRadioButton.Checked = (i Mod 2 = 1)
                     w.DomUniversalRadioButton.Checked = (i = 4)
+                    If i = 0 Then ' Universal is offered to distribution groups only, and goes when security is chosen again
+                        w.DistributionRadioButton.Checked = True
+                        w.DomUniversalRadioButton.Checked = True
+                        w.SecurityRadioButton.Checked = True
+                    End If
                     w.NextButton.PerformClick()
                     If i = 1 Then
                         w.MailCheckBox.Checked = True
