@@ -41,6 +41,7 @@ Public Class NuevoNombreUsuario
             Else
                 ' Checked before any write so that a rejected name never reaches the directory.
                 If Not checkRejexUName(UserLogNameTextBox.Text) Then
+                    errormod = True
                     MsgBox("El nombre de usuario incluye caracteres no permitidos, no puede contener \/[]:;|=,+*?<>@""")
                 Else
                     Try
@@ -124,6 +125,7 @@ Public Class NuevoNombreUsuario
             MsgBox("El FullName (nombre completo) que se quiere asignar al usuario es el mismo que ya tiene")
         Else
             If Not checkRejexUName(FullNameTextBox.Text) Then
+                errormod = True
                 MsgBox("El nombre de usuario incluye caracteres no permitidos, no puede contener \/[]:;|=,+*?<>@""")
             Else
                 Try
