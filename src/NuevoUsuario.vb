@@ -152,6 +152,8 @@ Public Class NuevoUsuario
                 NextButton.Text = "Siguiente>"
                 NamePanel.Dock = DockStyle.Fill
                 PasswordPanel.Dock = DockStyle.None
+                ResumePanel.Dock = DockStyle.None
+                ResumePanel.Visible = False
                 PasswordPanel.Visible = False
                 NamePanel.Visible = True
                 BackButton.Enabled = False
@@ -189,9 +191,15 @@ Public Class NuevoUsuario
         ElseIf ResumePanel.Visible Then
             NextButton.Text = "Siguiente >"
             ResumePanel.Dock = DockStyle.None
-            MailPanel.Dock = DockStyle.Fill
-            ResumePanel.Visible = False
-            MailPanel.Visible = True
+            If GenericClass.CargarServidoresExch().Count = 0 Then
+                PasswordPanel.Dock = DockStyle.Fill
+                ResumePanel.Visible = False
+                PasswordPanel.Visible = True
+            Else
+                MailPanel.Dock = DockStyle.Fill
+                ResumePanel.Visible = False
+                MailPanel.Visible = True
+            End If
         End If
     End Sub
     ''' <summary>
@@ -805,10 +813,10 @@ Public Class NuevoUsuario
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function checkRejexUName(ByVal strFindin As String) As Boolean
-        ' Rejects \ / [ ] : ; | = , + * ? < @ and the double quote; spaces are allowed. "Ana Ruiz"
+        ' Rejects \ / [ ] : ; | = , + * ? < > @ and the double quote; spaces are allowed. "Ana Ruiz"
         ' matches, "a,b" does not, and an empty string does not because + needs at least one
         ' character.
-        Dim Validate As New Regex("^([^\\/\[\]:;\|=,\+\*\?<@""])+$")
+        Dim Validate As New Regex("^([^\\/\[\]:;\|=,\+\*\?<>@""])+$")
         If Validate.IsMatch(strFindin) = True Then
             Return True
         Else
