@@ -208,7 +208,7 @@ Partial Public Class PropiedadesEquipo
 
                     ' Removes the group's own segment to leave its containing folder. For example,
                     ' "dominio/Grupos/Ventas" for group "Ventas" becomes "dominio/Grupos".
-                    line(1) = path.Replace("/" & grupos.Item(i), "")
+                    line(1) = If(path.EndsWith("/" & grupos.Item(i), StringComparison.Ordinal), path.Substring(0, path.Length - grupos.Item(i).Length - 1), path)
                     gr = New ListViewItem(line)
 
                     GroupsListView.Items.Add(gr)
@@ -220,7 +220,7 @@ Partial Public Class PropiedadesEquipo
             ReDim linea_primario(1)
             linea_primario(0) = primario
             path = groupClass.getGroupadress(primario)
-            linea_primario(1) = path.Replace("/" & primario, "")
+            linea_primario(1) = If(path.EndsWith("/" & primario, StringComparison.Ordinal), path.Substring(0, path.Length - primario.Length - 1), path)
             gr = New ListViewItem(linea_primario)
             GroupsListView.Items.Add(gr)
             ' Only the last row, the primary group, gets this colour, which sets it apart from the
@@ -323,20 +323,11 @@ Partial Public Class PropiedadesEquipo
         Try
             'Cuándo se ha creado el objeto
             Dim date_objeto As Date
-            ' The stored value is adjusted by a fixed offset before display. For example, 10:00
-            ' becomes 12:00 when the local zone reports daylight saving time for that date, and
-            ' 11:00 otherwise.
+            ' The stored UTC time is converted to the local time of the machine running the form,
+            ' with its daylight saving offset for that date.
             date_objeto = GenericClass.GetDateProperty(Equipo, "WhenCreated")
             Dim zone As TimeZone = TimeZone.CurrentTimeZone
-            ' The daylight saving check is made on the unadjusted value, using the local time zone
-            ' of the machine running the form.
-            If zone.IsDaylightSavingTime(date_objeto) Then
-                'Check if one hour has to be added or subtracted from GMT
-                date_objeto = date_objeto.AddHours(2)
-
-            Else
-                date_objeto = date_objeto.AddHours(1)
-            End If
+            date_objeto = zone.ToLocalTime(DateTime.SpecifyKind(date_objeto, DateTimeKind.Utc))
             ' Date to String conversion uses the current culture's date and time format.
             WhenCreatedLabel.Text = date_objeto
         Catch ex As Exception
@@ -359,18 +350,10 @@ Partial Public Class PropiedadesEquipo
         Try
             'Cuándo se ha modificado el objeto
             Dim date_objeto As Date
-            ' Same fixed offset as the creation date: two hours under local daylight saving time,
-            ' one hour otherwise.
+            ' The same conversion to local time as for the creation date.
             date_objeto = GenericClass.GetDateProperty(Equipo, "WhenChanged")
             Dim zone As TimeZone = TimeZone.CurrentTimeZone
-
-            If zone.IsDaylightSavingTime(date_objeto) Then
-                'Check if one hour has to be added or subtracted from GMT
-                date_objeto = date_objeto.AddHours(2)
-
-            Else
-                date_objeto = date_objeto.AddHours(1)
-            End If
+            date_objeto = zone.ToLocalTime(DateTime.SpecifyKind(date_objeto, DateTimeKind.Utc))
             WhenChangedLabel.Text = date_objeto
 
 
