@@ -94,6 +94,7 @@ Partial Public Class PropiedadesEquipo
                 'ahora buscamos los permisos que corresponden con cada objeto para poder tildarlos.
 
                 i = 0
+                If UsersGroupsListView.Items.Count > 0 Then
                 Dim todos(19) As allowDeny
 
                 For n = 0 To 19
@@ -167,6 +168,7 @@ Partial Public Class PropiedadesEquipo
                         PermisListView.Items(j).SubItems(2).ForeColor = Color.Black
                     End If
                 Next
+                End If
                 PrimeraSeguridad = False
                 Me.Cursor = Cursors.Default
             End If  'If de PrimeraSeg
@@ -236,11 +238,16 @@ Partial Public Class PropiedadesEquipo
             'miramos que no lo tenga ya para no meterlo dos veces
             Dim grupos As List(Of String) = New List(Of String)
             ' The duplicate check compares against the groups GetComputerGroups returns for
-            ' Equipo, not against rows already in GroupsListView.
+            ' Equipo and against rows already in GroupsListView.
             grupos = GenericClass.GetComputerGroups(Equipo)
             existe = False
             For i = 0 To grupos.Count - 1
                 If grupos(i) = Objeto Then
+                    existe = True
+                End If
+            Next
+            For Each lvItem As ListViewItem In GroupsListView.Items
+                If lvItem.SubItems(0).Text = Objeto Then
                     existe = True
                 End If
             Next
@@ -253,10 +260,10 @@ Partial Public Class PropiedadesEquipo
                 MsgBox("El usuario ya pertenece a ese grupo")
             ElseIf Objeto <> "" Then
 
-                ' Removes every occurrence of "/" plus the group name. For example,
+                ' Removes a trailing "/" plus the group name. For example,
                 ' "dom/Equipos/Ventas" with Objeto "Ventas" gives "dom/Equipos", which becomes the
                 ' second column.
-                Dim NURE As String = GrupoP.Replace("/" & Objeto, "")
+                Dim NURE As String = If(GrupoP.EndsWith("/" & Objeto, StringComparison.Ordinal), GrupoP.Substring(0, GrupoP.Length - Objeto.Length - 1), GrupoP)
 
                 Dim nuevoitem(1) As String
                 nuevoitem(0) = Objeto
