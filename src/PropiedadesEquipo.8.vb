@@ -140,7 +140,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                     If TodosPermisos(veces).perms(fil).deny = True Then
                         PermisListView.Items(fil).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(veces).perms(fil).fijoA Then
+                        If TodosPermisos(veces).perms(fil).fijoD Then
                             PermisListView.Items(fil).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(fil).SubItems(2).ForeColor = Color.Black
@@ -165,7 +165,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                     If TodosPermisos(veces).perms(fil).deny = True Then
                         PermisListView.Items(fil).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(veces).perms(fil).fijoA Then
+                        If TodosPermisos(veces).perms(fil).fijoD Then
                             PermisListView.Items(fil).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(fil).SubItems(2).ForeColor = Color.Black
@@ -281,7 +281,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                     If TodosPermisos(veces).perms(fil).deny = True Then
                         PermisListView.Items(fil).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(veces).perms(fil).fijoA Then
+                        If TodosPermisos(veces).perms(fil).fijoD Then
                             PermisListView.Items(fil).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(fil).SubItems(2).ForeColor = Color.Black
@@ -306,7 +306,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                     If TodosPermisos(veces).perms(fil).deny = True Then
                         PermisListView.Items(fil).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(veces).perms(fil).fijoA Then
+                        If TodosPermisos(veces).perms(fil).fijoD Then
                             PermisListView.Items(fil).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(fil).SubItems(2).ForeColor = Color.Black
