@@ -18,8 +18,8 @@ Partial Public Class PropiedadesGrupo
         GotTheCell = WhichCell(PermisListView, e.X, e.Y)
         ' Inherited entries are drawn in DarkGray, so a click on a grey cell changes nothing. Only
         ' a permission that is both set and inherited is greyed, so an unset inherited one can
-        ' still be toggled.
-        If PermisListView.Items(GotTheCell.Row).SubItems(GotTheCell.Col - 1).ForeColor = Color.DarkGray Then
+        ' still be toggled. A click outside every column (Col 0) changes nothing either.
+        If GotTheCell.Col = 0 OrElse PermisListView.Items(GotTheCell.Row).SubItems(GotTheCell.Col - 1).ForeColor = Color.DarkGray Then
             'no se realiza ningun cambio
             Exit Sub
         End If
@@ -28,19 +28,18 @@ Partial Public Class PropiedadesGrupo
         ' columns from 1. A click on any other column skips this block but still flags the user as
         ' modified further down.
         If GotTheCell.Col = 2 Or GotTheCell.Col = 3 Then
-            ' bOWCheck holds one flag per row, shared by both columns. When it is set, the click
-            ' clears the cell instead of setting it.
-            If bOWCheck(GotTheCell.Row) Then
+            ' When the clicked cell is set, the click clears it instead of setting it.
+            If PermisListView.Items(GotTheCell.Row).SubItems(GotTheCell.Col - 1).Text = Chr(254) Then
                 PermisListView.Items(GotTheCell.Row).SubItems(GotTheCell.Col - 1).Text = Chr(168)
                 If GotTheCell.Col = 2 Then
                     ' Clearing any row also clears row 0 in the same column, because setting row 0
                     ' sets rows 1 to 9.
                     PermisListView.Items(0).SubItems(1).Text = Chr(168)
-                    TodosPermisos(0).perms(GotTheCell.Row).allow = False
+                    TodosPermisos(userOFF).perms(0).allow = False
                     TodosPermisos(userOFF).perms(GotTheCell.Row).allow = False
                 Else
                     PermisListView.Items(0).SubItems(2).Text = Chr(168)
-                    TodosPermisos(0).perms(GotTheCell.Row).deny = False
+                    TodosPermisos(userOFF).perms(0).deny = False
                     TodosPermisos(userOFF).perms(GotTheCell.Row).deny = False
                 End If
                 bOWCheck(GotTheCell.Row) = False
@@ -259,7 +258,7 @@ Partial Public Class PropiedadesGrupo
                     TodosPermisos(userOFF).perms(GotTheCell.Row).deny = 1
                 End If
 
-                ' The next click on this row, in either column, takes the clearing path.
+                ' Records that this row was last set.
                 bOWCheck(GotTheCell.Row) = True
             End If
         End If
@@ -297,7 +296,12 @@ Partial Public Class PropiedadesGrupo
             ColStart = ColStart + PermisListView.Columns(i).Width
 
         Next
-        ' Row is the focused item's index, not worked out from Y.
+        ' Row is the focused item's index, not worked out from Y. With no focused item, Col is
+        ' left at 0.
+        If PermisListView.FocusedItem Is Nothing Then
+            WhichCell.Col = 0
+            Exit Function
+        End If
         WhichCell.Row = PermisListView.FocusedItem.Index
     End Function
 
