@@ -187,6 +187,8 @@ Partial Public Class PropiedadesGrupo
                     ' when redrawing after a removal.
                     PermisListView.Items(j).SubItems(1).Text = Chr(168)
                     PermisListView.Items(j).SubItems(2).Text = Chr(168)
+                    PermisListView.Items(j).SubItems(1).ForeColor = Color.Black
+                    PermisListView.Items(j).SubItems(2).ForeColor = Color.Black
                 Next
 
                 'marcar los permisos concedidos por defecto
