@@ -82,8 +82,10 @@ Partial Public Class PropiedadesGrupo
                             SecurityPanel.Visible = False
                         End Try
 
+                        Dim samCambiado As Boolean = False
                         Try
                             groupClass.SetGroupProperty(Grupo, "sAMAccountName", NameTextBox.Text)
+                            samCambiado = True
                         Catch ex As Exception
                             MsgBox("Error al asignar el nombre de Login al grupo " & ex.Message)
                             texto = texto & vbNewLine & "Error: al asignar el nombre de Login al grupo " & ex.Message
@@ -99,10 +101,12 @@ Partial Public Class PropiedadesGrupo
                             ObjectPanel.Visible = False
                             SecurityPanel.Visible = False
                         End Try
-                        ' Grupo is reassigned whether or not the two writes above succeeded. Every
+                        ' Grupo is reassigned only when the sAMAccountName write succeeded. Every
                         ' later call in this method finds the group by this value.
-                        Grupo = NameTextBox.Text
-                        NameLabel.Text = NameTextBox.Text
+                        If samCambiado Then
+                            Grupo = NameTextBox.Text
+                            NameLabel.Text = NameTextBox.Text
+                        End If
                         ' Read again because renaming changes the CN part of the distinguished
                         ' name: CN=Old,OU=X becomes CN=New,OU=X. The ACE calls at the end of this
                         ' method pass dn.
@@ -486,6 +490,7 @@ Partial Public Class PropiedadesGrupo
                     Catch ex As Exception
                         MsgBox("Error al asignar un nick para el mail " & ex.Message)
                         texto = texto & vbNewLine & "Error: al asignar un nick para el mail " & ex.Message
+                        error1 = True
                         GeneralPanel.Visible = False
                         ExchGeneralPanel.Dock = DockStyle.Fill
                         MembersPanel.Visible = False
@@ -873,6 +878,12 @@ Partial Public Class PropiedadesGrupo
                 ' items go to indexes 0, 1 and 2.
                 Dim contp As Integer = 0
                 Dim proxyAddresses As New List(Of Object)
+                Dim valoresProxy As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                If TypeOf valoresProxy Is Object() Then
+                    proxyAddresses.AddRange(CType(valoresProxy, Object()))
+                ElseIf TypeOf valoresProxy Is String Then
+                    proxyAddresses.Add(valoresProxy)
+                End If
                 Try
                     ' The attribute is cleared first and rebuilt from the list below. If the clear
                     ' fails, the inserts are added to the values already there.
@@ -1518,6 +1529,7 @@ Partial Public Class PropiedadesGrupo
                     Dim encontrado As Boolean = False
                     Dim existPermis(1) As Boolean
                     For j = 0 To UsersGroupsListView.Items.Count - 1
+                        encontrado = False
                         For m = 0 To totalDaclUser.Count - 1
                             If totalDaclUser(m) = UsersGroupsListView.Items(j).Text Then encontrado = True
                         Next

@@ -421,6 +421,17 @@ Public Class ExchangeTests
     End Sub
 
     <Fact>
+    Public Sub UnGrupoConservaSusDireccionesQueNoSonSmtp()
+        Cambiar("t9-grupo", "add: proxyAddresses", "proxyAddresses: X400:c=ES;a= ;p=Ejemplo;o=Exchange;s=t9")
+        Propiedades(Of PropiedadesGrupo)("t9-grupo", "DireccionesDeCorreoToolStripMenuItem")
+        Direccion("t9.grupo@ejemplo.test")
+        Usuario.Pulsar(p, "NewmailButton")
+        Usuario.Pulsar(p, "AcceptButton")
+        Assert.Contains("X400:c=ES;a= ;p=Ejemplo;o=Exchange;s=t9", Valor("t9-grupo", "proxyAddresses"))
+        Assert.Contains("smtp:t9.grupo@ejemplo.test", Valor("t9-grupo", "proxyAddresses"))
+    End Sub
+
+    <Fact>
     Public Sub UnGrupoConCorreoSinDireccionesRecibeLaPrimera()
         Cambiar("t9-grupo", "delete: proxyAddresses", "-", "delete: mail")
         Propiedades(Of PropiedadesGrupo)("t9-grupo", "DireccionesDeCorreoToolStripMenuItem")
