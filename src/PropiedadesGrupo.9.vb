@@ -28,6 +28,7 @@ Partial Public Class PropiedadesGrupo
         Dim perms() As allowDeny
         Dim usuario As String
         Dim modificado As Boolean
+        Dim fallido As Boolean
     End Structure
 
 #Region "General"
@@ -47,7 +48,7 @@ Partial Public Class PropiedadesGrupo
 
     ''' <summary>
     ''' KeyDown and KeyUp run the same body, so one key press can run it twice. The second run finds
-    ''' the cached entry and only redraws the grid.
+    ''' the cached entry and only redraws the grid, unless a query for that entry failed.
     ''' </summary>
     Private Sub UsersGroupsListView_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles UsersGroupsListView.KeyDown
         Me.Cursor = Cursors.WaitCursor
@@ -64,6 +65,10 @@ Partial Public Class PropiedadesGrupo
             Dim contador As Integer = 0
             For contador = 0 To TodosPermisos.Count - 1 Step 1
                 If TodosPermisos.Item(contador).usuario = lvrSelectedItem.Text Then
+                    If TodosPermisos.Item(contador).fallido AndAlso TodosPermisos.Item(contador).modificado = False Then
+                        TodosPermisos.RemoveAt(contador)
+                        Exit For
+                    End If
                     yaexiste = True
                     index = contador
                     Exit For
@@ -75,6 +80,7 @@ Partial Public Class PropiedadesGrupo
                 ' Ten elements, 0 to 9. PermisListView must have at least ten rows, and row i's
                 ' first column must hold the permission name passed to GetAcePermissionNT.
                 Dim perm(9) As allowDeny
+                Dim fallo As Boolean = False
 
                 For i As Integer = 0 To 9
 
@@ -99,10 +105,11 @@ Partial Public Class PropiedadesGrupo
 
 
                     Catch ex As Exception
+                        fallo = True
                         ' One message box can appear for each failing permission, up to ten per
-                        ' principal. The failed perm(i) keeps its default of all False and is
-                        ' still cached below, so it shows as unset and is not queried again for
-                        ' this principal.
+                        ' principal. The failed perm(i) keeps its default of all False and the
+                        ' entry is cached below as failed, so it shows as unset and is queried
+                        ' again the next time this principal is selected, unless it was edited.
                         MsgBox("Error al obtener el permiso " & PermisListView.Items.Item(i).SubItems(0).Text & "sobre el grupo" & main & "concedido a " & UsersGroupsListView.Items.Item(pos).Text & ex.Message)
                         ' Keeps the security panel as the only visible panel, filling the form,
                         ' after an error.
@@ -124,6 +131,7 @@ Partial Public Class PropiedadesGrupo
 
                 nuevo.perms = perm
                 nuevo.modificado = False
+                nuevo.fallido = fallo
                 nuevo.usuario = UsersGroupsListView.Items.Item(pos).Text
 
                 ' Added with modificado False, so an entry that was only viewed is not treated as
@@ -208,6 +216,10 @@ Partial Public Class PropiedadesGrupo
             Dim contador As Integer = 0
             For contador = 0 To TodosPermisos.Count - 1 Step 1
                 If TodosPermisos.Item(contador).usuario = lvrSelectedItem.Text Then
+                    If TodosPermisos.Item(contador).fallido AndAlso TodosPermisos.Item(contador).modificado = False Then
+                        TodosPermisos.RemoveAt(contador)
+                        Exit For
+                    End If
                     yaexiste = True
                     index = contador
                     Exit For
@@ -217,6 +229,7 @@ Partial Public Class PropiedadesGrupo
             If yaexiste = False Then 'No estaba en la lista tengo que ver si tiene permisos sobre el grupo
                 Dim pos As Integer = lvrSelectedItem.Index
                 Dim perm(9) As allowDeny
+                Dim fallo As Boolean = False
 
                 For i As Integer = 0 To 9
 
@@ -240,6 +253,7 @@ Partial Public Class PropiedadesGrupo
 
 
                     Catch ex As Exception
+                        fallo = True
 
                         MsgBox("Error al obtener el permiso " & PermisListView.Items.Item(i).SubItems(0).Text & "sobre el grupo" & main & "concedido a " & UsersGroupsListView.Items.Item(pos).Text & ex.Message)
 
@@ -262,6 +276,7 @@ Partial Public Class PropiedadesGrupo
                 nuevo.perms = perm
                 nuevo.usuario = UsersGroupsListView.Items.Item(pos).Text
                 nuevo.modificado = False
+                nuevo.fallido = fallo
 
 
                 TodosPermisos.Add(nuevo)
