@@ -21,11 +21,11 @@ Public Class RCompartidos
         ' All three are required, since the ToString calls below need both selections.
         If FolderTextBox.Text = "" OrElse SharedElementsComboBox.SelectedItem Is Nothing OrElse ServerComboBox.SelectedItem Is Nothing Then
             ' No le vamos a permitir que pase nada mas :S
+            MessageBox.Show("Debe indicar el nombre de la carpeta, el servidor y el recurso compartido.")
         Else
             WMIClass.createFolder(SharedElementsComboBox.SelectedItem.ToString, ServerComboBox.SelectedItem.ToString, FolderTextBox.Text)
+            ' Closes only once the folder has been created.
+            Me.Close()
         End If
-
-        ' Runs in both branches, so the window closes even when nothing was created.
-        Me.Close()
     End Sub
 End Class
