@@ -362,10 +362,14 @@ Public Class RestriccionesEnvio
                     End Try
                 Else
                     If Not Me.sendKBtextbox.Text = "" Then
-                        ' The KeyPress filters admit only digit and control keys. CInt sits
-                        ' outside the inner Try, so a value it cannot convert, such as
-                        ' "3000000000", goes to the outer Catch.
-                        Dim tamaño As Integer = CInt(Me.sendKBtextbox.Text)
+                        ' The KeyPress filters admit only digit and control keys. A value
+                        ' that does not convert, such as "3000000000", keeps the dialog open.
+                        Dim tamaño As Integer
+                        If Not Integer.TryParse(Me.sendKBtextbox.Text, tamaño) Then
+                            MsgBox("El tamaño del mensaje de salida no es válido")
+                            cadena = cadena + vbCrLf + "Error: el tamaño del mensaje de salida no es válido: " + Me.sendKBtextbox.Text
+                            anError = True
+                        Else
                         cadena = cadena + vbCrLf + "Establecer el tamaño máximo del mensaje en KB como: " + vbCrLf + CStr(tamaño)
                         Try
                             MailClass.SetSendingMessageSize(Usuario, tamaño)
@@ -379,6 +383,7 @@ Public Class RestriccionesEnvio
                             cadena = cadena + vbCrLf + "Error: al establecer el tamaño de los mensajes de salida " + ex.Message
                             anError = True
                         End Try
+                        End If
 
                     Else
                         ' With the KB option chosen and the box empty, nothing is written and
@@ -578,6 +583,7 @@ Public Class RestriccionesEnvio
                                 Catch ex As Exception
                                     MsgBox("Error al cambiar usuarios no autorizados para recibir de ellos a permitidos a recibir solo de ellos o viceversa, con el usuario " + Usuario + ex.Message)
                                     cadena = cadena + vbCrLf + "Error: al cambiar usuarios no autorizados para recibir de ellos a permitidos a recibir solo de ellos o viceversa, con el usuario " + Usuario + ex.Message
+                                    anError = True
                                 End Try
                             End If
 

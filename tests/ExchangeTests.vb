@@ -237,11 +237,13 @@ Public Class ExchangeTests
                 Usuario.Control(f, "ReciveKBTextBox").Text = "4096"
                 Usuario.Pulsar(f, "AddButton")
                 Usuario.Pulsar(f, "AcceptButton") ' no size to send: refused, the dialog stays
+                Usuario.Control(f, "sendKBtextbox").Text = "3000000000"
+                Usuario.Pulsar(f, "AcceptButton") ' too big for the attribute: refused, the dialog stays
                 Usuario.Control(f, "sendKBtextbox").Text = "2048"
                 Usuario.Pulsar(f, "AcceptButton")
             End Sub)
         Usuario.Pulsar(p, "DeliveryRestrictionsButton")
-        Assert.Equal({"falta el tamaño para el mensaje de salida"}, u.Mensajes)
+        Assert.Equal({"falta el tamaño para el mensaje de salida", "El tamaño del mensaje de salida no es válido"}, u.Mensajes)
         Assert.Equal({"2048"}, Valor("t9-buzon", "submissionContLength"))
         Assert.Equal({"4096"}, Valor("t9-buzon", "delivContLength"))
         Assert.Equal({"TRUE"}, Valor("t9-buzon", "msExchRequireAuthToSendTo"))
