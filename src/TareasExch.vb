@@ -5,8 +5,8 @@ Public Class TareasExch
     Dim tipo As String
     Private TempNode As ListViewItem
     ''' <summary>
-    ''' Set by any failed mail step. While it is True, Finalizar on the end panel neither writes the
-    ''' log nor closes the form.
+    ''' Set by any failed mail step. While it is True, Finalizar on the end panel writes the log
+    ''' with error severity before closing the form.
     ''' </summary>
     Dim HayError As Boolean = False
     ''' <summary>
@@ -24,6 +24,7 @@ Public Class TareasExch
 
     Private Sub TareasExch_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         salida = "-----------Tareas Exchange------------"
+        HayError = False
         salida = salida & vbNewLine & "Sobre el objeto: " & Usuario & " del tipo: " & tipo
         GeneralPanel.Visible = True
         GeneralPanel.Dock = DockStyle.Fill
@@ -125,6 +126,7 @@ Public Class TareasExch
                     GeneralPanel.Visible = False
                     NuevoBuzónPanel.Visible = False
                     CargarMoverPanel()
+                    If GeneralPanel.Visible Then Exit Sub
                     MoverPanel.Dock = DockStyle.Fill
                     MoverPanel.Visible = True
                     DeletePanel.Visible = False
@@ -329,17 +331,24 @@ Public Class TareasExch
 
 
             ElseIf EndPanel.Visible Then
-                ' The log is written and the form closed only when no step set HayError.
+                ' The log is written and the form closed; if a step set HayError it is logged as an error.
                 If Not HayError Then
                     Log(My.Application.Info.DirectoryPath & "\Log", salida, False, MessageBoxIcon.Information)
-                    Me.Close()
+                Else
+                    Log(My.Application.Info.DirectoryPath & "\Log", salida, False, MessageBoxIcon.Error)
                 End If
+                Me.Close()
             End If
         Catch ex As Exception
 
             ' Any unexpected exception in the wizard is written to the same Log folder. The
             ' current panel stays visible.
-            Log(My.Application.Info.DirectoryPath & "\Log", String.Format("Error  – ‘{0}’", ex.Message), False, MessageBoxIcon.Information)
+            Log(My.Application.Info.DirectoryPath & "\Log", String.Format("Error  – ‘{0}’", ex.Message), False, MessageBoxIcon.Error)
+            Me.Cursor = Cursors.Default
+            NextButton.Enabled = True
+            CancelButton.Enabled = True
+            BackButton.Enabled = Not GeneralPanel.Visible And Not EndPanel.Visible
+            MsgBox("Error " & ex.Message)
         End Try
 
     End Sub
@@ -402,10 +411,10 @@ Public Class TareasExch
             Dim ServerList As New List(Of String)
             Dim data As String()
             Dim DominioN As String
-            ' Split("/") gives the text before the first slash in data(0). The second segment,
-            ' with "ou=" removed, is what selects the servers listed.
+            ' Split("/") gives the text before the first slash in data(0). data(2), the
+            ' administrative group with "ou=" removed, is what selects the servers listed.
             data = LegacyExchangeDN.Split("/")
-            DominioN = data(1).Replace("ou=", "")
+            DominioN = data(2).Replace("ou=", "")
             ServerList = CargarServidoresExchMove(DominioN)
 
             ServerMComboBox.Items.Clear()
