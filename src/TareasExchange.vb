@@ -236,6 +236,11 @@ Public Class TareasExchange
                 'Se ejecuta aquí el código de creación del buzón
                 'Obtenemos el Alias del nuevo Buzón del Textbox y el servidor y mailboxstore del combo
 
+                If MailboxStoreComboBox.SelectedItem Is Nothing Or ServerComboBox.SelectedItem Is Nothing Then
+                    MsgBox("Se han de seleccionar el MailboxStore y Servidor para crear el buzón")
+                    Exit Sub
+                End If
+
                 Dim MDBStore() As String
                 ' A store must be selected and its text must contain "/". Element 1 of the split
                 ' is the store name passed on, so for "A/B/C" it is "B".
