@@ -25,6 +25,9 @@ Partial Public Class UserClass
 
         'si la lista no tiene items
         If Resultlist.Count = 0 Then
+            Resultlist.Dispose()
+            mySearcher.Dispose()
+            myDirectoryEntry.Dispose()
             ' A missing user returns 0 with no message, the same as an attribute whose value is 0.
             Return 0
         End If
@@ -32,6 +35,9 @@ Partial Public Class UserClass
         '----------------------------------------------
 
         Dim userentry As DirectoryEntry = New DirectoryEntry(Resultlist.Item(0).Path) 'buscamos el usuario autorizado
+        Resultlist.Dispose()
+        mySearcher.Dispose()
+        myDirectoryEntry.Dispose()
 
         userentry.Username = adminLogon
         userentry.Password = adminPassword
@@ -62,6 +68,8 @@ Partial Public Class UserClass
             MsgBox("Error al acceder al atributo del usuario, Error al acceder a al ubicación física del dato " + UserProperty + ex7.Message)
         Catch ex8 As MissingFieldException
             MsgBox("Error al acceder al atributo del usuario, Error al acceder a al ubicación física del dato, no existe " + UserProperty + ex8.Message)
+        Finally
+            userentry.Dispose()
         End Try
 
         ' After a caught exception bInteger is still 0, so the caller gets 0 once the message box
@@ -83,6 +91,9 @@ Partial Public Class UserClass
 
         'si la lista no tiene items
         If Resultlist.Count = 0 Then
+            Resultlist.Dispose()
+            mySearcher.Dispose()
+            myDirectoryEntry.Dispose()
             MsgBox("No hay Datos obteniendo dato")
             ' This method signals a missing user with -1 and a message. GetUserPropertyInt returns
             ' 0 silently.
@@ -92,6 +103,9 @@ Partial Public Class UserClass
         '----------------------------------------------
 
         Dim userentry As DirectoryEntry = New DirectoryEntry(Resultlist.Item(0).Path) 'buscamos el usuario autorizado
+        Resultlist.Dispose()
+        mySearcher.Dispose()
+        myDirectoryEntry.Dispose()
 
         'Lo obtenemos en el control de errores
         Dim bInteger As Integer
@@ -116,6 +130,8 @@ Partial Public Class UserClass
             MsgBox("Error al acceder al atributo del usuario, Error al acceder al atributo del usuario, Error al acceder a al ubicación física del dato " + UserProperty + ex7.Message)
         Catch ex8 As MissingFieldException
             MsgBox("Error al acceder al atributo del usuario, Error al acceder a al ubicación física del dato, no existe " + UserProperty + ex8.Message)
+        Finally
+            userentry.Dispose()
         End Try
 
         ' A caught exception also ends here with 0.
@@ -137,8 +153,17 @@ Partial Public Class UserClass
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))" ' le decimos que busque en el objectClass=user, sAMAccountName= username, si lo encuentra
         mySearcher.SearchScope = SearchScope.Subtree
         Dim Resultlist As SearchResultCollection = mySearcher.FindAll
+        If Resultlist.Count = 0 Then
+            Resultlist.Dispose()
+            mySearcher.Dispose()
+            myDirectoryEntry.Dispose()
+            Return New String() {}
+        End If
 
         Dim userentry As DirectoryEntry = New DirectoryEntry(Resultlist.Item(0).Path) 'buscamos el usuario autorizado
+        Resultlist.Dispose()
+        mySearcher.Dispose()
+        myDirectoryEntry.Dispose()
 
         Dim mydistinguishedName As String
 
@@ -181,8 +206,10 @@ Partial Public Class UserClass
                 Dim gEntry As DirectoryEntry = New DirectoryEntry(sr.Path)
                 ' Names follow the order of the search results and start at index 1.
                 userGrops(Contador1) = gEntry.Properties("sAMAccountName").Value.ToString
+                gEntry.Dispose()
                 Contador1 = Contador1 + 1
             Next
+            Resultlist2.Dispose()
             Return userGrops
 
         Catch ex1 As FormatException
@@ -201,6 +228,10 @@ Partial Public Class UserClass
             MsgBox("Error al acceder a los grupos de los que es miembro el usuario, Error al acceder a al ubicación física de los grupos de " + UserName + ex7.Message)
         Catch ex8 As MissingFieldException
             MsgBox("Error al acceder a los grupos de los que es miembro el usuario, Error al acceder a al ubicación física de los grupos de " + UserName + ", no existe " + ex8.Message)
+        Finally
+            userentry.Dispose()
+            If mySearcher2 IsNot Nothing Then mySearcher2.Dispose()
+            If userEntryGroup IsNot Nothing Then userEntryGroup.Dispose()
         End Try
 
         ' Reached only after one of the caught exceptions. Callers get Nothing, not an empty
@@ -245,14 +276,17 @@ Partial Public Class UserClass
                 If Not Resultlist2 Is Nothing Then
                     Dim gEntry As DirectoryEntry = New DirectoryEntry(Resultlist2.Path)
                     xUserPrimaryGroup = gEntry.Properties("sAMAccountName").Value.ToString
+                    gEntry.Dispose()
                 Else
                     ' Not found gives "" here, while a caught exception leaves Nothing. Callers
                     ' can tell the two apart.
                     MsgBox("No encuentro grupo primario")
                     xUserPrimaryGroup = ""
                 End If
+                mySearcherP2.Dispose()
 
             End Using
+            myDirectoryEntryp2.Dispose()
             '---------------------------------
         Catch ex1 As FormatException
             MsgBox("Error al acceder a los gruposprimario del usuario, Error de formato del dato a obtener en primaryGroupToken " + ex1.Message)
