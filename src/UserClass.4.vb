@@ -10,7 +10,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         ' The name is escaped so "*" or parentheses in it match themselves instead of acting as a
@@ -22,6 +22,7 @@ Partial Public Class UserClass
 
         ' No account has this login name: a message is shown and nothing is changed.
         If result.Count = 0 Then
+            result.Dispose()
             MsgBox("Error cargando " + UserProperty)
             Return
         End If
@@ -29,9 +30,10 @@ Partial Public Class UserClass
         ' Only the first match is used. The entry is rebuilt from the result's path and given the
         ' admin credentials again, because an entry created from a path alone does not carry them.
         Dim userEntry As New DirectoryEntry(result.Item(0).Path)
+        result.Dispose()
         userEntry.Username = Settings.adminLogon
         userEntry.Password = Settings.adminPassword
-        userEntry.AuthenticationType = AuthenticationTypes.Delegation
+        userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Assigning Value replaces every existing value with this single one; nothing reaches the
         ' directory until CommitChanges.
@@ -55,7 +57,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
@@ -64,18 +66,20 @@ Partial Public Class UserClass
         Dim result As SearchResultCollection = mySearcher.FindAll()
 
         If result.Count = 0 Then
+            result.Dispose()
             MsgBox("Error cargando" + UserProperty)
             Return
         End If
 
         Dim userEntry As New DirectoryEntry(result.Item(0).Path)
+        result.Dispose()
         userEntry.Username = Settings.adminLogon
         userEntry.Password = Settings.adminPassword
-        userEntry.AuthenticationType = AuthenticationTypes.Delegation
-
-        userEntry.Properties(UserProperty).Value = Datos
+        userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         userEntry.RefreshCache(New String() {UserProperty})
+
+        userEntry.Properties(UserProperty).Value = Datos
 
         ' There is no Try here, so any failure to commit propagates to the caller.
         userEntry.CommitChanges()
@@ -85,7 +89,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
@@ -95,14 +99,16 @@ Partial Public Class UserClass
 
         If result.Count = 0 Then
 
+            result.Dispose()
             MsgBox("Error cargando" + UserProperty)
             Return
         End If
 
         Dim userEntry As New DirectoryEntry(result.Item(0).Path)
+        result.Dispose()
         userEntry.Username = Settings.adminLogon
         userEntry.Password = Settings.adminPassword
-        userEntry.AuthenticationType = AuthenticationTypes.Delegation
+        userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         userEntry.Properties(UserProperty).Value = Datos
 
@@ -122,7 +128,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
@@ -131,14 +137,16 @@ Partial Public Class UserClass
         Dim result As SearchResultCollection = mySearcher.FindAll()
 
         If result.Count = 0 Then
+            result.Dispose()
             MsgBox("Error cargando" + UserProperty)
             Return
         End If
 
         Dim userEntry As New DirectoryEntry(result.Item(0).Path)
+        result.Dispose()
         userEntry.Username = Settings.adminLogon
         userEntry.Password = Settings.adminPassword
-        userEntry.AuthenticationType = AuthenticationTypes.Delegation
+        userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' Reloads only this attribute from the directory; it runs before the assignment so the
         ' reload cannot overwrite the new value.
         userEntry.RefreshCache(New String() {UserProperty})
@@ -160,7 +168,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
@@ -170,14 +178,16 @@ Partial Public Class UserClass
 
         If result.Count = 0 Then
 
+            result.Dispose()
             MsgBox("Error obteniendo dato")
             Return
         End If
 
         Dim userEntry As New DirectoryEntry(result.Item(0).Path)
+        result.Dispose()
         userEntry.Username = Settings.adminLogon
         userEntry.Password = Settings.adminPassword
-        userEntry.AuthenticationType = AuthenticationTypes.Delegation
+        userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' Reload comes before the assignment for the same reason: afterwards it would replace the
         ' pending value.
         userEntry.RefreshCache(New String() {UserProperty})
@@ -198,7 +208,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
@@ -208,14 +218,16 @@ Partial Public Class UserClass
 
         If result.Count = 0 Then
 
+            result.Dispose()
             MsgBox("Error obteniendo dato")
             Return
         End If
 
         Dim userEntry As New DirectoryEntry(result.Item(0).Path)
+        result.Dispose()
         userEntry.Username = Settings.adminLogon
         userEntry.Password = Settings.adminPassword
-        userEntry.AuthenticationType = AuthenticationTypes.Delegation
+        userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Add appends to the attribute's existing values instead of replacing them.
         userEntry.Properties(UserProperty).Add(datos)
@@ -231,17 +243,17 @@ Partial Public Class UserClass
             MsgBox("El objeto a insertar posee un formato no valido para " + UserProperty + ex.Message)
         Catch ex As System.IndexOutOfRangeException
             MsgBox("El objeto a insertar no entra en el rango de " + UserProperty + ex.Message)
+        Finally
+            ' Closing releases the binding; the entry must not be used after this.
+            userEntry.Close()
         End Try
-
-        ' Closing releases the binding; the entry must not be used after this.
-        userEntry.Close()
 
     End Sub
     Public Shared Sub SetUserPropertyRemove(ByVal UserName As String, ByVal UserProperty As String)
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
@@ -251,14 +263,16 @@ Partial Public Class UserClass
 
         If result.Count = 0 Then
 
+            result.Dispose()
             MsgBox("Error obteniendo dato")
             Return
         End If
 
         Dim userEntry As New DirectoryEntry(result.Item(0).Path)
+        result.Dispose()
         userEntry.Username = Settings.adminLogon
         userEntry.Password = Settings.adminPassword
-        userEntry.AuthenticationType = AuthenticationTypes.Delegation
+        userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim po As Integer
         po = userEntry.Properties(UserProperty).Count
         userEntry.RefreshCache(New String() {UserProperty})
@@ -279,7 +293,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
@@ -287,7 +301,17 @@ Partial Public Class UserClass
 
         Dim result As SearchResultCollection = mySearcher.FindAll()
 
+        If result.Count = 0 Then
+            result.Dispose()
+            MsgBox("Error obteniendo dato")
+            Return
+        End If
+
         Dim userEntry As New DirectoryEntry(result.Item(0).Path)
+        result.Dispose()
+        userEntry.Username = Settings.adminLogon
+        userEntry.Password = Settings.adminPassword
+        userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         userEntry.Properties(UserProperty).Value = dat
 
         Try
@@ -307,7 +331,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
@@ -316,14 +340,16 @@ Partial Public Class UserClass
         Dim result As SearchResultCollection = mySearcher.FindAll()
 
         If result.Count = 0 Then
+            result.Dispose()
             MsgBox("Error obteniendo datos")
             Return
         End If
 
         Dim user As New DirectoryEntry(result.Item(0).Path)
+        result.Dispose()
         user.Username = Settings.adminLogon
         user.Password = Settings.adminPassword
-        user.AuthenticationType = AuthenticationTypes.Delegation
+        user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' As in SetUserPropertyRemove, clearing and committing removes all values of the
         ' attribute.
@@ -348,7 +374,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=group) (cn=" + EscapeLdapFilterValue(grupo) + "))"
@@ -375,12 +401,12 @@ Partial Public Class UserClass
         Dim userUsuario As New DirectoryEntry(result2.Path)
         userUsuario.Username = Settings.adminLogon
         userUsuario.Password = Settings.adminPassword
-        userUsuario.AuthenticationType = AuthenticationTypes.Delegation
+        userUsuario.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
+        userUsuario.RefreshCache(New String() {"primaryGroupID"}) ' refrescarlo
         ' The directory accepts a new primary group only if the user is already a member of that
         ' group; otherwise CommitChanges fails with a directory error of a type none of the
         ' catches below handle, so it reaches the caller.
         userUsuario.Properties("primaryGroupID").Value = PrimaryID  ' Asignarlo 
-        userUsuario.RefreshCache(New String() {"primaryGroupID"}) ' refrescarlo
         MsgBox(userUsuario.Properties("primaryGroupID").Value & " tiene que ser " & PrimaryID)
         Try
             userUsuario.CommitChanges()
@@ -402,17 +428,18 @@ Partial Public Class UserClass
         Dim entry As New DirectoryEntry()
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim mySearcher As New DirectorySearcher()
         mySearcher.SearchRoot = entry
         mySearcher.Filter = ("(&(objectClass=user)(sAMAccountName=" + (EscapeLdapFilterValue(UserName) + ("))")))
-        Dim result As SearchResultCollection = mySearcher.FindAll()
-        ' True when at least one account matches; how many matched is not used.
-        If (result.Count = 0) Then
-            Return False
-        Else
-            Return True
-        End If
+        Using result As SearchResultCollection = mySearcher.FindAll()
+            ' True when at least one account matches; how many matched is not used.
+            If (result.Count = 0) Then
+                Return False
+            Else
+                Return True
+            End If
+        End Using
     End Function
 
     ' Esta función es la que tenemos que utilizar ahora que hay roaming
@@ -420,19 +447,20 @@ Partial Public Class UserClass
         Dim entry As New DirectoryEntry()
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim mySearcher As New DirectorySearcher
         mySearcher.SearchRoot = entry
         ' Matches an account whose login name or cn equals the value, so a name used only as a cn
         ' also counts as taken. Example: "jperez" returns True if one account has that login name
         ' or another has that cn.
         mySearcher.Filter = "(&(objectClass=user) (|(sAMAccountName=" + EscapeLdapFilterValue(UserName) + ")(cn=" + EscapeLdapFilterValue(UserName) + ")))"
-        Dim result As SearchResultCollection = mySearcher.FindAll()
-        If result.Count = 0 Then
-            Return False
-        Else
-            Return True
-        End If
+        Using result As SearchResultCollection = mySearcher.FindAll()
+            If result.Count = 0 Then
+                Return False
+            Else
+                Return True
+            End If
+        End Using
     End Function
 
 End Class
