@@ -22,7 +22,7 @@ Partial Public Class UserClass
         de.Username = adminLogon
         de.Password = adminPassword
 
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim ds As New DirectorySearcher(de)
         ds.Filter = ("(&(objectClass=user) (sAMAccountName=" + EscaparFiltroLdap(User) + "))")
@@ -34,7 +34,13 @@ Partial Public Class UserClass
         ' GetObject binds through late-bound COM, not through de, so the credentials set on de are
         ' not passed to this bind.
         entua = GetObject(dsearch(0).Path)
-        If dsearch(0).GetDirectoryEntry().Properties("securityProtocol").Value Is Nothing Then Return False
+        Dim hasProtocol As Boolean = dsearch(0).Properties("securityProtocol").Count > 0
+        dsearch.Dispose()
+        ds.Dispose()
+        de.Dispose()
+        If Not hasProtocol Then
+            Return False
+        End If
 
 
 
@@ -80,7 +86,16 @@ Partial Public Class UserClass
 
         Dim dsearch As SearchResultCollection = ds.FindAll()
         Dim entua As DirectoryEntry
-        entua = New DirectoryEntry(dsearch(0).Path)
+        If dsearch.Count = 0 Then
+            dsearch.Dispose()
+            ds.Dispose()
+            de.Dispose()
+            Return
+        End If
+        entua = New DirectoryEntry(dsearch(0).Path, adminLogon, adminPassword, de.AuthenticationType)
+        dsearch.Dispose()
+        ds.Dispose()
+        de.Dispose()
 
 
         If Not [bool] Then
@@ -111,6 +126,8 @@ Partial Public Class UserClass
 
             MsgBox("No tienes permisos para establecer la prioridad de X400 " & ex.Message)
 
+        Finally
+            entua.Dispose()
         End Try
 
 
@@ -147,6 +164,7 @@ Partial Public Class UserClass
         Dim ds As New DirectorySearcher(de)
         ds.Filter = ("(&(objectClass=user))")
         ds.SearchScope = SearchScope.Subtree
+        ds.PageSize = 1000
 
         Dim dsearch As SearchResultCollection = ds.FindAll()
         Dim listuser As New List(Of String)
@@ -163,10 +181,14 @@ Partial Public Class UserClass
                 ' Throws if a result has no sAMAccountName.
                 user = DE1.Properties("sAMAccountName").Value.ToString
                 listuser.Add(user)
+                DE1.Dispose()
             Next
 
         End If
 
+        dsearch.Dispose()
+        ds.Dispose()
+        de.Dispose()
         Return listuser
 
     End Function
@@ -199,9 +221,9 @@ Partial Public Class UserClass
         Dim state As Impersonation = New Impersonation()
 
 
-        ' EndImpersonation runs only if CommitChanges succeeds or fails with one of the two caught
-        ' exception types.
+        ' EndImpersonation runs however the work below ends.
         state.StartImpersonation(adminLogon, userDNSDomain, adminPassword)
+        Try
 
         user.Username = adminLogon
         user.Password = adminPassword
@@ -247,13 +269,15 @@ Partial Public Class UserClass
             ' The ACL edits above change only the local copy from ObjectSecurity. They reach the
             ' directory only here.
             user.CommitChanges()
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("Error al no permitir que el usuario pueda actualizar el password, No posees permisos para realizar esta acción " & ex.Message)
         Catch ex As System.Data.ConstraintException
             MsgBox("Error al no permitir que el usuario pueda actualizar el password, Esta acción infringe una restricción " & ex.Message)
         End Try
 
-        state.EndImpersonation()
+        Finally
+            state.EndImpersonation()
+        End Try
 
     End Sub
 
@@ -515,6 +539,7 @@ Partial Public Class UserClass
         Dim state As Impersonation = New Impersonation()
 
         state.StartImpersonation(adminLogon, userDNSDomain, adminPassword)
+        Try
 
         user.Username = adminLogon
 
@@ -553,11 +578,13 @@ Partial Public Class UserClass
         aclSettings.RemoveAccessRuleSpecific(denyOtherChangeMyPasswordRule)
         aclSettings.AddAccessRule(allowOtherChangeMyPasswordRule)
 
-        ' No exception is caught here, so a failed commit reaches the caller and EndImpersonation
-        ' is not run.
+        ' No exception is caught here, so a failed commit reaches the caller after EndImpersonation
+        ' has run.
         user.CommitChanges()
 
-        state.EndImpersonation()
+        Finally
+            state.EndImpersonation()
+        End Try
 
     End Sub
 #End Region

@@ -303,6 +303,7 @@ Namespace System.DirectoryServices
         Public Property SearchScope As SearchScope = SearchScope.Subtree
         Public ReadOnly Property PropertiesToLoad As New StringCollection()
         Public Property PropertyNamesOnly As Boolean
+        Public Property PageSize As Integer
 
         Public Sub New()
         End Sub
