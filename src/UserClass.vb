@@ -21,19 +21,19 @@ Partial Public Class UserClass
     'RETURNS: The user's identifier string
     '-----------------------------------------------------------------
     Shared Function GetUserlogonN(ByVal UserDN As String) As String
+        Dim rsAll As SearchResultCollection = Nothing
         Try
             ' Search for user
             Dim entry As New DirectoryEntry
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim ds As New DirectorySearcher(entry)
             ' The DN is escaped like any filter value, so parentheses in a DN such as "CN=Ana
             ' (IT),DC=ex,DC=com" are sent as \28 and \29 and still match.
             ds.Filter = "(&(objectClass=user) (distinguishedName=" + EscaparFiltroLdap(UserDN) + "))"
             ds.SearchScope = SearchScope.Subtree
             Dim rs As SearchResult
-            Dim rsAll As SearchResultCollection
             rsAll = ds.FindAll
             If rsAll.Count = 0 Then
                 ' "No hay Datos" is returned both when no user matches and when the user has no
@@ -64,6 +64,8 @@ Partial Public Class UserClass
             MsgBox("Error al acceder al nombre de login del usuario, Error al acceder a al ubicación física del dato " & excepcionCampo.Message)
         Catch excepcionCampoN As System.MissingFieldException
             MsgBox("Error al acceder al nombre de login del usuario, Error al acceder a al ubicación física del dato, no existe " & excepcionCampoN.Message)
+        Finally
+            If rsAll IsNot Nothing Then rsAll.Dispose()
         End Try
     End Function
 
@@ -160,10 +162,12 @@ Partial Public Class UserClass
             Dim userDirectoryEntry As DirectoryEntry
             resultados = search.FindAll
 
-            ' Item(0) is read without checking Count, so the user name must exist. The returned
-            ' entry is built from the path alone and does not carry the admin credentials set on
-            ' root.
-            userDirectoryEntry = New DirectoryEntry(resultados.Item(0).Path)
+            ' Nothing is returned when no account matches. The returned entry comes from the
+            ' search result and carries the admin credentials set on root.
+            If resultados.Count = 0 Then
+                Return Nothing
+            End If
+            userDirectoryEntry = resultados.Item(0).GetDirectoryEntry()
             Return userDirectoryEntry
         Catch excepciónAcceso As System.AccessViolationException
             MsgBox("Error al acceder al directorio activo, No tienes permisos para obtener la entrada de directorio activo " & excepciónAcceso.Message)
