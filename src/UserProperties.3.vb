@@ -110,6 +110,7 @@ Partial Public Class UserProperties
             ' read throws, the label is left as it was.
             NameLabel.Text = UserClass.GetUserProperty(Usuario, "cn")
         Catch Err As Exception
+            actividad = True
             MsgBox("Error al intentar cargar el nombre completo del usuario " & Err.Message)
             loggetext = loggetext & vbNewLine & "Error al intentar cargar el nombre completo del usuario " & Usuario & Err.Message
             GeneralPanel.Visible = True
@@ -162,6 +163,7 @@ Partial Public Class UserProperties
         Try
             emailTextBox.Text = UserClass.GetUserProperty(Usuario, "mail")
         Catch Err As Exception
+            actividad = True
             MsgBox("Error al intentar cargar el email del usuario " & Err.Message)
             loggetext = loggetext & vbNewLine & "Error al intentar cargar el email del usuario " & Usuario & Err.Message
             GeneralPanel.Visible = True
@@ -368,6 +370,7 @@ Partial Public Class UserProperties
             End If
 
         Catch err As Exception
+            actividad = True
             MsgBox("Error al intentar conocer si el usuario está deshabilitado " & err.Message)
             loggetext = loggetext & vbNewLine & "Error al intentar conocer si el usuario está deshabilitado " & Usuario & err.Message
             GeneralPanel.Visible = False
@@ -502,6 +505,7 @@ Partial Public Class UserProperties
 
 
         Catch err As Exception
+            actividad = True
             MsgBox("Error al intentar conocer si el usuario no puede cambiar el password " & err.Message)
             loggetext = loggetext & vbNewLine & "Error al intentar conocer si el usuario no puede cambiar el password " & Usuario & err.Message
             GeneralPanel.Visible = False
@@ -688,6 +692,7 @@ Partial Public Class UserProperties
                     AliasTextBox.Text = UserClass.GetUserProperty(Usuario, "mailNickname")
                     aliasEx = AliasTextBox.Text
                 Catch err As Exception
+                    actividad = True
                     MsgBox("Error al asignar al obtener el alias del correo del usuario " & err.Message)
                     loggetext = loggetext & vbNewLine & "Error al asignar al obtener el alias del correo del usuario " & Usuario & err.Message
                     GeneralPanel.Visible = False
@@ -1151,16 +1156,9 @@ Partial Public Class UserProperties
             datew = GenericClass.GetDateProperty(Usuario, "WhenCreated")
             tz = TimeZone.CurrentTimeZone
 
-            ' The stored time is shifted by a fixed 2 hours when it falls in daylight saving time
-            ' in the current zone, and by 1 hour otherwise. The check uses the unshifted value.
-            ' For example 10:00 on a summer date is shown as 12:00, and 10:00 on a winter date as
-            ' 11:00.
-            If tz.IsDaylightSavingTime(datew) Then
-                datew = datew.AddHours(2)
-
-            Else
-                datew = datew.AddHours(1)
-            End If
+            ' The stored UTC time is converted to the local time of the current zone, including
+            ' its daylight saving offset for that date.
+            datew = tz.ToLocalTime(DateTime.SpecifyKind(datew, DateTimeKind.Utc))
 
             ' Assigning the DateTime to Text turns it into a string in the current culture's
             ' format.
@@ -1185,7 +1183,7 @@ Partial Public Class UserProperties
 
         'obtener fecha de modificación
         Try
-            ' The same fixed 2 or 1 hour shift as for the creation date.
+            ' The same conversion to local time as for the creation date.
             Dim datew As DateTime
 
             Dim tz As TimeZone
@@ -1193,12 +1191,7 @@ Partial Public Class UserProperties
             tz = TimeZone.CurrentTimeZone
 
 
-            If tz.IsDaylightSavingTime(datew) Then
-                datew = datew.AddHours(2)
-
-            Else
-                datew = datew.AddHours(1)
-            End If
+            datew = tz.ToLocalTime(DateTime.SpecifyKind(datew, DateTimeKind.Utc))
 
             WhenChangedLabel.Text = datew
 

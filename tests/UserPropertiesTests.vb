@@ -216,7 +216,7 @@ Public Class UserPropertiesTests
                 Assert.Equal(Dato("u5", "uSNCreated"), {p.uSNCreatedLabel.Text})
                 Assert.Equal(Dato("u5", "uSNChanged"), {p.uSNChangedLabel.Text})
                 Dim creado = Date.ParseExact(Dato("u5", "whenCreated")(0), "yyyyMMddHHmmss.0Z", Globalization.CultureInfo.InvariantCulture)
-                Assert.Equal(CStr(creado.AddHours(If(TimeZone.CurrentTimeZone.IsDaylightSavingTime(creado), 2, 1))), p.WhenCreatedLabel.Text)
+                Assert.Equal(CStr(DateTime.SpecifyKind(creado, DateTimeKind.Utc).ToLocalTime()), p.WhenCreatedLabel.Text)
             Finally
                 Cerrar()
             End Try
