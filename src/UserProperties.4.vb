@@ -186,6 +186,7 @@ Partial Public Class UserProperties
 
             ' c is never assigned, so it stays 0. Only the holder in row 0 of UsersGroupsListView
             ' is queried and stored.
+            If UsersGroupsListView.Items.Count > 0 Then
             Dim c As Integer
             Dim pp(27) As allowDeny
             Dim ppp() As Boolean
@@ -258,6 +259,7 @@ Partial Public Class UserProperties
                     PermisListView.Items(b).SubItems(2).ForeColor = System.Drawing.Color.Black
                 End If
             Next
+            End If
             primera = False
             PrimeraSeguridad = False
             Me.Cursor = Windows.Forms.Cursors.Default
