@@ -83,13 +83,13 @@ Partial Public Class UserProperties
     End Sub
     Private Sub ActualizarFullNameTextBox()
         ' "Ana" and "Ruiz" give "Ana Ruiz". An empty last name gives "Ana" with no trailing space,
-        ' while an empty first name gives " Ruiz". Setting the text raises
+        ' while an empty first name gives "Ruiz" with no leading space. Setting the text raises
         ' FullNameTextBox_TextChanged, and a manual edit of the full name is overwritten on the
         ' next first- or last-name change.
-        If LastNameTextBox.Text <> "" Then
+        If FirstNameTextBox.Text <> "" AndAlso LastNameTextBox.Text <> "" Then
             FullNameTextBox.Text = FirstNameTextBox.Text & " " & LastNameTextBox.Text
         Else
-            FullNameTextBox.Text = FirstNameTextBox.Text
+            FullNameTextBox.Text = FirstNameTextBox.Text & LastNameTextBox.Text
         End If
     End Sub
 
@@ -185,15 +185,15 @@ Partial Public Class UserProperties
 
         Dim existe As Boolean = False
         Dim userGroups() As String
-        ' Groups the user already belongs to in the directory also count, so a group removed from
-        ' the list in this window is still reported as present here.
+        ' Groups the user already belongs to in the directory also count, unless they were removed
+        ' from the list in this window and are queued for removal.
         userGroups = UserClass.GetUserGroups(Usuario)
 
         existe = False
 
         For a = 0 To userGroups.Length - 1
 
-            If userGroups(a) = Objeto Then
+            If userGroups(a) = Objeto AndAlso Not (groupsToRemove = True AndAlso Array.IndexOf(removeGroups, Objeto) >= 0) Then
                 existe = True
             End If
         Next
@@ -222,6 +222,13 @@ Partial Public Class UserProperties
             identifyitems(1) = pathCanonico
             Dim lvitem As New ListViewItem(identifyitems)
             GroupsListView.Items.Add(lvitem)
+            If groupsToRemove = True Then
+                For a = 0 To removeGroups.Length - 1
+                    If removeGroups(a) = Objeto Then
+                        removeGroups(a) = Nothing
+                    End If
+                Next
+            End If
             If primera = False Then
                 AcceptButton.Enabled = True
                 CancelButton.Enabled = True
@@ -482,8 +489,8 @@ Partial Public Class UserProperties
                 HConnComboBox1.Enabled = True
                 TextBox3.Enabled = True
                 ' Choosing a connected home folder clears and locks the local path.
-                Hlocpath = False
                 HlocPathTextBox.Text = ""
+                Hlocpath = False
                 HlocPathTextBox.Enabled = False
             End If
             AcceptButton.Enabled = True

@@ -359,6 +359,15 @@ Public Class UserPropertiesTests
                 Assert.Equal({"Domain Users", "t7-G5"}, p.GroupsListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
                 Assert.Equal({dn}, Usuario.Directorio("(cn=t7-G5)", "member"))
                 Assert.Equal({"513"}, Dato("r5", "primaryGroupID"))
+                ' Taken out and added again before saving: the user stays in the group.
+                For Each i As ListViewItem In p.GroupsListView.Items
+                    i.Selected = i.Text = "t7-G5"
+                Next
+                p.RemoveMemberOfButton.PerformClick()
+                Elegir(u, p.AddMemberOfButton, "t7-G5")
+                Usuario.Pulsar(p, "ApplyButton")
+                Assert.Equal({"No se ha seleccionado el grupo a eliminar", "No se puede eliminar el grupo primario", "El usuario ya pertenece a ese grupo"}, u.Mensajes)
+                Assert.Equal({dn}, Usuario.Directorio("(cn=t7-G5)", "member"))
             Finally
                 Cerrar()
             End Try
