@@ -16,7 +16,7 @@ Partial Public Class UserProperties
         Cell = WhichCell(PermisListView, e.X, e.Y)
         'Clic en el List
         'Comprobar a qué fila y columna corresponde el clic
-        If PermisListView.Items(Cell.Row).SubItems(Cell.Col - 1).ForeColor <> Color.DarkGray Then
+        If Cell.Col > 0 AndAlso PermisListView.Items(Cell.Row).SubItems(Cell.Col - 1).ForeColor <> Color.DarkGray Then
             If Cell.Col = 2 Or Cell.Col = 3 Then
 
                 ' bOWCheck holds one flag per row, shared by both columns. True means the last
@@ -27,15 +27,15 @@ Partial Public Class UserProperties
                     ' Clearing any row also clears row 0 in the same column, because row 0 is set
                     ' only when all rows are.
                     If Cell.Col = 2 Then
+                        TodosPermisos(Elemento).perms(Cell.Row).allow = False
                         If PermisListView.Items(0).SubItems(Cell.Col - 1).ForeColor <> Color.DarkGray Then
                             PermisListView.Items(0).SubItems(1).Text = Chr(168)
-                            TodosPermisos(Elemento).perms(Cell.Row).allow = False
                             TodosPermisos(Elemento).perms(0).allow = False
                         End If
                     Else
+                        TodosPermisos(Elemento).perms(Cell.Row).deny = False
                         If PermisListView.Items(0).SubItems(Cell.Col - 1).ForeColor <> Color.DarkGray Then
                             PermisListView.Items(0).SubItems(2).Text = Chr(168)
-                            TodosPermisos(Elemento).perms(Cell.Row).deny = False
                             TodosPermisos(Elemento).perms(0).deny = False
                         End If
                     End If
@@ -284,7 +284,7 @@ Partial Public Class UserProperties
                     End If
                     If TodosPermisos(Posicion).perms(i).deny Then
                         PermisListView.Items(i).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(Posicion).perms(i).fijoA Then
+                        If TodosPermisos(Posicion).perms(i).fijoD Then
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
@@ -310,7 +310,7 @@ Partial Public Class UserProperties
                     End If
                     If TodosPermisos(Posicion).perms(i).deny Then
                         PermisListView.Items(i).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(Posicion).perms(i).fijoA Then
+                        If TodosPermisos(Posicion).perms(i).fijoD Then
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
@@ -376,6 +376,8 @@ Partial Public Class UserProperties
                 For i = 0 To 27
                     PermisListView.Items(i).SubItems(1).Text = Chr(168)
                     PermisListView.Items(i).SubItems(2).Text = Chr(168)
+                    PermisListView.Items(i).SubItems(1).ForeColor = Color.Black
+                    PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
                 Next
                 PermisListView.Items(1).SubItems(1).Text = Chr(254)
                 For i = 0 To 8
@@ -407,13 +409,14 @@ Partial Public Class UserProperties
                 For i = 0 To TodosPermisos.Count - 1
                     If TodosPermisos(i).usuario = selec.text Then
                         TodosPermisos.RemoveAt(i)
-                        selec.remove()
                         Exit For
                     End If
                 Next
+                selec.remove()
             Next
             seleccionado = 0
-            UGNameLabel.Text = UsersGroupsListView.Items(0).Text
+            If TodosPermisos.Count > 0 Then
+                UGNameLabel.Text = TodosPermisos(0).usuario
 
             For i = 0 To 27
                 If TodosPermisos(0).perms(i).allow Then
@@ -429,7 +432,7 @@ Partial Public Class UserProperties
                 End If
                 If TodosPermisos(0).perms(i).deny Then
                     PermisListView.Items(i).SubItems(2).Text = Chr(254)
-                    If TodosPermisos(0).perms(i).fijoA Then
+                    If TodosPermisos(0).perms(i).fijoD Then
                         PermisListView.Items(i).SubItems(2).ForeColor = Color.DarkGray
                     Else
                         PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
@@ -439,6 +442,7 @@ Partial Public Class UserProperties
                     PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
                 End If
             Next
+            End If
             AcceptButton.Enabled = True
             ApplyButton.Enabled = True
             CancelButton.Enabled = True
