@@ -97,7 +97,7 @@ Partial Public Class UserProperties
                     End If
                     If TodosPermisos(posi).perms(j).deny = True Then
                         PermisListView.Items(j).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(posi).perms(j).fijoA = True Then
+                        If TodosPermisos(posi).perms(j).fijoD = True Then
                             PermisListView.Items(j).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(j).SubItems(2).ForeColor = Color.Black
@@ -124,7 +124,7 @@ Partial Public Class UserProperties
                     End If
                     If TodosPermisos(posi).perms(j).deny = True Then
                         PermisListView.Items(j).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(posi).perms(j).fijoA = True Then
+                        If TodosPermisos(posi).perms(j).fijoD = True Then
                             PermisListView.Items(j).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(j).SubItems(2).ForeColor = Color.Black
@@ -220,7 +220,7 @@ Partial Public Class UserProperties
                     End If
                     If TodosPermisos(posi).perms(j).deny = True Then
                         PermisListView.Items(j).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(posi).perms(j).fijoA = True Then
+                        If TodosPermisos(posi).perms(j).fijoD = True Then
                             PermisListView.Items(j).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(j).SubItems(2).ForeColor = Color.Black
@@ -247,7 +247,7 @@ Partial Public Class UserProperties
                     End If
                     If TodosPermisos(posi).perms(j).deny = True Then
                         PermisListView.Items(j).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(posi).perms(j).fijoA = True Then
+                        If TodosPermisos(posi).perms(j).fijoD = True Then
                             PermisListView.Items(j).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(j).SubItems(2).ForeColor = Color.Black
