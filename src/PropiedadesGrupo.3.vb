@@ -873,14 +873,9 @@ Partial Public Class PropiedadesGrupo
             Dim dtfecha As DateTime
             dtfecha = GenericClass.GetDateProperty(Grupo, "WhenCreated")
             Dim zone As System.TimeZone = System.TimeZone.CurrentTimeZone
-            ' The stored time is shifted by a fixed amount: one hour outside daylight saving and
-            ' two inside it. The machine's own offset is not used. IsDaylightSavingTime tests the
-            ' unshifted value, so a 10:00 stored time in July shows as 12:00.
-            If Not zone.IsDaylightSavingTime(dtfecha) Then
-                dtfecha = dtfecha.AddHours(1)
-            Else
-                dtfecha = dtfecha.AddHours(2)
-            End If
+            ' The stored UTC time is converted to the machine's local time, with its daylight
+            ' saving offset for that date.
+            dtfecha = zone.ToLocalTime(DateTime.SpecifyKind(dtfecha, DateTimeKind.Utc))
             WhenCreatedLabel.Text = dtfecha
         Catch ex As Exception
             MsgBox("Error al obtener la fecha de creación del grupo " + ex.Message)
@@ -901,12 +896,8 @@ Partial Public Class PropiedadesGrupo
             Dim dtfecha As DateTime
             dtfecha = GenericClass.GetDateProperty(Grupo, "WhenChanged")
             Dim zone As System.TimeZone = System.TimeZone.CurrentTimeZone
-            ' The same fixed +1/+2 hour shift as the creation date is applied here.
-            If Not zone.IsDaylightSavingTime(dtfecha) Then
-                dtfecha = dtfecha.AddHours(1)
-            Else
-                dtfecha = dtfecha.AddHours(2)
-            End If
+            ' The same conversion to local time as for the creation date.
+            dtfecha = zone.ToLocalTime(DateTime.SpecifyKind(dtfecha, DateTimeKind.Utc))
             WhenChangedLabel.Text = dtfecha
         Catch ex As Exception
             MsgBox("Error al obtener la fecha de modificación del grupo " + ex.Message)
