@@ -87,7 +87,7 @@ Partial Public Class GenericClass
             Dim de As New DirectoryServices.DirectoryEntry(RESC.Item(0).Path)
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+            de.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
             ' Only CommitChanges is inside the Try, and nothing reaches the directory until it
             ' runs. Exceptions from this assignment go to the caller.
@@ -160,7 +160,7 @@ Partial Public Class GenericClass
             Dim de As New DirectoryServices.DirectoryEntry(RESC.Item(0).Path)
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+            de.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
             de.RefreshCache(New String() {CProperty})
             ' ToByteArray stores the first three groups little-endian, so the bytes written differ
@@ -192,7 +192,7 @@ Partial Public Class GenericClass
             Dim myDeo As New DirectoryServices.DirectoryEntry
             myDeo.Username = Settings.adminLogon
             myDeo.Password = Settings.adminPassword
-            myDeo.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+            myDeo.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
 
             Dim srco As New DirectoryServices.DirectorySearcher(myDeo)
@@ -216,7 +216,7 @@ Partial Public Class GenericClass
             Dim myDe As New DirectoryServices.DirectoryEntry
             myDe.Username = Settings.adminLogon
             myDe.Password = Settings.adminPassword
-            myDe.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+            myDe.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
 
             Dim src As New DirectoryServices.DirectorySearcher(myDe)
@@ -272,7 +272,7 @@ Partial Public Class GenericClass
         Dim myDe As New DirectoryServices.DirectoryEntry
         myDe.Username = Settings.adminLogon
         myDe.Password = Settings.adminPassword
-        myDe.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        myDe.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         Dim src As New DirectoryServices.DirectorySearcher(myDe)
         src.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(GName) & "))"
@@ -327,7 +327,7 @@ Partial Public Class GenericClass
         Dim myDe As New DirectoryServices.DirectoryEntry
         myDe.Username = Settings.adminLogon
         myDe.Password = Settings.adminPassword
-        myDe.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        myDe.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         Dim src As New DirectoryServices.DirectorySearcher(myDe)
         src.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(GName) & "))"

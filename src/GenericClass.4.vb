@@ -123,7 +123,7 @@ Partial Public Class GenericClass
         Dim rootEntry As New DirectoryEntry("LDAP://RootDSE")
         rootEntry.Username = Settings.adminLogon
         rootEntry.Password = Settings.adminPassword
-        rootEntry.AuthenticationType = AuthenticationTypes.Delegation
+        rootEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim Adrdesa As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
 
@@ -181,7 +181,7 @@ Partial Public Class GenericClass
         Dim rootEntryExch2007 As New DirectoryEntry("LDAP://RootDSE")
         rootEntryExch2007.Username = Settings.adminLogon
         rootEntryExch2007.Password = Settings.adminPassword
-        rootEntryExch2007.AuthenticationType = AuthenticationTypes.Delegation
+        rootEntryExch2007.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim Adrdesa As String = "LDAP://" + rootEntryExch2007.Properties("configurationNamingContext").Value
 
@@ -270,7 +270,7 @@ Partial Public Class GenericClass
         Dim rootEntry As New DirectoryEntry("LDAP://RootDSE")
         rootEntry.Username = Settings.adminLogon
         rootEntry.Password = Settings.adminPassword
-        rootEntry.AuthenticationType = AuthenticationTypes.Delegation
+        rootEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim Adrdesa As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
 

@@ -17,7 +17,7 @@ Partial Public Class GenericClass
         Dim adRoot As New DirectoryEntry
         adRoot.Username = adminLogon
         adRoot.Password = adminPassword
-        adRoot.AuthenticationType = AuthenticationTypes.Delegation
+        adRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim searchRoot As New DirectorySearcher
         searchRoot.SearchRoot = adRoot
         searchRoot.Filter = "(&(sAMAccountName=" & EscapeLdapFilterValue(Name) & "))"
@@ -28,7 +28,7 @@ Partial Public Class GenericClass
             Dim dEntry As New DirectoryEntry(SearchResultado(0).Path)
             dEntry.Username = adminLogon
             dEntry.Password = adminPassword
-            dEntry.AuthenticationType = AuthenticationTypes.Delegation
+            dEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim newDEntry As String
             Dim distinguishedName As String = dEntry.Properties("distinguishedName").Value
             newDEntry = dEntry.Properties("distinguishedName").Value
@@ -68,7 +68,7 @@ Partial Public Class GenericClass
         Dim adRoot As New DirectoryEntry("LDAP://" & ldapServerName & "/" & OU)
         adRoot.Username = adminLogon
         adRoot.Password = adminPassword
-        adRoot.AuthenticationType = AuthenticationTypes.Delegation
+        adRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim searchRoot As New DirectorySearcher
         searchRoot.SearchRoot = adRoot
         searchRoot.Filter = "(&(sAMAccountName=" & EscapeLdapFilterValue(Name) & "))"
@@ -105,7 +105,7 @@ Partial Public Class GenericClass
         Dim rootEntry As New DirectoryEntry
         rootEntry.Username = adminLogon
         rootEntry.Password = adminPassword
-        rootEntry.AuthenticationType = AuthenticationTypes.Delegation
+        rootEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim root As New DirectorySearcher(rootEntry)
 
         root.Filter = "(&(objectClass=group) (cn=" & EscapeLdapFilterValue(grupo) & "))"
@@ -118,7 +118,7 @@ Partial Public Class GenericClass
         Dim dePadre As New DirectoryEntry(resultadoPadre.Path)
         dePadre.Username = adminLogon
         dePadre.Password = adminPassword
-        dePadre.AuthenticationType = AuthenticationTypes.Delegation
+        dePadre.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim primaryGroupToken As Integer
         ' primaryGroupToken is a constructed attribute. It is not loaded with the entry, so it has
         ' to be requested explicitly before it can be read.
@@ -137,7 +137,7 @@ Partial Public Class GenericClass
         Dim deHijo As New DirectoryEntry(resultadoHijo.Path)
         deHijo.Username = adminLogon
         deHijo.Password = adminPassword
-        deHijo.AuthenticationType = AuthenticationTypes.Delegation
+        deHijo.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         deHijo.Properties("primaryGroupID").Value = primaryGroupToken
         Try
             deHijo.CommitChanges()
@@ -158,7 +158,7 @@ Partial Public Class GenericClass
         Dim adRoot As New DirectoryEntry
         adRoot.Username = adminLogon
         adRoot.Password = adminPassword
-        adRoot.AuthenticationType = AuthenticationTypes.Delegation
+        adRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim deSearchRoot As New DirectorySearcher(adRoot)
         Dim deSearchRoot1 As New DirectorySearcher(adRoot)
         Dim srResult1 As SearchResult
@@ -243,7 +243,7 @@ Partial Public Class GenericClass
         adRoot.Username = adminLogon
         adRoot.Password = adminPassword
 
-        adRoot.AuthenticationType = AuthenticationTypes.Delegation
+        adRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim deSearchRoot As New DirectorySearcher(adRoot)
         deSearchRoot.Filter = "(sAMAccountName=" & EscapeLdapFilterValue(UserName) & ")"
         deSearchRoot.SearchScope = SearchScope.Subtree
@@ -255,7 +255,7 @@ Partial Public Class GenericClass
             objUser.Username = adminLogon
             objUser.Password = adminPassword
 
-            objUser.AuthenticationType = AuthenticationTypes.Delegation
+            objUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             objUser.Properties(UserProperty).Clear()
 
             Try
@@ -363,7 +363,7 @@ Partial Public Class GenericClass
         Dim adRoot As New DirectoryEntry
         adRoot.Username = adminLogon
         adRoot.Password = adminPassword
-        adRoot.AuthenticationType = AuthenticationTypes.Delegation
+        adRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim search As New DirectorySearcher(adRoot)
         search.Filter = "(&(SAMAccountName=" & EscapeLdapFilterValue(Name) & "))"
         search.SearchScope = SearchScope.Subtree

@@ -27,7 +27,7 @@ Public Class groupClass
 
         Entry_d.Username = Settings.adminLogon
         Entry_d.Password = Settings.adminPassword
-        Entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        Entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As DirectorySearcher = New DirectorySearcher()
         searcher.SearchRoot = Entry_d
@@ -93,12 +93,12 @@ Public Class groupClass
 
             dirEntry.Username = Settings.adminLogon
             dirEntry.Password = Settings.adminPassword
-            dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+            dirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             dirEntry.Path = "LDAP://" & Settings.ldapServerName & "/" & Settings.ADRoot
 
             dirEntry.Username = Settings.adminLogon
             dirEntry.Password = Settings.adminPassword
-            dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+            dirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             GetDirectoryEntry = dirEntry
 
@@ -161,7 +161,7 @@ Public Class groupClass
             Entry_p = New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & OU_AC)
             Entry_p.Username = Settings.adminLogon
             Entry_p.Password = Settings.adminPassword
-            Entry_p.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+            Entry_p.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
             ' The same name becomes the RDN here and the sAMAccountName on the next line, so
             ' lookups by either cn or sAMAccountName find this group.
@@ -223,7 +223,7 @@ Public Class groupClass
         Dim Entry_d As DirectoryEntry = GetDirectoryEntry()
         Entry_d.Username = Settings.adminLogon
         Entry_d.Password = Settings.adminPassword
-        Entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        Entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As DirectorySearcher = New DirectorySearcher()
         searcher.SearchRoot = Entry_d
@@ -485,7 +485,7 @@ Public Class groupClass
         Dim entry As New DirectoryEntry
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry)
         searcher.Filter = "(&(objectClass=group))"
@@ -551,7 +551,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         GetGroupProperty = Nothing
@@ -635,7 +635,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         GetGroupPropertyRefresh = Nothing
@@ -714,7 +714,7 @@ Public Class groupClass
         Dim EntryGroup_p As New DirectoryEntry
         EntryGroup_p.Username = Settings.adminLogon
         EntryGroup_p.Password = Settings.adminPassword
-        EntryGroup_p.AuthenticationType = AuthenticationTypes.Delegation
+        EntryGroup_p.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcherGroup As New DirectorySearcher(EntryGroup_p)
         searcherGroup.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(Grupo) & "))"
@@ -791,7 +791,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         GetGrouplogonN = Nothing
@@ -866,7 +866,7 @@ Public Class groupClass
         Dim EntryGroup_p As New DirectoryEntry
         EntryGroup_p.Username = Settings.adminLogon
         EntryGroup_p.Password = Settings.adminPassword
-        EntryGroup_p.AuthenticationType = AuthenticationTypes.Delegation
+        EntryGroup_p.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcherGroup_p As New DirectorySearcher(EntryGroup_p)
         searcherGroup_p.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -891,7 +891,7 @@ Public Class groupClass
         Dim EntryUser As New DirectoryEntry
         EntryUser.Username = Settings.adminLogon
         EntryUser.Password = Settings.adminPassword
-        EntryUser.AuthenticationType = AuthenticationTypes.Delegation
+        EntryUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcherGrupos As New DirectorySearcher(EntryUser)
         searcherGrupos.Filter = "(&(objectClass=group) (member=" & EscapeFilterValue(DN) & "))"
@@ -963,7 +963,7 @@ Public Class groupClass
         Dim EntryGroup_p As New DirectoryEntry
         EntryGroup_p.Username = Settings.adminLogon
         EntryGroup_p.Password = Settings.adminPassword
-        EntryGroup_p.AuthenticationType = AuthenticationTypes.Delegation
+        EntryGroup_p.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcherGroup As New DirectorySearcher(EntryGroup_p)
         searcherGroup.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -994,7 +994,7 @@ Public Class groupClass
             Dim EntryUser As New DirectoryEntry
             EntryUser.Username = Settings.adminLogon
             EntryUser.Password = Settings.adminPassword
-            EntryUser.AuthenticationType = AuthenticationTypes.Delegation
+            EntryUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim searcherUsuarios As New DirectorySearcher(EntryUser)
             searcherUsuarios.Filter = "(&(memberOf=" & EscapeFilterValue(DN) & "))"
@@ -1013,7 +1013,7 @@ Public Class groupClass
                         Dim Usuario As New DirectoryEntry(resultadoUsr.Path)
                         Usuario.Username = Settings.adminLogon
                         Usuario.Password = Settings.adminPassword
-                        Usuario.AuthenticationType = AuthenticationTypes.Delegation
+                        Usuario.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                         Usuarios.Add(Usuario.Properties("sAMAccountName").Value.ToString)
                     Catch Exp As System.FormatException
@@ -1074,7 +1074,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -1145,7 +1145,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -1214,7 +1214,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -1286,7 +1286,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -1382,7 +1382,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         searcher.Filter = "(&(objectClass=group) (cn=" & EscapeFilterValue(UserDN) & "))"
@@ -1455,12 +1455,12 @@ Public Class groupClass
         Dim rootEntry As New DirectoryEntry("LDAP://RootDSE")
         rootEntry.Username = Settings.adminLogon
         rootEntry.Password = Settings.adminPassword
-        rootEntry.AuthenticationType = AuthenticationTypes.Delegation
+        rootEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ldap = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
         Dim oMngEntry As New DirectoryEntry(ldap)
         oMngEntry.Username = Settings.adminLogon
         oMngEntry.Password = Settings.adminPassword
-        oMngEntry.AuthenticationType = AuthenticationTypes.Delegation
+        oMngEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim oSearcher As New DirectorySearcher(oMngEntry)
         oSearcher.Filter = "(&(objectCategory=msExchOrganizationContainer))"
@@ -1547,7 +1547,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -1564,7 +1564,7 @@ Public Class groupClass
 
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Datos is a String, so a value passed as Object, as CopyGroup does for a single
             ' member, is converted to text first.
@@ -1600,7 +1600,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim results As SearchResultCollection
         Dim searcher As New DirectorySearcher(entry_d)
         searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -1616,7 +1616,7 @@ Public Class groupClass
 
             Entry_p.Username = Settings.adminLogon
             Entry_p.Password = Settings.adminPassword
-            Entry_p.AuthenticationType = AuthenticationTypes.Delegation
+            Entry_p.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' This loads the server's current values of just this attribute, so Add works on the
             ' list as it is now. Adding a value that is already present is rejected by the
@@ -1660,7 +1660,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -1677,7 +1677,7 @@ Public Class groupClass
 
             resultados.Username = Settings.adminLogon
             resultados.Password = Settings.adminPassword
-            resultados.AuthenticationType = AuthenticationTypes.Delegation
+            resultados.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             resultados.Properties(GProperty).Clear()
 
@@ -1711,7 +1711,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -1730,7 +1730,7 @@ Public Class groupClass
             resultados.Properties(GProperty).Clear()
             resultados.Username = Settings.adminLogon
             resultados.Password = Settings.adminPassword
-            resultados.AuthenticationType = AuthenticationTypes.Delegation
+            resultados.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Try
                 resultados.CommitChanges()
@@ -1759,7 +1759,7 @@ Public Class groupClass
         Dim entry_d As New DirectoryEntry
         entry_d.Username = Settings.adminLogon
         entry_d.Password = Settings.adminPassword
-        entry_d.AuthenticationType = AuthenticationTypes.Delegation
+        entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
         searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GName) & "))"
@@ -1775,7 +1775,7 @@ Public Class groupClass
         Dim resultados As New DirectoryEntry(results(0).Path)
         resultados.Username = Settings.adminLogon
         resultados.Password = Settings.adminPassword
-        resultados.AuthenticationType = AuthenticationTypes.Delegation
+        resultados.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         resultados.Properties(GProperty).Value = Datos
         Try
@@ -1826,7 +1826,7 @@ Public Class groupClass
 
             entryGrp.Username = Settings.adminLogon
             entryGrp.Password = Settings.adminPassword
-            entryGrp.AuthenticationType = AuthenticationTypes.Delegation
+            entryGrp.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim Objeto_GroupMember As Object
             Dim Objeto_Member As Object
@@ -1842,7 +1842,7 @@ Public Class groupClass
                 entrElement = New DirectoryEntry(Objeto_Member)
                 entrElement.Username = Settings.adminLogon
                 entrElement.Password = Settings.adminPassword
-                entrElement.AuthenticationType = AuthenticationTypes.Delegation
+                entrElement.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 NombreElemento = entrElement.Name
                 ' Presence is judged by Name (the RDN, such as "CN=User1"), not by DN, so an
@@ -1889,7 +1889,7 @@ Public Class groupClass
         Dim entryGrp As New DirectoryEntry
         entryGrp.Username = Settings.adminLogon
         entryGrp.Password = Settings.adminPassword
-        entryGrp.AuthenticationType = AuthenticationTypes.Delegation
+        entryGrp.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim search As New DirectorySearcher
         search.SearchRoot = entryGrp
@@ -1962,7 +1962,7 @@ Public Class groupClass
         ' then applies to every group that has the given cn.
         entryGroupLogon_p.Username = Settings.adminLogon
         entryGroupLogon_p.Password = Settings.adminPassword
-        entryGroupLogon_p.AuthenticationType = AuthenticationTypes.Delegation
+        entryGroupLogon_p.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcherGroupLogOn_p As New DirectorySearcher(entryGroupLogon_p)
 
@@ -1993,7 +1993,7 @@ Public Class groupClass
 
                 entryGroupLogOn.Username = Settings.adminLogon
                 entryGroupLogOn.Password = Settings.adminPassword
-                entryGroupLogOn.AuthenticationType = AuthenticationTypes.Delegation
+                entryGroupLogOn.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 ' Reloads member so the rewrite below starts from the server's current list.
                 entryGroupLogOn.RefreshCache(New String() {"member"})
@@ -2054,7 +2054,7 @@ Public Class groupClass
         ' the first result is indexed without checking.
         entryGroupLogon_p.Username = Settings.adminLogon
         entryGroupLogon_p.Password = Settings.adminPassword
-        entryGroupLogon_p.AuthenticationType = AuthenticationTypes.Delegation
+        entryGroupLogon_p.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcherGroupLogOn_p As New DirectorySearcher(entryGroupLogon_p)
 
@@ -2085,7 +2085,7 @@ Public Class groupClass
 
                 entryGroupLogOn.Username = Settings.adminLogon
                 entryGroupLogOn.Password = Settings.adminPassword
-                entryGroupLogOn.AuthenticationType = AuthenticationTypes.Delegation
+                entryGroupLogOn.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 ' Reloads member so the rewrite below starts from the server's current list.
                 entryGroupLogOn.RefreshCache(New String() {"member"})

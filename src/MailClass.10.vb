@@ -8,7 +8,7 @@ Partial Public Class MailClass
         Dim deAdmin As New System.DirectoryServices.DirectoryEntry
         deAdmin.Username = Settings.adminLogon
         deAdmin.Password = Settings.adminPassword
-        deAdmin.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        deAdmin.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         Dim entryRights As New List(Of String)
         Dim tipoobjeto As String

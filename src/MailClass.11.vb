@@ -13,7 +13,7 @@ Partial Public Class MailClass
         ' Fill-in the credentials of your account with the necesary permissions
         dEntry.Username = Settings.adminLogon
         dEntry.Password = Settings.adminPassword
-        dEntry.AuthenticationType = AuthenticationTypes.Delegation
+        dEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim target As DirectoryEntry
         Dim PropertiesToLoad As List(Of String) = New List(Of String)

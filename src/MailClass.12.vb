@@ -19,7 +19,7 @@ Partial Public Class MailClass
         Dim objRoot As New DirectoryServices.DirectoryEntry()
         objRoot.Username = WindowsApplication1.Settings.adminLogon
         objRoot.Password = WindowsApplication1.Settings.adminPassword
-        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+        objRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim DE As DirectoryEntry
         Dim listaP As New List(Of String)
@@ -95,7 +95,7 @@ Partial Public Class MailClass
         DE = New DirectoryEntry("LDAP://" + WindowsApplication1.Settings.ldapServerName + "/" + logonU)
         DE.Username = WindowsApplication1.Settings.adminLogon
         DE.Password = WindowsApplication1.Settings.adminPassword
-        DE.AuthenticationType = AuthenticationTypes.Delegation
+        DE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim Secure As ActiveDs.IADsSecurityDescriptor = DE.Properties("ntSecurityDescriptor").Value
         Dacl = Secure.DiscretionaryAcl
@@ -160,7 +160,7 @@ Partial Public Class MailClass
         Dim objRoot As New DirectoryServices.DirectoryEntry()
         objRoot.Username = WindowsApplication1.Settings.adminLogon
         objRoot.Password = WindowsApplication1.Settings.adminPassword
-        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+        objRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim DE As DirectoryEntry
         ' objRoot has no path, so the search covers the default domain with the admin credentials.
@@ -195,7 +195,7 @@ Partial Public Class MailClass
 
         DE.Username = WindowsApplication1.Settings.adminLogon
         DE.Password = WindowsApplication1.Settings.adminPassword
-        DE.AuthenticationType = AuthenticationTypes.Delegation
+        DE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Get back the cdoexm extensions from the AD user entry object
         Dim ExchangeInfo As CDOEXM.IExchangeMailbox = DE.NativeObject
@@ -259,7 +259,7 @@ Partial Public Class MailClass
         Dim objRoot As New DirectoryServices.DirectoryEntry()
         objRoot.Username = WindowsApplication1.Settings.adminLogon
         objRoot.Password = WindowsApplication1.Settings.adminPassword
-        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+        objRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim DE As DirectoryEntry
         Dim Search As New DirectorySearcher(objRoot)
@@ -289,7 +289,7 @@ Partial Public Class MailClass
         DE = New DirectoryEntry(ResultPtrc.Item(0).Path) 'my new object directory base DN 
         DE.Username = WindowsApplication1.Settings.adminLogon
         DE.Password = WindowsApplication1.Settings.adminPassword
-        DE.AuthenticationType = AuthenticationTypes.Delegation
+        DE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Get back the cdoexm extensions from the AD user entry object
         Dim ExchangeInfo As CDOEXM.IExchangeMailbox = DE.NativeObject
@@ -342,7 +342,7 @@ Partial Public Class MailClass
         Dim objRoot As New DirectoryServices.DirectoryEntry()
         objRoot.Username = WindowsApplication1.Settings.adminLogon
         objRoot.Password = WindowsApplication1.Settings.adminPassword
-        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+        objRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim DE As DirectoryEntry
         Dim listaP As New List(Of String)
@@ -380,7 +380,7 @@ Partial Public Class MailClass
         DE = New DirectoryEntry("LDAP://" + WindowsApplication1.Settings.ldapServerName + "/" + logonU)
         DE.Username = WindowsApplication1.Settings.adminLogon
         DE.Password = WindowsApplication1.Settings.adminPassword
-        DE.AuthenticationType = AuthenticationTypes.Delegation
+        DE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim Secure As ActiveDs.IADsSecurityDescriptor = DE.Properties("ntSecurityDescriptor").Value
         Dacl = CType(Secure.DiscretionaryAcl, ActiveDs.AccessControlList)
@@ -470,7 +470,7 @@ Partial Public Class MailClass
         Dim objRoot As New DirectoryServices.DirectoryEntry()
         objRoot.Username = WindowsApplication1.Settings.adminLogon
         objRoot.Password = WindowsApplication1.Settings.adminPassword
-        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+        objRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim DE As DirectoryEntry
         Dim Search As New DirectorySearcher(objRoot)
@@ -483,7 +483,7 @@ Partial Public Class MailClass
         DE = New DirectoryEntry(ResultPtrc.Item(0).Path) 'my new object directory base DN 
         DE.Username = WindowsApplication1.Settings.adminLogon
         DE.Password = WindowsApplication1.Settings.adminPassword
-        DE.AuthenticationType = AuthenticationTypes.Delegation
+        DE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim Secure As ActiveDs.IADsSecurityDescriptor = DE.Properties("ntSecurityDescriptor").Value
         Dacl = CType(Secure.DiscretionaryAcl, ActiveDs.AccessControlList)
@@ -523,7 +523,7 @@ Partial Public Class MailClass
         Dim objRoot As New DirectoryServices.DirectoryEntry()
         objRoot.Username = WindowsApplication1.Settings.adminLogon
         objRoot.Password = WindowsApplication1.Settings.adminPassword
-        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+        objRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim Search As New DirectorySearcher(objRoot)
         Search.Filter = "(&(sAMAccountName=" + EscapeLdapFilterValue(User) + "))"
@@ -564,7 +564,7 @@ Partial Public Class MailClass
         Dim objRoot As New DirectoryServices.DirectoryEntry()
         objRoot.Username = WindowsApplication1.Settings.adminLogon
         objRoot.Password = WindowsApplication1.Settings.adminPassword
-        objRoot.AuthenticationType = AuthenticationTypes.Delegation
+        objRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Try
             Dim Search As New DirectorySearcher(objRoot)
@@ -581,11 +581,11 @@ Partial Public Class MailClass
             Dim DEOrigen As New DirectoryEntry(ResultOrigen.Item(0).Path)
             DEOrigen.Username = WindowsApplication1.Settings.adminLogon
             DEOrigen.Password = WindowsApplication1.Settings.adminPassword
-            DEOrigen.AuthenticationType = AuthenticationTypes.Delegation
+            DEOrigen.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim DEDestino As New DirectoryEntry(ResultDestino.Item(0).Path)
             DEDestino.Username = WindowsApplication1.Settings.adminLogon
             DEDestino.Password = WindowsApplication1.Settings.adminPassword
-            DEDestino.AuthenticationType = AuthenticationTypes.Delegation
+            DEDestino.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim SecureOrigen As ActiveDs.IADsSecurityDescriptor = DEOrigen.Properties("ntSecurityDescriptor").Value
             Dim DaclOrigen As ActiveDs.AccessControlList = CType(SecureOrigen.DiscretionaryAcl, ActiveDs.AccessControlList)

@@ -8,7 +8,7 @@ Partial Class MailClass
         Dim Users As New DirectoryServices.DirectoryEntry
         Users.Username = adminLogon
         Users.Password = adminPassword
-        Users.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        Users.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         Dim search As New DirectoryServices.DirectorySearcher(Users)
         ' Backslash is escaped first so the backslashes added by the later escapes are not escaped
         ' again. For example, "a*b" becomes "a\2ab" in the filter.
@@ -22,7 +22,7 @@ Partial Class MailClass
         results.Dispose()
         group.Username = adminLogon
         group.Password = adminPassword
-        group.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        group.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         ' The mailbox rights are a security descriptor held apart from ntSecurityDescriptor,
         ' reached through the CDOEXM interface on the bound object.
         Dim IADSsd As CDOEXM.IExchangeMailbox = group.NativeObject
@@ -60,7 +60,7 @@ Partial Class MailClass
         Dim Users As New DirectoryServices.DirectoryEntry
         Users.Username = adminLogon
         Users.Password = adminPassword
-        Users.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        Users.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         Dim users2 As New List(Of String)
         Dim Ace As Object
         Dim aceT As Object
@@ -160,7 +160,7 @@ Partial Class MailClass
         Group = New DirectoryServices.DirectoryEntry("LDAP://" & ldapServerName & "/" & logonU)
         Group.Username = adminLogon
         Group.Password = adminPassword
-        Group.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        Group.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         ' Returns the object's whole descriptor. The DACL edited below is written back into this
         ' descriptor through the same property.
         Dim temp As ActiveDs.IADsSecurityDescriptor = Group.Properties("ntSecurityDescriptor").Value 'Security descriptor del objeto
@@ -338,7 +338,7 @@ Partial Class MailClass
         Dim Users As New DirectoryServices.DirectoryEntry
         Users.Username = adminLogon
         Users.Password = adminPassword
-        Users.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        Users.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         Dim users2 As New List(Of String)
         Dim Ace As Object
         Dim aceT As Object
@@ -412,7 +412,7 @@ Partial Class MailClass
         Group = New DirectoryServices.DirectoryEntry("LDAP://" & ldapServerName & "/" & logonU)
         Group.Username = adminLogon
         Group.Password = adminPassword
-        Group.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        Group.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         Dim temp As ActiveDs.IADsSecurityDescriptor = Group.Properties("ntSecurityDescriptor").Value 'Security descriptor del objeto
         DACL = temp.DiscretionaryAcl
         Ace = CreateObject("AccessControlEntry")

@@ -25,7 +25,7 @@ Partial Public Class MailClass
         Dim userADsTrust As String
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim searcher As New DirectorySearcher(entry)
         Dim Resultados As SearchResultCollection
         Dim ResultsEntry As DirectoryEntry
@@ -127,7 +127,7 @@ Partial Public Class MailClass
         Dim SearchResultGroup As SearchResultCollection
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim searcherGroup As New DirectorySearcher(entry)
 
         searcherGroup.Filter = "(&(objectClass=group) (sAMAccountName=" & Group & "))"
@@ -221,7 +221,7 @@ Partial Public Class MailClass
         Dim SearchResultGroup As SearchResultCollection
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim searcherGroup As New DirectorySearcher(entry)
 
         searcherGroup.Filter = "(&(objectClass=group) (sAMAccountName=" & Group & "))"
@@ -233,7 +233,7 @@ Partial Public Class MailClass
 
         entry2.Username = Settings.adminLogon
         entry2.Password = Settings.adminPassword
-        entry2.AuthenticationType = AuthenticationTypes.Delegation
+        entry2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim Resultados As SearchResultCollection
         Dim ResultsEntry As DirectoryEntry

@@ -43,7 +43,7 @@ Partial Public Class MailClass
 
             objRootDSE.Username = Settings.adminLogon
             objRootDSE.Password = Settings.adminPassword
-            objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+            objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Exchange administrative groups are stored in the configuration partition, not the
             ' domain partition, so this search starts from configurationNamingContext rather than
@@ -86,14 +86,14 @@ Partial Public Class MailClass
             Dim entry As New DirectoryEntry(ruta)
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim AccountName As String = entry.Properties("sAMAccountname").value
 
             'ponemos el LegacyExchange
             Dim group As New DirectoryEntry(rutaCrearGrupo)
             group.Username = Settings.adminLogon
             group.Password = Settings.adminPassword
-            group.AuthenticationType = AuthenticationTypes.Delegation
+            group.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Example: if the chosen admin group's legacyExchangeDN is X and GroupAlias is
             ' "ventas", the group gets "X/cn=Recipients/cn=ventas". CompleteDN must come from the
@@ -137,7 +137,7 @@ Partial Public Class MailClass
 
             entry2.Username = Settings.adminLogon
             entry2.Password = Settings.adminPassword
-            entry2.AuthenticationType = AuthenticationTypes.Delegation
+            entry2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             mySearcher = New DirectorySearcher
             mySearcher.SearchRoot = entry2
@@ -162,7 +162,7 @@ Partial Public Class MailClass
             Dim entry As New DirectoryEntry(ruta)
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim AccountName As String = entry.Properties("sAMAccountname").value
 
             'Modificar Atributos Buzon Correo 
@@ -197,7 +197,7 @@ Partial Public Class MailClass
         Dim entry As New DirectoryEntry
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Buscar la entrada que tenga la dirección de correo
         Dim mySearcher As New DirectorySearcher
@@ -253,7 +253,7 @@ Partial Public Class MailClass
             ' CommitChanges.
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' A size of -1 removes submissionContLength from the object instead of storing a
             ' value. Any other value is written as given, with no range check or unit conversion
@@ -307,7 +307,7 @@ Partial Public Class MailClass
             de = sr.GetDirectoryEntry
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' A size of -1 removes delivContLength. Any other number is stored unchanged.
             If size = -1 Then
@@ -358,7 +358,7 @@ Partial Public Class MailClass
             de = sr.GetDirectoryEntry
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             If size = -1 Then
                 de.Properties("delivContLength").value = Nothing
@@ -407,7 +407,7 @@ Partial Public Class MailClass
             de = sr.GetDirectoryEntry
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             de.Properties("msExchRequireAuthToSendTo").Value = requireAuth
 
@@ -447,7 +447,7 @@ Partial Public Class MailClass
             de = sr.GetDirectoryEntry
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             de.Properties("msExchRequireAuthToSendTo").Value = requireAuth
 
@@ -490,7 +490,7 @@ Partial Public Class MailClass
 
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' The searcher is reused, so PropertiesToLoad now holds both authOrig and
             ' distinguishedName. This filter has no objectClass, so the allowed sender can be any
@@ -503,7 +503,7 @@ Partial Public Class MailClass
 
             deUser1.Username = Settings.adminLogon
             deUser1.Password = Settings.adminPassword
-            deUser1.AuthenticationType = AuthenticationTypes.Delegation
+            deUser1.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim aux As New List(Of String)
 

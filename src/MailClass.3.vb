@@ -28,7 +28,7 @@ Partial Public Class MailClass
             entry = result.GetDirectoryEntry()
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             If result Is Nothing Then
                 IsInOrigAuth = False
@@ -75,7 +75,7 @@ Partial Public Class MailClass
             ' committed, so those operations bind as the admin account from Settings.
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Built up only from values that are kept, so its order follows the order the
             ' directory returned them in.
@@ -135,7 +135,7 @@ Partial Public Class MailClass
             ' The entry being changed binds with the admin account from Settings.
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' The same searcher is reused, and this filter has no objectClass term, so userDN2 may
             ' name a user or a group. PropertiesToLoad keeps unauthOrig from the first search and
@@ -148,7 +148,7 @@ Partial Public Class MailClass
             ' admin account.
             entry2.Username = Settings.adminLogon
             entry2.Password = Settings.adminPassword
-            entry2.AuthenticationType = AuthenticationTypes.Delegation
+            entry2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim miembros As New List(Of String)
             ' Existing values are copied first because assigning Value replaces the whole
@@ -204,7 +204,7 @@ Partial Public Class MailClass
             entry = result.GetDirectoryEntry()
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             If result Is Nothing Then
                 IsInOrigUnauth = False
             Else
@@ -245,7 +245,7 @@ Partial Public Class MailClass
             entry = result.GetDirectoryEntry()
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim miembros As New List(Of String)
             For Each objectAttribute As String In entry.Properties("unauthOrig")
@@ -298,7 +298,7 @@ Partial Public Class MailClass
             entry = result.GetDirectoryEntry()
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             ' The authOrig values are copied into miembros and the unauthOrig values into
             ' miembros2 before either attribute is overwritten.
             Dim miembros As New List(Of String)
@@ -359,7 +359,7 @@ Partial Public Class MailClass
             entry = result.GetDirectoryEntry()
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim miembros As New List(Of String)
             For Each objectAttribute As String In entry.Properties("unauthOrig")
                 ' Uppercasing both sides makes this match ignore case. Any value containing the DN
@@ -413,7 +413,7 @@ Partial Public Class MailClass
             entry = result.GetDirectoryEntry()
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim miembros As New List(Of String)
             For Each objectAttribute As String In entry.Properties("authOrig")
                 miembros.Add(objectAttribute)

@@ -107,7 +107,7 @@ Partial Public Class MailClass
             ADEntry = sResult.GetDirectoryEntry()
             ADEntry.Username = Settings.adminLogon
             ADEntry.Password = Settings.adminPassword
-            ADEntry.AuthenticationType = AuthenticationTypes.Delegation
+            ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' The same searcher is reused; this filter has no objectClass restriction, so any
             ' object with that account name matches.
@@ -121,7 +121,7 @@ Partial Public Class MailClass
             ADEntry2 = sResult.GetDirectoryEntry()
             ADEntry2.Username = Settings.adminLogon
             ADEntry2.Password = Settings.adminPassword
-            ADEntry2.AuthenticationType = AuthenticationTypes.Delegation
+            ADEntry2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             Dim newUnauthList As New List(Of String)
@@ -186,7 +186,7 @@ Partial Public Class MailClass
             ADEntry = sResult.GetDirectoryEntry()
             ADEntry.Username = Settings.adminLogon
             ADEntry.Password = Settings.adminPassword
-            ADEntry.AuthenticationType = AuthenticationTypes.Delegation
+            ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' The same searcher is reused; this filter has no objectClass restriction, so any
             ' object with that account name matches.
@@ -198,7 +198,7 @@ Partial Public Class MailClass
 
             ADEntry.Username = Settings.adminLogon
             ADEntry.Password = Settings.adminPassword
-            ADEntry.AuthenticationType = AuthenticationTypes.Delegation
+            ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim newUnauthList As New List(Of String)
             For Each user As String In ADEntry.Properties("authOrig")
@@ -266,7 +266,7 @@ Partial Public Class MailClass
                 ADEntry = sResult.GetDirectoryEntry()
                 ADEntry.Username = Settings.adminLogon
                 ADEntry.Password = Settings.adminPassword
-                ADEntry.AuthenticationType = AuthenticationTypes.Delegation
+                ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
                 ADEntry = sResult.GetDirectoryEntry()
@@ -320,7 +320,7 @@ Partial Public Class MailClass
             ADEntry = sResult.GetDirectoryEntry()
             ADEntry.Username = Settings.adminLogon
             ADEntry.Password = Settings.adminPassword
-            ADEntry.AuthenticationType = AuthenticationTypes.Delegation
+            ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             If sResult Is Nothing Then
                 Return False
@@ -382,7 +382,7 @@ Partial Public Class MailClass
             ADEntry = sResult.GetDirectoryEntry()
             ADEntry.Username = Settings.adminLogon
             ADEntry.Password = Settings.adminPassword
-            ADEntry.AuthenticationType = AuthenticationTypes.Delegation
+            ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim userExists As Boolean = False
             Dim newUnauthList As New List(Of String)
@@ -453,7 +453,7 @@ Partial Public Class MailClass
             ADEntry = sResult.GetDirectoryEntry()
             ADEntry.Username = Settings.adminLogon
             ADEntry.Password = Settings.adminPassword
-            ADEntry.AuthenticationType = AuthenticationTypes.Delegation
+            ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim userExists As Boolean
 
@@ -547,7 +547,7 @@ Partial Public Class MailClass
             ADEntry = sResult.GetDirectoryEntry()
             ADEntry.Username = Settings.adminLogon
             ADEntry.Password = Settings.adminPassword
-            ADEntry.AuthenticationType = AuthenticationTypes.Delegation
+            ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             ' An empty userDN2 clears forwarding by setting the value to Nothing, which removes

@@ -269,7 +269,7 @@ Partial Public Class MailClass
         ' covers the whole domain.
         objRootDSE.Username = Settings.adminLogon
         objRootDSE.Password = Settings.adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim Searcher As New System.DirectoryServices.DirectorySearcher(objRootDSE)
 
@@ -370,7 +370,7 @@ Partial Public Class MailClass
         Dim objRootDSE As New DirectoryEntry
         objRootDSE.Username = Settings.adminLogon
         objRootDSE.Password = Settings.adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim Searcher As New System.DirectoryServices.DirectorySearcher(objRootDSE)
         ' This filter has no objectClass term, so any object with this sAMAccountName matches,

@@ -15,7 +15,7 @@ Partial Public Class MailClass
         Dim dirEntry As New DirectoryEntry()
         dirEntry.Username = Settings.adminLogon
         dirEntry.Password = Settings.adminPassword
-        dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+        dirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dirSearch As New DirectorySearcher(dirEntry)
 
         dirSearch.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(User) & "))"
@@ -30,7 +30,7 @@ Partial Public Class MailClass
         dirEntry.Dispose()
         deUser.Username = Settings.adminLogon
         deUser.Password = Settings.adminPassword
-        deUser.AuthenticationType = AuthenticationTypes.Delegation
+        deUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim objUser As CDOEXM.IExchangeMailbox = deUser.NativeObject
 
         SD = objUser.MailboxRights
@@ -82,7 +82,7 @@ Partial Public Class MailClass
         Dim dirEntry As New DirectoryEntry()
         dirEntry.Username = Settings.adminLogon
         dirEntry.Password = Settings.adminPassword
-        dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+        dirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dirSearch As New DirectorySearcher(dirEntry)
         dirSearch.Filter = "(&(sAMAccountName=" & EscapeLdapFilterValue(lgUser) & "))"
         dirSearch.SearchScope = SearchScope.Subtree
@@ -122,7 +122,7 @@ Partial Public Class MailClass
         Dim dirEntry As New DirectoryEntry()
         dirEntry.Username = Settings.adminLogon
         dirEntry.Password = Settings.adminPassword
-        dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+        dirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dirSearch As New DirectorySearcher(dirEntry)
         dirSearch.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(lgUser) & "))"
         dirSearch.SearchScope = SearchScope.Subtree

@@ -16,7 +16,7 @@ Partial Public Class MailClass
         Dim objUsuario As DirectoryEntry = New DirectoryEntry()
         objUsuario.Username = Settings.adminLogon
         objUsuario.Password = Settings.adminPassword
-        objUsuario.AuthenticationType = AuthenticationTypes.Delegation
+        objUsuario.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim val As Object, rawDacl As Object, objSD As Object
 
         Dim dacl(3) As Boolean

@@ -21,7 +21,7 @@ Partial Public Class MailClass
         Dim objDirectoryEntryAUX As New DirectoryEntry
         objDirectoryEntryAUX.Username = adminLogon
         objDirectoryEntryAUX.Password = adminPassword
-        objDirectoryEntryAUX.AuthenticationType = AuthenticationTypes.Delegation
+        objDirectoryEntryAUX.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         'Reseteamos todos los permisos del usuario
         Dim acePermis(3) As Boolean
         acePermis(0) = False
@@ -213,7 +213,7 @@ Partial Public Class MailClass
         Dim objDirectoryEntryAUX As New DirectoryEntry
         objDirectoryEntryAUX.Username = adminLogon
         objDirectoryEntryAUX.Password = adminPassword
-        objDirectoryEntryAUX.AuthenticationType = AuthenticationTypes.Delegation
+        objDirectoryEntryAUX.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim objUserPrincipalSearcher As New DirectorySearcher(objDirectoryEntryAUX)
         Dim objDirectoryEntry As DirectoryEntry
@@ -249,7 +249,7 @@ Partial Public Class MailClass
         End Try
         objDirectoryEntry.Username = adminLogon
         objDirectoryEntry.Password = adminPassword
-        objDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        objDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim obmail As CDOEXM.IExchangeMailbox
         ' NativeObject must expose the CDOEXM mailbox interface, which requires the account to

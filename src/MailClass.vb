@@ -55,7 +55,7 @@ Partial Public Class MailClass
             Dim DServ As DirectoryEntry = New DirectoryEntry("LDAP://RootDSE")
             DServ.Username = Settings.adminLogon
             DServ.Password = Settings.adminPassword
-            DServ.AuthenticationType = AuthenticationTypes.Delegation
+            DServ.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim confNC As String = "LDAP://" + DServ.Properties("configurationNamingContext").Value
 
@@ -94,7 +94,7 @@ Partial Public Class MailClass
             Dim ent As New DirectoryEntry(user)
             ent.Username = Settings.adminLogon
             ent.Password = Settings.adminPassword
-            ent.AuthenticationType = AuthenticationTypes.Delegation
+            ent.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim sAMAccountName As String = ent.Properties("sAMAccountname").Value
             ' msExchMailboxGuid is only present once the account has a mailbox, so an existing
@@ -116,7 +116,7 @@ Partial Public Class MailClass
                 Dim mbstorent As New DirectoryEntry(mailboxstore)
                 mbstorent.Username = Settings.adminLogon
                 mbstorent.Password = Settings.adminPassword
-                mbstorent.AuthenticationType = AuthenticationTypes.Delegation
+                mbstorent.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 Dim HomeMDB As String = mbstorent.Properties("distinguishedName").Value
                 Try
@@ -151,7 +151,7 @@ Partial Public Class MailClass
         Dim myRoot As DirectoryEntry = UserClass.GetDirectoryEntry()
         myRoot.Username = Settings.adminLogon
         myRoot.Password = Settings.adminPassword
-        myRoot.AuthenticationType = AuthenticationTypes.Delegation
+        myRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim myDirectorySearcher As New DirectorySearcher(myRoot)
         'Creamos el filtro de busqueda
         myDirectorySearcher.Filter = "(&(objectClass=user)(sAMAccountName=" & EscapeLdapFilter(User) & "))"
@@ -193,7 +193,7 @@ Partial Public Class MailClass
             Dim de As DirectoryEntry = New DirectoryEntry()
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             Dim ds As DirectorySearcher = New DirectorySearcher()
@@ -208,7 +208,7 @@ Partial Public Class MailClass
                 Dim deUser As DirectoryEntry = New DirectoryEntry(results(0).Path)
                 deUser.Username = Settings.adminLogon
                 deUser.Password = Settings.adminPassword
-                deUser.AuthenticationType = AuthenticationTypes.Delegation
+                deUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
                 If Not deUser Is Nothing Then
                     ' NativeObject is the underlying ADSI user; the cast to IMailboxStore only
                     ' works where the CDOEXM components are installed.
@@ -248,7 +248,7 @@ Partial Public Class MailClass
             Dim de As DirectoryEntry = New DirectoryEntry()
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim ds As DirectorySearcher = New DirectorySearcher()
             ds.SearchRoot = de
@@ -260,7 +260,7 @@ Partial Public Class MailClass
                 Dim deUser As DirectoryEntry = New DirectoryEntry(results(0).Path)
                 deUser.Username = Settings.adminLogon
                 deUser.Password = Settings.adminPassword
-                deUser.AuthenticationType = AuthenticationTypes.Delegation
+                deUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
                 If Not deUser Is Nothing Then
                     Dim isbox As CDOEXM.IMailboxStore = CType(deUser.NativeObject, CDOEXM.IMailboxStore)
                     ' DeleteMailbox, like CreateMailbox, takes effect only after CommitChanges.
@@ -299,14 +299,14 @@ Partial Public Class MailClass
             Dim DServ As DirectoryEntry = New DirectoryEntry("LDAP://RootDSE")
             DServ.Username = Settings.adminLogon
             DServ.Password = Settings.adminPassword
-            DServ.AuthenticationType = AuthenticationTypes.Delegation
+            DServ.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim confNC As String = "LDAP://" + DServ.Properties("configurationNamingContext").Value
 
             Dim Dentry As DirectoryEntry = New DirectoryEntry(confNC)
             Dentry.Username = Settings.adminLogon
             Dentry.Password = Settings.adminPassword
-            Dentry.AuthenticationType = AuthenticationTypes.Delegation
+            Dentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim Dsearch As DirectorySearcher = New DirectorySearcher(Dentry)
             ' Declared as Object, so Count, GetDirectoryEntry and path below are resolved by late
             ' binding at run time.
@@ -342,13 +342,13 @@ Partial Public Class MailClass
             Dim mbstorent As New DirectoryEntry(mailboxstore)
             mbstorent.Username = Settings.adminLogon
             mbstorent.Password = Settings.adminPassword
-            mbstorent.AuthenticationType = AuthenticationTypes.Delegation
+            mbstorent.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim HomeMDB As String = mbstorent.Properties("distinguishedName").Value
 
             Dim de As DirectoryEntry = New DirectoryEntry()
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim ds As DirectorySearcher = New DirectorySearcher()
             ds.SearchRoot = de
             ds.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilter(user) + "))"
@@ -359,7 +359,7 @@ Partial Public Class MailClass
                 Dim deUser As DirectoryEntry = New DirectoryEntry(results2(0).Path)
                 deUser.Username = Settings.adminLogon
                 deUser.Password = Settings.adminPassword
-                deUser.AuthenticationType = AuthenticationTypes.Delegation
+                deUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
                 If Not deUser Is Nothing Then
                     Dim isbox As CDOEXM.IMailboxStore = CType(deUser.NativeObject, CDOEXM.IMailboxStore)
                     Try

@@ -16,7 +16,7 @@ Partial Public Class UserClass
         Dim tDirectoryEntry As New DirectoryEntry
         tDirectoryEntry.Username = Settings.adminLogon
         tDirectoryEntry.Password = Settings.adminPassword
-        tDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        tDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim tDirectorySearcher As New DirectorySearcher(tDirectoryEntry)
         ' objectClass=user also matches computer objects, because the computer class derives from
         ' user. The sAMAccountName term is what narrows the search to one account.
@@ -71,7 +71,7 @@ Partial Public Class UserClass
         Dim tDirectoryEntry As New DirectoryEntry
         tDirectoryEntry.Username = Settings.adminLogon
         tDirectoryEntry.Password = Settings.adminPassword
-        tDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        tDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim tDirectorySearcher As New DirectorySearcher(tDirectoryEntry)
         tDirectorySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
         tDirectorySearcher.SearchScope = SearchScope.Subtree
@@ -130,7 +130,7 @@ Partial Public Class UserClass
         Dim tDirectoryEntry As New DirectoryEntry
         tDirectoryEntry.Username = Settings.adminLogon
         tDirectoryEntry.Password = Settings.adminPassword
-        tDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        tDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim tDirectorySearcher As New DirectorySearcher(tDirectoryEntry)
         tDirectorySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
         tDirectorySearcher.SearchScope = SearchScope.Subtree
@@ -191,7 +191,7 @@ Partial Public Class UserClass
         Dim tDirectoryEntry As New DirectoryEntry
         tDirectoryEntry.Username = Settings.adminLogon
         tDirectoryEntry.Password = Settings.adminPassword
-        tDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        tDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim tDirectorySearcher As New DirectorySearcher(tDirectoryEntry)
         tDirectorySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
         tDirectorySearcher.SearchScope = SearchScope.Subtree
@@ -211,7 +211,7 @@ Partial Public Class UserClass
             Dim objDirectoryEntryUser As New DirectoryEntry(tSearchResultCollection(0).Path)
             objDirectoryEntryUser.Username = Settings.adminLogon
             objDirectoryEntryUser.Password = Settings.adminPassword
-            objDirectoryEntryUser.AuthenticationType = AuthenticationTypes.Delegation
+            objDirectoryEntryUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             ' Eight bytes hold the two 32-bit halves side by side.
             Dim buffer As Byte() = New Byte(7) {}
 
@@ -265,7 +265,7 @@ Partial Public Class UserClass
         Dim tDirectoryEntry As New DirectoryEntry
         tDirectoryEntry.Username = Settings.adminLogon
         tDirectoryEntry.Password = Settings.adminPassword
-        tDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        tDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim tDirectorySearcher As New DirectorySearcher(tDirectoryEntry)
         tDirectorySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
         tDirectorySearcher.SearchScope = SearchScope.Subtree

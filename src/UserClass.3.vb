@@ -11,7 +11,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry
         myDirectoryEntry.Username = adminLogon
         myDirectoryEntry.Password = adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' A DirectoryEntry with no path binds to the default naming context of the current domain,
         ' so the subtree search covers the whole domain.
@@ -41,7 +41,7 @@ Partial Public Class UserClass
 
         userentry.Username = adminLogon
         userentry.Password = adminPassword
-        userentry.AuthenticationType = AuthenticationTypes.Delegation 'tipo delegar usuario
+        userentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation 'tipo delegar usuario
 
         'Lo obtenemos en el control de errores
         Dim bInteger As Int64
@@ -82,7 +82,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry
         myDirectoryEntry.Username = adminLogon
         myDirectoryEntry.Password = adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry) 'buscador
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))" ' le decimos que busque en el objectClass=user, sAMAccountName= username, si lo encuentra
@@ -147,7 +147,7 @@ Partial Public Class UserClass
         Dim myDirectoryEntry As New DirectoryEntry
         myDirectoryEntry.Username = adminLogon
         myDirectoryEntry.Password = adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry) 'buscador
         mySearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))" ' le decimos que busque en el objectClass=user, sAMAccountName= username, si lo encuentra
@@ -181,7 +181,7 @@ Partial Public Class UserClass
             userEntryGroup = New DirectoryEntry()
             userEntryGroup.Username = adminLogon
             userEntryGroup.Password = adminPassword
-            userEntryGroup.AuthenticationType = AuthenticationTypes.Delegation
+            userEntryGroup.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             'Establecemos el buscador de grupos
             mySearcher2 = New DirectorySearcher(userEntryGroup)
@@ -247,7 +247,7 @@ Partial Public Class UserClass
             Dim myDirectoryEntryp2 As New DirectoryEntry
             myDirectoryEntryp2.Username = adminLogon
             myDirectoryEntryp2.Password = adminPassword
-            myDirectoryEntryp2.AuthenticationType = AuthenticationTypes.Delegation
+            myDirectoryEntryp2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             ' This entry is opened without adminLogon credentials, so the domain SID is read under
             ' the process's own identity. The group search below uses the admin credentials.
             Using de As DirectoryEntry = ActiveDirectory.Domain.GetCurrentDomain().GetDirectoryEntry()

@@ -35,7 +35,7 @@ Partial Public Class UserClass
             Dim userEntry As DirectoryEntry = New DirectoryEntry(results.Path)
             userEntry.Username = Settings.adminLogon
             userEntry.Password = Settings.adminPassword
-            userEntry.AuthenticationType = AuthenticationTypes.Delegation
+            userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim exp As Integer = userEntry.Properties("userAccountControl").Value
             ' The OR keeps every other flag already set and only adds the disable bit. For
             ' example, 0x200 becomes 0x202. Running this on an account that is already disabled
@@ -68,7 +68,7 @@ Partial Public Class UserClass
         Dim path As New DirectoryEntry()
         path.Username = Settings.adminLogon
         path.Password = Settings.adminPassword
-        path.AuthenticationType = AuthenticationTypes.Delegation
+        path.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         'Creating a search object
         Dim search As New DirectorySearcher()
@@ -178,7 +178,7 @@ Partial Public Class UserClass
             Dim user As New DirectoryEntry(resultedUser(0).Path)
             user.Username = Settings.adminLogon
             user.Password = Settings.adminPassword
-            user.AuthenticationType = AuthenticationTypes.Delegation
+            user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             Dim Fecha As Date
@@ -248,7 +248,7 @@ Partial Public Class UserClass
             Dim user As New DirectoryEntry(resultedUser(0).Path)
             user.Username = Settings.adminLogon
             user.Password = Settings.adminPassword
-            user.AuthenticationType = AuthenticationTypes.Delegation
+            user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             user.Properties("AccountExpires").Value = 0
             Try
@@ -299,7 +299,7 @@ Partial Public Class UserClass
             Dim user As New DirectoryEntry(resultedUser(0).Path)
             user.Username = Settings.adminLogon
             user.Password = Settings.adminPassword
-            user.AuthenticationType = AuthenticationTypes.Delegation
+            user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Try
                 Dim fe As DateTime = user.NativeObject.AccountExpirationDate
@@ -340,7 +340,7 @@ Partial Public Class UserClass
         Dim path As New DirectoryEntry()
         path.Username = Settings.adminLogon
         path.Password = Settings.adminPassword
-        path.AuthenticationType = AuthenticationTypes.Delegation
+        path.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
         'Creating a search object
@@ -366,7 +366,7 @@ Partial Public Class UserClass
             Dim user As New DirectoryEntry(resultedUser(0).Path)
             user.Username = Settings.adminLogon
             user.Password = Settings.adminPassword
-            user.AuthenticationType = AuthenticationTypes.Delegation
+            user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Try
                 ' InvokeGet returns an Object. Convert.ToBoolean turns that value into the Boolean

@@ -28,14 +28,14 @@ Partial Public Class UserClass
             uoCurrentOU = New DirectoryEntry("LDAP://" + Settings.ldapServerName + "/" + OU_AC)
             uoCurrentOU.Username = Settings.adminLogon
             uoCurrentOU.Password = Settings.adminPassword
-            uoCurrentOU.AuthenticationType = AuthenticationTypes.Delegation
+            uoCurrentOU.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             'Create new user account
             uoLatestUser = uoCurrentOU.Children.Add("CN=" + FullName, "User")
             uoLatestUser.Username = Settings.adminLogon
             uoLatestUser.Password = Settings.adminPassword
-            uoLatestUser.AuthenticationType = AuthenticationTypes.Delegation
+            uoLatestUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             If sFirstName <> "" Then uoLatestUser.Properties("givenname").Value = sFirstName
 
@@ -71,7 +71,7 @@ Partial Public Class UserClass
                 Dim account As New DirectoryEntry(sr.Path)
                 account.Username = Settings.adminLogon
                 account.Password = Settings.adminPassword
-                account.AuthenticationType = AuthenticationTypes.Delegation
+                account.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
                 Dim oParams(0) As Object
                 oParams(0) = sPassword
                 Try
@@ -324,7 +324,7 @@ Partial Public Class UserClass
             ADuser = New DirectoryEntry(Salida.Item(0).Path)
             ADuser.Username = Settings.adminLogon
             ADuser.Password = Settings.adminPassword
-            ADuser.AuthenticationType = AuthenticationTypes.Delegation
+            ADuser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim oParams(0) As Object
             oParams(0) = sPassword
@@ -354,7 +354,7 @@ Partial Public Class UserClass
         Dim Usuario As New DirectoryEntry
         Usuario.Username = Settings.adminLogon
         Usuario.Password = Settings.adminPassword
-        Usuario.AuthenticationType = AuthenticationTypes.Delegation
+        Usuario.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         'Construct a search
         Dim Searcher As New DirectorySearcher(Usuario)
         Searcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"

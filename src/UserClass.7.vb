@@ -77,7 +77,7 @@ Partial Public Class UserClass
         de.Username = adminLogon
         de.Password = adminPassword
 
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim ds As New DirectorySearcher(de)
         ds.Filter = ("(&(objectClass=user) (sAMAccountName=" + EscaparFiltroLdap(User) + "))")
@@ -159,7 +159,7 @@ Partial Public Class UserClass
         Dim de As New DirectoryEntry
         de.Username = adminLogon
         de.Password = adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim ds As New DirectorySearcher(de)
         ds.Filter = ("(&(objectClass=user))")
@@ -228,7 +228,7 @@ Partial Public Class UserClass
         user.Username = adminLogon
         user.Password = adminPassword
 
-        user.AuthenticationType = AuthenticationTypes.Delegation
+        user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
 
@@ -293,7 +293,7 @@ Partial Public Class UserClass
         de.Username = adminLogon
         de.Password = adminPassword
 
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Set value for password last set.
         de.Properties("pwdLastSet").Value = 0
@@ -330,7 +330,7 @@ Partial Public Class UserClass
 
         de.Username = adminLogon
         de.Password = adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' &H10000 is the "password never expires" bit of userAccountControl. Or sets it and keeps
         ' the other flags. For example, 512 becomes 66048.
         Dim exp As Integer = CInt(de.Properties("userAccountControl").Value)
@@ -366,7 +366,7 @@ Partial Public Class UserClass
 
         de.Username = adminLogon
         de.Password = adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim exp As Integer = CInt(de.Properties("userAccountControl").Value)
         ' And Not clears only the never-expires bit. For example, 66048 becomes 512.
@@ -408,7 +408,7 @@ Partial Public Class UserClass
 
         de.Username = adminLogon
         de.Password = adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Try
             Dim exp As Integer = CInt(de.Properties("userAccountControl").Value)
@@ -462,7 +462,7 @@ Partial Public Class UserClass
         user.Username = adminLogon
         user.Password = adminPassword
 
-        user.AuthenticationType = AuthenticationTypes.Delegation
+        user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
         Dim CHANGE_PASSWORD_GUID As Guid
@@ -546,7 +546,7 @@ Partial Public Class UserClass
         user.Password = adminPassword
 
 
-        user.AuthenticationType = AuthenticationTypes.Delegation
+        user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
         Dim CHANGE_PASSWORD_GUID As Guid

@@ -75,7 +75,7 @@ Partial Public Class UserClass
             Dim entry As New DirectoryEntry
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim ds As New DirectorySearcher(entry)
             ' UserDN is compared with cn here, not distinguishedName, so callers must pass the
             ' common name.
@@ -119,13 +119,13 @@ Partial Public Class UserClass
             Dim directory As New DirectoryEntry
             directory.Username = Settings.adminLogon
             directory.Password = Settings.adminPassword
-            directory.AuthenticationType = AuthenticationTypes.Delegation
+            directory.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             directory.Path = "LDAP://" + Settings.ldapServerName + "/" + Settings.ADRoot
             ' These lines assign the same credentials and authentication type again after Path,
             ' with the same values as above.
             directory.Username = Settings.adminLogon
             directory.Password = Settings.adminPassword
-            directory.AuthenticationType = AuthenticationTypes.Delegation
+            directory.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             ' The entry is returned without binding, so wrong credentials or an unreachable server
             ' show up only when the caller first uses it.
             Return directory
@@ -150,7 +150,7 @@ Partial Public Class UserClass
             Dim root As New DirectoryEntry
             root.Username = Settings.adminLogon
             root.Password = Settings.adminPassword
-            root.AuthenticationType = AuthenticationTypes.Delegation
+            root.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             ' create search object
             Dim search As New DirectorySearcher
             ' set the search filter
@@ -195,7 +195,7 @@ Partial Public Class UserClass
         Dim root As New DirectoryEntry
         root.Username = Settings.adminLogon
         root.Password = Settings.adminPassword
-        root.AuthenticationType = AuthenticationTypes.Delegation
+        root.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' create search object
         Dim search As New DirectorySearcher(root)
         ' set the search filter
@@ -243,7 +243,7 @@ Partial Public Class UserClass
         Dim root As New DirectoryEntry
         root.Username = Settings.adminLogon
         root.Password = Settings.adminPassword
-        root.AuthenticationType = AuthenticationTypes.Delegation
+        root.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' create search object
         Dim search As New DirectorySearcher(root)
         ' must be a user, and must have the given username
@@ -293,7 +293,7 @@ Partial Public Class UserClass
         Dim root As New DirectoryEntry
         root.Username = Settings.adminLogon
         root.Password = Settings.adminPassword
-        root.AuthenticationType = AuthenticationTypes.Delegation
+        root.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' create search object
         Dim search As New DirectorySearcher(root)
         ' must be a user, and must have the given first name
