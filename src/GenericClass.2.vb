@@ -101,7 +101,7 @@ Partial Public Class GenericClass
                 MsgBox("Los datos han de tener algún valor para poder asignarlos a " & CProperty & ex.Message)
             Catch ex As FormatException
                 MsgBox("Error de formato del dato a introducir en  " & CProperty & ex.Message)
-            Catch ex As AccessViolationException
+            Catch ex As UnauthorizedAccessException
                 MsgBox("No tienes permisos para asignar este dato a " & CProperty & ex.Message)
             End Try
         End If
@@ -177,7 +177,7 @@ Partial Public Class GenericClass
                 MsgBox("Los datos han de tener algún valor para poder asignarlos a " & CProperty & ex.Message)
             Catch ex As FormatException
                 MsgBox("Error de formato del dato a introducir en  " & CProperty & ex.Message)
-            Catch ex As AccessViolationException
+            Catch ex As UnauthorizedAccessException
                 MsgBox("No tienes permisos para asignar este dato a " & CProperty & ex.Message)
             End Try
         End If

@@ -26,7 +26,7 @@ Partial Public Class GenericClass
             ' so the caller gets no signal either way.
             Try
                 equipo.CommitChanges()
-            Catch ex As AccessViolationException
+            Catch ex As UnauthorizedAccessException
                 MsgBox("Error al crear un nuevo equipo, no posee permisos para crear nuevos equipos " + ex.Message)
             Catch ex As FormatException
                 MsgBox("Error al crear un nuevo equipo, uno o varios de los argumetos poseen un formato no válido " + ex.Message)

@@ -141,7 +141,7 @@ Partial Public Class GenericClass
         deHijo.Properties("primaryGroupID").Value = primaryGroupToken
         Try
             deHijo.CommitChanges()
-        Catch exc As System.AccessViolationException
+        Catch exc As System.UnauthorizedAccessException
             MsgBox("Error, no tiene permisos para establecer el grupo primario del equipo " & exc.Message)
         Catch exc1 As System.ArgumentNullException
             MsgBox("Error, no se puede asignar un null como grupo primario del equipo " & exc1.Message)
@@ -220,7 +220,7 @@ Partial Public Class GenericClass
 
                 Try
                     Padre.CommitChanges()
-                Catch exc1 As System.AccessViolationException
+                Catch exc1 As System.UnauthorizedAccessException
                     MsgBox("No tiene permisos para establecer que el equipo deje de ser miembro del grupo " & exc1.Message)
                 Catch exc As System.ArgumentNullException
                     MsgBox("Error al establecer que el equipo deje de ser miembro del grupo, el grupo o el equipo es nulo " & exc.Message)
@@ -260,7 +260,7 @@ Partial Public Class GenericClass
 
             Try
                 objUser.CommitChanges()
-            Catch exc As System.AccessViolationException
+            Catch exc As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para eliminar los elementos de " & UserProperty & exc.Message)
             Catch exc1 As System.ArgumentNullException
                 MsgBox("No tiene permisos para eliminar los elementos de una propiedad que es nula " & exc1.Message)
@@ -292,7 +292,7 @@ Partial Public Class GenericClass
             de.Properties("userAccountControl").Value = valor And Not &H2
             Try
                 de.CommitChanges()
-            Catch exc As System.AccessViolationException
+            Catch exc As System.UnauthorizedAccessException
                 MsgBox("Error al habilitar la cuenta, no tiene permisos para habilitar la cuenta " & exc.Message)
             Catch exc1 As System.Data.ConstraintException
                 MsgBox("Error al habilitar la cuenta, el habilitar la cuenta viola una regla preexistente " & exc1.Message)
@@ -306,7 +306,7 @@ Partial Public Class GenericClass
             de.Properties("userAccountControl").Value = val And Not &H2
             Try
                 de.CommitChanges()
-            Catch exc As System.AccessViolationException
+            Catch exc As System.UnauthorizedAccessException
                 MsgBox("Error al habilitar la cuenta, no tiene permisos para habilitar la cuenta " & exc.Message)
             Catch exc1 As System.Data.ConstraintException
                 MsgBox("Error al habilitar la cuenta, el habilitar la cuenta viola una regla preexistente " & exc1.Message)
@@ -340,7 +340,7 @@ Partial Public Class GenericClass
 
             Try
                 de.CommitChanges()
-            Catch exc As System.AccessViolationException
+            Catch exc As System.UnauthorizedAccessException
                 MsgBox("Error al deshabilitar la cuenta, no tiene permisos para deshabilitar la cuenta " & exc.Message)
             Catch exc1 As System.Data.ConstraintException
                 MsgBox("Error al deshabilitar la cuenta, el habilitar la cuenta viola una regla preexistente " & exc1.Message)

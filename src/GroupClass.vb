@@ -196,7 +196,7 @@ Public Class groupClass
                 ' no new object. Only the three listed exception types get their own message here;
                 ' all others, including directory COM errors, fall to the outer handler.
                 returnGroup.CommitChanges()
-            Catch exp As System.AccessViolationException
+            Catch exp As System.UnauthorizedAccessException
                 MsgBox("Error al crear el nuevo grupo, no tiene permisos para crear nuevos grupos " & exp.Message)
 
             Catch exp As System.FormatException
@@ -1579,7 +1579,7 @@ Public Class groupClass
 
                 MsgBox("Error de formato del dato a introducir en  " & GProperty & Exp.Message)
 
-            Catch Exp As System.AccessViolationException
+            Catch Exp As System.UnauthorizedAccessException
 
                 MsgBox("No tienes permisos para asignar este dato a " & GProperty & Exp.Message)
 
@@ -1626,7 +1626,7 @@ Public Class groupClass
 
             Try
                 Entry_p.CommitChanges()
-            Catch exp As System.AccessViolationException
+            Catch exp As System.UnauthorizedAccessException
                 MsgBox("No tienes permisos para insertar objetos en " & GProperty & exp.Message)
 
             Catch exp As System.ArgumentException
@@ -1683,7 +1683,7 @@ Public Class groupClass
 
             Try
                 resultados.CommitChanges()
-            Catch Exp As System.AccessViolationException
+            Catch Exp As System.UnauthorizedAccessException
 
                 MsgBox("No tiene permisos para eliminar los elementos de " & GProperty & Exp.Message)
 
@@ -1734,7 +1734,7 @@ Public Class groupClass
 
             Try
                 resultados.CommitChanges()
-            Catch Exp As System.AccessViolationException
+            Catch Exp As System.UnauthorizedAccessException
 
                 MsgBox("No tiene permisos para eliminar los elementos de " & GProperty & Exp.Message)
 
@@ -1780,7 +1780,7 @@ Public Class groupClass
         resultados.Properties(GProperty).Value = Datos
         Try
             resultados.CommitChanges()
-        Catch Exp As System.AccessViolationException
+        Catch Exp As System.UnauthorizedAccessException
 
             MsgBox("Error, No tienes permisos para asignar un booleano a " & GProperty & Exp.Message)
 
@@ -1862,7 +1862,7 @@ Public Class groupClass
 
             Try
                 entryGrp.CommitChanges()
-            Catch exp As System.AccessViolationException
+            Catch exp As System.UnauthorizedAccessException
                 MsgBox("No se tienen permisos para añadir al usuario al grupo " & GroupName & exp.Message)
 
             Catch exp As System.ArgumentNullException
@@ -1933,7 +1933,7 @@ Public Class groupClass
                         entrGrp.Properties("member").Insert(1, entryUsr.Properties("distinguishedName").Value.ToString)
                         Try
                             entrGrp.CommitChanges()
-                        Catch exp As System.AccessViolationException
+                        Catch exp As System.UnauthorizedAccessException
                             MsgBox("No se tienen permisos para añadir un miembro al grupo " & GroupName & exp.Message)
                         Catch exp As System.ArgumentNullException
                             MsgBox("Ni grupo ni el nuevo miembro puede ser nulo al añadir al usuario al grupo " & GroupName & exp.Message)
@@ -2025,7 +2025,7 @@ Public Class groupClass
 
                 Try
                     entryGroupLogOn.CommitChanges()
-                Catch exp As System.AccessViolationException
+                Catch exp As System.UnauthorizedAccessException
                     MsgBox("No se tienen permisos para eliminar el usuario como miembro del grupo " & Group & exp.Message)
 
                 Catch exp As System.ArgumentException
@@ -2116,7 +2116,7 @@ Public Class groupClass
 
                 Try
                     entryGroupLogOn.CommitChanges()
-                Catch exp As System.AccessViolationException
+                Catch exp As System.UnauthorizedAccessException
                     MsgBox("No se tienen permisos para eliminar el usuario como miembro del grupo " & Group & exp.Message)
 
                 Catch exp As System.ArgumentException

@@ -140,7 +140,7 @@ Partial Public Class MailClass
         ' commit propagates to the caller.
         Try
             DE.CommitChanges()
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para añadir permisos al equipo " + ex.Message)
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al conceder el permiso al usuario se viola una restricción " + ex.Message)
@@ -330,7 +330,7 @@ Partial Public Class MailClass
         ExchangeInfo.MailboxRights = Secure
         Try
             DE.CommitChanges()  'aplicar cambios
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al buzón " + ex.Message)
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar el permiso al usuario se viola una buzón " + ex.Message)
@@ -507,7 +507,7 @@ Partial Public Class MailClass
         DE.Properties("ntSecurityDescriptor").Value = Secure
         Try
             DE.CommitChanges()  'aplicar cambios
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al usuario " + User + ex.Message)
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar los permisos al usuario " + User + " se viola una restricción " + ex.Message)
@@ -621,7 +621,7 @@ Partial Public Class MailClass
             Secure.DiscretionaryAcl = Dacl
             DEDestino.Properties("ntSecurityDescriptor").Value = Secure
             DEDestino.CommitChanges()  'aplicar cambios
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para copiar los permisos de " + source + " a " + target + " " + ex.Message)
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al copiar los permisos de " + source + " a " + target + " se viola una restricción " + ex.Message)

@@ -323,7 +323,7 @@ Partial Class MailClass
         Try
             ' Save changes to property
             Group.CommitChanges()
-        Catch ex1 As System.AccessViolationException
+        Catch ex1 As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al usuario " & ex1.Message())
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar el permiso al usuario se viola una restricción " & ex.Message())
@@ -465,7 +465,7 @@ Partial Class MailClass
         Try
             ' Save changes to property
             Group.CommitChanges()
-        Catch ex1 As System.AccessViolationException
+        Catch ex1 As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al equipo " & ex1.Message())
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar el permiso al usuario se viola una restricción " & ex.Message())

@@ -293,7 +293,7 @@ Partial Public Class MailClass
 
         Catch ex As FormatException
             MsgBox("Error de formato al añadir los permisos al administrador sobre " & Group & ex.Message)
-        Catch ex As AccessViolationException
+        Catch ex As UnauthorizedAccessException
             MsgBox("Error al añadir los permisos al administrador, No tienes permisos para acceder a este dato " & ex.Message)
         Catch ex As ArgumentOutOfRangeException
             MsgBox("Error al añadir los permisos al administrador,Se ha intentado obtener un dato con un índice fuera de rango en el large integer " & ex.Message)

@@ -173,7 +173,7 @@ Partial Public Class MailClass
 
             Try
                 entry.CommitChanges()
-            Catch objError As System.AccessViolationException
+            Catch objError As System.UnauthorizedAccessException
                 MsgBox("Error al deshabilitar el correo del nuevo grupo, No tiene permisos para poder hacerlo " & objError.Message)
             Catch objError As System.ArgumentNullException
                 MsgBox("Error al deshabilitar el correo del nuevo grupo, No se pueden introducir argumentos nulos " & objError.Message)
@@ -267,7 +267,7 @@ Partial Public Class MailClass
 
             Try
                 de.CommitChanges()
-            Catch objError As System.AccessViolationException
+            Catch objError As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para establecer el tamaño máximo de los mensajes de salida " & objError.Message)
             Catch objError As System.ArgumentNullException
                 MsgBox("El tamaño máximo de los mensajes de salida no puede ser nulo " & objError.Message)
@@ -318,7 +318,7 @@ Partial Public Class MailClass
 
             Try
                 de.CommitChanges()
-            Catch objError As System.AccessViolationException
+            Catch objError As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para establecer el tamaño máximo de los mensajes de entrada " & objError.Message)
             Catch objError As System.ArgumentNullException
                 MsgBox("El tamaño máximo de los mensajes de entrada no puede ser nulo " & objError.Message)
@@ -368,7 +368,7 @@ Partial Public Class MailClass
 
             Try
                 de.CommitChanges()
-            Catch objError As System.AccessViolationException
+            Catch objError As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para establecer el tamaño máximo de los mensajes de entrada " & objError.Message)
             Catch objError As System.ArgumentNullException
                 MsgBox("El tamaño máximo de los mensajes de entrada no puede ser nulo " & objError.Message)
@@ -413,7 +413,7 @@ Partial Public Class MailClass
 
             Try
                 de.CommitChanges()
-            Catch objError As System.AccessViolationException
+            Catch objError As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para establecer recibir mensajes solo de Usuarios Autentificados " & objError.Message)
             Catch objError As System.ArgumentNullException
                 MsgBox("El dato que establece que solo se puedan recibir mensajes de usuarios autentificados no puede ser nulo" & objError.Message)
@@ -521,7 +521,7 @@ Partial Public Class MailClass
 
             Try
                 de.CommitChanges()
-            Catch objError As System.AccessViolationException
+            Catch objError As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para añadir el usuario al conjunto de los que se pueden recibir mensajes " & objError.Message)
             Catch objError As System.FormatException
                 MsgBox("El usuario que se quiere añadir al conjunto de los que se pueden recibir mensajes, no tiene el formato adecuado " & objError.Message)

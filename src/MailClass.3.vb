@@ -94,7 +94,7 @@ Partial Public Class MailClass
                 ' Only these three exception types are handled here. Any other exception from
                 ' CommitChanges reaches the outer Catch. Exit Sub still runs the Finally block.
                 entry.CommitChanges()
-            Catch ex As System.AccessViolationException
+            Catch ex As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para quitar el usuario al conjunto de los que se pueden recibir mensajes " + ex.Message)
                 Exit Sub
             Catch ex As System.FormatException
@@ -162,7 +162,7 @@ Partial Public Class MailClass
             entry.Properties("unauthOrig").Value = miembros.ToArray
             Try
                 entry.CommitChanges()
-            Catch ex As System.AccessViolationException
+            Catch ex As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para añadir el usuario al conjunto de los que no se pueden recibir mensajes " + ex.Message)
                 Exit Sub
             Catch ex As System.FormatException
@@ -259,7 +259,7 @@ Partial Public Class MailClass
                 ' Nothing is written to the directory until this call. The new Value above only
                 ' changes the local copy of the entry.
                 entry.CommitChanges()
-            Catch ex As System.AccessViolationException
+            Catch ex As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para quitar el usuario al conjunto de los que no se pueden recibir mensajes " + ex.Message)
                 Exit Sub
             Catch ex As System.FormatException
@@ -318,7 +318,7 @@ Partial Public Class MailClass
                 ' One CommitChanges writes both swapped attributes together, so the two
                 ' assignments above go out in a single commit.
                 entry.CommitChanges()
-            Catch ex As System.AccessViolationException
+            Catch ex As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para cambiar el usuario del conjunto de los que no se pueden recibir mensajes al que solo se pueden recibir mensajes y viceversa " + ex.Message)
                 Exit Sub
             Catch ex As System.FormatException
@@ -371,7 +371,7 @@ Partial Public Class MailClass
             entry.Properties("unauthOrig").Value = miembros.ToArray
             Try
                 entry.CommitChanges()
-            Catch ex As System.AccessViolationException
+            Catch ex As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para quitar el usuario al conjunto de los que no se pueden recibir mensajes " + ex.Message)
                 Exit Sub
             Catch ex As System.FormatException
@@ -428,7 +428,7 @@ Partial Public Class MailClass
             entry.Properties("unauthOrig").Value = miembros.ToArray
             Try
                 entry.CommitChanges()
-            Catch ex As System.AccessViolationException
+            Catch ex As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para cambiar el usuario del conjunto de los que no se pueden recibir mensajes al que solo se pueden recibir mensajes y viceversa " + ex.Message)
                 Exit Sub
             Catch ex As System.FormatException

@@ -140,7 +140,7 @@ Partial Public Class MailClass
 
                 ADEntry.CommitChanges()
 
-            Catch eAccess As System.AccessViolationException
+            Catch eAccess As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para añadir el usuario al conjunto de los que no se pueden recibir mensajes " & eAccess.Message)
 
             Catch eFormat As System.FormatException
@@ -216,7 +216,7 @@ Partial Public Class MailClass
 
                 ADEntry.CommitChanges()
 
-            Catch eAccess As System.AccessViolationException
+            Catch eAccess As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para añadir el usuario al conjunto de los que se pueden recibir mensajes " & eAccess.Message)
 
             Catch eFormat As System.FormatException
@@ -407,7 +407,7 @@ Partial Public Class MailClass
 
                 ADEntry.CommitChanges()
 
-            Catch eAccess As System.AccessViolationException
+            Catch eAccess As System.UnauthorizedAccessException
                 MsgBox("No se tiene permiso para añadir el usuario con permisos de enviar como él (suplantándole) " & eAccess.ToString())
 
             Catch eArg As System.ArgumentNullException
@@ -493,7 +493,7 @@ Partial Public Class MailClass
 
                 ADEntry.CommitChanges()
 
-            Catch eAccess As System.AccessViolationException
+            Catch eAccess As System.UnauthorizedAccessException
                 MsgBox("No se tiene permiso para quitar el usuario con permisos de enviar como él (suplantándole) " & eAccess.ToString())
 
             Catch eArg As System.ArgumentNullException
@@ -562,7 +562,7 @@ Partial Public Class MailClass
             Try
                 ADEntry.CommitChanges()
 
-            Catch eAccess As System.AccessViolationException
+            Catch eAccess As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para modificar la redireccion de mensajes " & eAccess.Message)
 
             Catch eFormat As System.FormatException

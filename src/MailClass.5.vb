@@ -55,7 +55,7 @@ Partial Public Class MailClass
                 ' CommitChanges, such as a directory error, reaches the outer Catch and is shown
                 ' with its full text.
                 userEntry.CommitChanges()
-            Catch AVE As AccessViolationException
+            Catch AVE As UnauthorizedAccessException
                 MsgBox("No tiene permiso para establecer el número límite de receptores de los mensajes " & AVE.Message)
             Catch ofe As FormatException
                 MsgBox("El valor que se quiere asignar al número límite de receptores de los mensajes no tiene el formato adecuado " & ofe.Message)
@@ -105,7 +105,7 @@ Partial Public Class MailClass
             ' all others reach the outer Catch.
             Try
                 userEntry.CommitChanges()
-            Catch AVE As AccessViolationException
+            Catch AVE As UnauthorizedAccessException
                 MsgBox("Error, no se tienen permisos para establecer los límites por defecto del buzón " & AVE.Message)
             Catch ofe As FormatException
                 MsgBox("Error, el formato de los datos es incorrecto para establecer los límites por defecto del buzón " & ofe.Message)
@@ -150,7 +150,7 @@ Partial Public Class MailClass
 
             Try
                 userEntry.CommitChanges()
-            Catch AVE As AccessViolationException
+            Catch AVE As UnauthorizedAccessException
                 MsgBox("Error, no se tienen permisos para establecer el valor de almacenamiento del buzón que una vez sobrepasado hace saltar un aviso " & AVE.Message)
             Catch ofe As FormatException
                 MsgBox("Error, el formato de los datos es incorrecto para establecer el valor de almacenamiento del buzón que una vez sobrepasado hace saltar un aviso " & ofe.Message)
@@ -196,7 +196,7 @@ Partial Public Class MailClass
 
             Try
                 userEntry.CommitChanges()
-            Catch AVE As AccessViolationException
+            Catch AVE As UnauthorizedAccessException
                 MsgBox("Error, no se tienen permisos para establecer el valor de almacenamiento máximo, en el envío, del buzón " & AVE.Message)
             Catch ofe As FormatException
                 MsgBox("Error, el formato de los datos es incorrecto para establecer el valor de almacenamiento máximo, en el envío, del buzón " & ofe.Message)
@@ -244,7 +244,7 @@ Partial Public Class MailClass
 
             Try
                 userEntry.CommitChanges()
-            Catch AVE As AccessViolationException
+            Catch AVE As UnauthorizedAccessException
                 MsgBox("Error, no se tienen permisos para establecer el valor de almacenamiento máximo, en el envío y la recepción, del buzón " & AVE.Message)
             Catch ofe As FormatException
                 MsgBox("Error, el formato de los datos es incorrecto para establecer el valor de almacenamiento máximo, en el envío y la recepción, del buzón " & ofe.Message)

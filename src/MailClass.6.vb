@@ -56,7 +56,7 @@ Partial Public Class MailClass
             deUser.CommitChanges()
         Catch ex_format As FormatException
             MsgBox("Error de formato al eliminar los permisos sobre " & User & ex_format.Message)
-        Catch ex_AccessVio As AccessViolationException
+        Catch ex_AccessVio As UnauthorizedAccessException
             MsgBox("Error al eliminar los permisos, No tienes permisos para acceder a este dato " & ex_AccessVio.Message)
         Catch ex_outOfRange As ArgumentOutOfRangeException
             MsgBox("Error al eliminar los permisos,Se ha intentado obtener un dato con un índice fuera de rango en el large integer " & ex_outOfRange.Message)

@@ -285,7 +285,7 @@ Partial Public Class MailClass
 
         Try
             objDirectoryEntry.CommitChanges()
-        Catch ex As AccessViolationException
+        Catch ex As UnauthorizedAccessException
             MsgBox("No se poseen permisos para añadir permisos al buzón " & ex.Message)
         Catch ex As ConstraintException
             MsgBox("Error, Al conceder el permiso al buzón se viola una restricción " & ex.Message)

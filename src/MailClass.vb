@@ -172,7 +172,7 @@ Partial Public Class MailClass
                 myUser.Properties("mailNickName").Value = NicKName
                 Try
                     myUser.CommitChanges()
-                Catch ax As System.AccessViolationException
+                Catch ax As System.UnauthorizedAccessException
                     MsgBox("Error al habilitar el correo y crear el buxón del nuevo usuario, No tiene permisos para poder hacerlo " & ax.Message)
                 Catch ax As System.ArgumentNullException
                     MsgBox("Error al habilitar el correo y crear el buxón del nuevo usuario, No se pueden introducir argumentos nulos " & ax.Message)
@@ -218,7 +218,7 @@ Partial Public Class MailClass
                     isbox.CreateMailbox(homeMDB)
                     Try
                         deUser.CommitChanges()
-                    Catch ax As System.AccessViolationException
+                    Catch ax As System.UnauthorizedAccessException
                         MsgBox("Error al crear el buxón del usuario, No tiene permisos para poder hacerlo " & ax.Message)
                     Catch ax As System.ArgumentNullException
                         MsgBox("Error al crear el buxón del usuario, No se pueden introducir argumentos nulos " & ax.Message)
@@ -267,7 +267,7 @@ Partial Public Class MailClass
                     isbox.DeleteMailbox()
                     Try
                         deUser.CommitChanges()
-                    Catch ax As System.AccessViolationException
+                    Catch ax As System.UnauthorizedAccessException
                         MsgBox("Error al eliminar el buxón del usuario, No tiene permisos para poder hacerlo " & ax.Message)
                     Catch ax As System.ArgumentNullException
                         MsgBox("Error al eliminar el buxón del usuario, No se pueden introducir argumentos nulos " & ax.Message)
@@ -371,7 +371,7 @@ Partial Public Class MailClass
                         MsgBox("Error al mover el buxón del usuario, No se pueden introducir argumentos nulos " & ax.Message)
                     Catch ax As System.ArgumentException
                         MsgBox("Error al mover el buxón del usuario, El argumento no está dentro del intervalo esperado " & ax.Message)
-                    Catch ax As System.AccessViolationException
+                    Catch ax As System.UnauthorizedAccessException
                         MsgBox("Error al mover el buxón del usuario, No tiene permisos para poder hacerlo " & ax.Message)
                     Catch fx As System.FormatException
                         MsgBox("Error al mover el buxón del usuario, El formato de los datos no es el adecuado " & fx.Message)

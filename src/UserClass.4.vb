@@ -47,7 +47,7 @@ Partial Public Class UserClass
             MsgBox("Los datos han de tener algún valor para poder asignarlos a " + UserProperty + ex.Message)
         Catch ex As System.FormatException
             MsgBox("Error de formato del dato a introducir en  " + UserProperty + ex.Message)
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No tienes permisos para asignar este dato a " + UserProperty + ex.Message)
         End Try
 
@@ -114,7 +114,7 @@ Partial Public Class UserClass
 
         Try
             userEntry.CommitChanges()
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("Error, No tienes permisos para asignar un booleano a " + UserProperty + ex.Message)
         Catch ex As System.ArgumentException
             MsgBox("Error, El argumento no es un booleano no se puede asignar a " + UserProperty + ex.Message)
@@ -154,7 +154,7 @@ Partial Public Class UserClass
 
         Try
             userEntry.CommitChanges()
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("Error, No tienes permisos para asignar un booleano a " + UserProperty + ex.Message)
         Catch ex As System.ArgumentException
             MsgBox("Error, El argumento no es un booleano no se puede asignar a " + UserProperty + ex.Message)
@@ -194,7 +194,7 @@ Partial Public Class UserClass
         userEntry.Properties(UserProperty).Value = datos
         Try
             userEntry.CommitChanges()
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No tienes permisos para asignar este dato a " + UserProperty + ex.Message)
         Catch ex As System.ArgumentException
             MsgBox("El dato no tiene el formato requerido para poder asignarlo a " + UserProperty + ex.Message)
@@ -233,7 +233,7 @@ Partial Public Class UserClass
         userEntry.Properties(UserProperty).Add(datos)
         Try
             userEntry.CommitChanges()
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No tienes permisos para insertar objetos en " + UserProperty + ex.Message)
         Catch ex As System.ArgumentException
             MsgBox("El argumento no tiene el formato adecuado para insertarlo en " + UserProperty + ex.Message)
@@ -281,7 +281,7 @@ Partial Public Class UserClass
         userEntry.Properties(UserProperty).Clear()
         Try
             userEntry.CommitChanges()
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No tiene permisos para eliminar los elementos de " + UserProperty + ex.Message)
         Catch ex As System.ArgumentNullException
             MsgBox("No tiene permisos para eliminar los elementos de una propiedad que es nula " + ex.Message)
@@ -317,7 +317,7 @@ Partial Public Class UserClass
         Try
             userEntry.CommitChanges()
 
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No tienes permisos para asignar este dato a " + UserProperty + ex.Message)
         Catch ex As System.ArgumentException
             MsgBox("El dato no tiene el formato requerido para poder asignarse a " + UserProperty + ex.Message)
@@ -357,12 +357,12 @@ Partial Public Class UserClass
         Try
             Try
                 user.CommitChanges()
-            Catch ex As System.AccessViolationException
+            Catch ex As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para eliminar los elementos de " + UserProperty + ex.Message)
             Catch ex As System.ArgumentNullException
                 MsgBox("No tiene permisos para eliminar los elementos de una propiedad que es nula " + ex.Message)
             End Try
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No tienes permisos para realizar un borrado para " + UserProperty + ex.Message)
         End Try
 
@@ -410,7 +410,7 @@ Partial Public Class UserClass
         MsgBox(userUsuario.Properties("primaryGroupID").Value & " tiene que ser " & PrimaryID)
         Try
             userUsuario.CommitChanges()
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             'Necesitas permisos para establecer el grupo primario, solo si eres administrador
             MsgBox("Error, no tiene permisos para establecer el grupo primario del usuario " + ex.Message)
         Catch ex As System.ArgumentNullException

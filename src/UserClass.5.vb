@@ -44,7 +44,7 @@ Partial Public Class UserClass
             Try
                 userEntry.CommitChanges()
 
-            Catch ex As AccessViolationException
+            Catch ex As UnauthorizedAccessException
                 MsgBox("Error al deshabilitar la cuenta de usuario, no tiene permisos para deshabilitar una cuenta de usuario " + ex.Message)
             Catch ex As ArgumentNullException
                 MsgBox("Error al deshabilitar la cuenta de usuario, no se ha encontrado el usuario que se quiere deshabilitar " + ex.Message)
@@ -134,7 +134,7 @@ Partial Public Class UserClass
             Try
                 user.CommitChanges()
 
-            Catch ex As AccessViolationException
+            Catch ex As UnauthorizedAccessException
                 MsgBox("Error al desbloquear el usuario, No tienes permisos para desbloquear al usuario " + ex.Message)
             Catch ex As ArgumentNullException
                 MsgBox("Error al desbloquear el usuario, No se ha encontrado el usuario " + ex.Message)
@@ -204,7 +204,7 @@ Partial Public Class UserClass
             Try
                 user.CommitChanges()
 
-            Catch ex As AccessViolationException
+            Catch ex As UnauthorizedAccessException
                 MsgBox("Error al desbloquear el usuario, No tienes permisos para desbloquear al usuario " + ex.Message)
             Catch ex As ArgumentNullException
                 MsgBox("Error al desbloquear el usuario, No se ha encontrado el usuario " + ex.Message)
@@ -254,7 +254,7 @@ Partial Public Class UserClass
             Try
                 user.CommitChanges()
 
-            Catch ex As AccessViolationException
+            Catch ex As UnauthorizedAccessException
                 MsgBox("Error al desbloquear el usuario, No tienes permisos para desbloquear al usuario " + ex.Message)
             Catch ex As ArgumentNullException
                 MsgBox("Error al desbloquear el usuario, No se ha encontrado el usuario " + ex.Message)
@@ -321,7 +321,7 @@ Partial Public Class UserClass
 
             Try
                 user.CommitChanges()
-            Catch ex As AccessViolationException
+            Catch ex As UnauthorizedAccessException
                 MsgBox("Error al desbloquear el usuario, No tienes permisos para desbloquear al usuario " + ex.Message)
             Catch ex As ArgumentNullException
                 MsgBox("Error al desbloquear el usuario, No se ha encontrado el usuario " + ex.Message)

@@ -45,7 +45,7 @@ Partial Public Class UserClass
 
             Try
                 uoLatestUser.CommitChanges()
-            Catch noPermisos As System.AccessViolationException
+            Catch noPermisos As System.UnauthorizedAccessException
                 MsgBox("No tiene permisos para crear el usuario " + noPermisos.Message)
             Catch nullex As ArgumentNullException
                 MsgBox("Error al crear el nuevo usuario, los argumentos para crearlo no pueden ser Null " + nullex.Message)
@@ -83,7 +83,7 @@ Partial Public Class UserClass
                 End Try
                 Try
                     account.CommitChanges()
-                Catch noPermisos As System.AccessViolationException
+                Catch noPermisos As System.UnauthorizedAccessException
                     MsgBox("Error al crear usuario, No tiene permisos para establecer el password del nuevo usuario " + noPermisos.Message)
                 Catch nul As ArgumentNullException
                     MsgBox("Error al crear usuario, El password para el nuevo usuario no puede ser nulo " + nul.Message)
@@ -336,7 +336,7 @@ Partial Public Class UserClass
             End Try
             Try
                 ADuser.CommitChanges()
-            Catch noPermisos As System.AccessViolationException
+            Catch noPermisos As System.UnauthorizedAccessException
                 MsgBox("Error actualizando el password del usuario, no tiene permisos para actulizar el password " + noPermisos.Message)
             Catch nul As ArgumentNullException
                 MsgBox("Error actualizando el password del usuario, no se ha encontrado el usuario o no se ha introducido el nuevo password " + nul.Message)

@@ -122,7 +122,7 @@ Partial Public Class UserClass
         Try
             entua.CommitChanges()
 
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
 
             MsgBox("No tienes permisos para establecer la prioridad de X400 " & ex.Message)
 
@@ -302,7 +302,7 @@ Partial Public Class UserClass
 
             de.CommitChanges()
 
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
 
             MsgBox("Error al establecer que el usuario deba actualizar el password al acceder la siguiente vez, no tiene permisos para hacerlo " & ex.Message)
 
@@ -341,7 +341,7 @@ Partial Public Class UserClass
 
             de.CommitChanges()
 
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
 
             MsgBox("Error al establecer que el password del usuario no expire nunca, no tiene permisos para hacerlo " & ex.Message)
 
@@ -375,7 +375,7 @@ Partial Public Class UserClass
         Try
             de.CommitChanges()
 
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
 
             MsgBox("Error al establecer que el password del usuario no expire nunca, no tiene permisos para hacerlo " & ex.Message)
 
