@@ -1230,10 +1230,9 @@ Public Class groupClass
 
         Try
             If resultados.Properties(GProperty).Value IsNot Nothing Then
-                ' Requires two or more values. With exactly one value, Value is not an array, so
-                ' this CType throws InvalidCastException, which is not caught here.
-                Dim dato As Object() = CType(resultados.Properties(GProperty).Value, Object())
-                GetGroupPropertyOIdentifier = dato(dato.Length - 1).ToString
+                ' The collection is indexed directly, so one value or several both work.
+                Dim dato As PropertyValueCollection = resultados.Properties(GProperty)
+                GetGroupPropertyOIdentifier = dato(dato.Count - 1).ToString
             Else
                 GetGroupPropertyOIdentifier = ""
             End If
@@ -1958,8 +1957,8 @@ Public Class groupClass
         'Primero obtenemos el DistinguishedName del usuario que queremos eliminar
 
         Dim entryGroupLogon_p As New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & Settings.ADRoot)
-        ' The user must exist, because the first result is indexed without checking. The removal
-        ' then applies to every group that has the given cn.
+        ' When the user does not exist, a message is shown and nothing changes. The removal
+        ' applies to every group that has the given cn.
         entryGroupLogon_p.Username = Settings.adminLogon
         entryGroupLogon_p.Password = Settings.adminPassword
         entryGroupLogon_p.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
@@ -1971,6 +1970,10 @@ Public Class groupClass
         searcherUser_p.SearchScope = SearchScope.Subtree
 
         Dim resultadosUser_p As SearchResultCollection = searcherUser_p.FindAll()
+        If resultadosUser_p.Count = 0 Then
+            MsgBox("Usuario no existe")
+            Return
+        End If
 
         Dim entryUser_p As New DirectoryEntry(resultadosUser_p(0).Path)
 
@@ -1997,6 +2000,7 @@ Public Class groupClass
 
                 ' Reloads member so the rewrite below starts from the server's current list.
                 entryGroupLogOn.RefreshCache(New String() {"member"})
+                If entryGroupLogOn.Properties("member").Value Is Nothing Then Continue For
 
                 If Not TypeOf (entryGroupLogOn.Properties("member").Value) Is String Then
 
@@ -2018,7 +2022,7 @@ Public Class groupClass
                         Next
                     End If
 
-                Else
+                ElseIf entryGroupLogOn.Properties("member").Value.ToString() = DNUser Then
                     entryGroupLogOn.Properties("member").Clear()
                 End If
 
@@ -2050,8 +2054,8 @@ Public Class groupClass
 
         Dim entryGroupLogon_p As New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & Settings.ADRoot)
         ' Works like RemoveUserMemberOfGroup, except that the object to remove is found by
-        ' sAMAccountName in any class, such as a user, computer or group. It must exist, because
-        ' the first result is indexed without checking.
+        ' sAMAccountName in any class, such as a user, computer or group. When it does not exist,
+        ' a message is shown and nothing changes.
         entryGroupLogon_p.Username = Settings.adminLogon
         entryGroupLogon_p.Password = Settings.adminPassword
         entryGroupLogon_p.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
@@ -2063,6 +2067,10 @@ Public Class groupClass
         searcherUser_p.SearchScope = SearchScope.Subtree
 
         Dim resultadosUser_p As SearchResultCollection = searcherUser_p.FindAll()
+        If resultadosUser_p.Count = 0 Then
+            MsgBox("Objeto no existe")
+            Return
+        End If
 
         Dim entryUser_p As New DirectoryEntry(resultadosUser_p(0).Path)
 
@@ -2089,6 +2097,7 @@ Public Class groupClass
 
                 ' Reloads member so the rewrite below starts from the server's current list.
                 entryGroupLogOn.RefreshCache(New String() {"member"})
+                If entryGroupLogOn.Properties("member").Value Is Nothing Then Continue For
 
                 If Not TypeOf (entryGroupLogOn.Properties("member").Value) Is String Then
 
@@ -2109,7 +2118,7 @@ Public Class groupClass
                         Next
                     End If
 
-                Else
+                ElseIf entryGroupLogOn.Properties("member").Value.ToString() = DNUser Then
                     entryGroupLogOn.Properties("member").Clear()
                 End If
 
