@@ -89,10 +89,10 @@ Partial Public Class UserClass
 
         Else
             'Path of the resulted user
-            Dim user As New DirectoryEntry(resultedUser(0).Path)
+            Dim user As New DirectoryEntry(resultedUser(0).Path, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
             'Calling Remove() method to remove the resulted user
-            path.Children.Remove(user)
+            user.Parent.Children.Remove(user)
 
         End If
     End Sub
