@@ -17,21 +17,22 @@ Partial Public Class PropiedadesEquipo
         Dim CurLoc As MyCell = WhichCell(PermisListView, e.X, e.Y)
 
         ' DarkGray cells hold rights flagged fijoA/fijoD when they were read, so a click on one
-        ' changes nothing and leaves the buttons as they were.
-        If PermisListView.Items.Item(CurLoc.Row).SubItems(CurLoc.Col - 1).ForeColor <> Color.DarkGray Then
+        ' changes nothing and leaves the buttons as they were. So does a click outside every
+        ' column (Col 0).
+        If CurLoc.Col > 0 AndAlso PermisListView.Items.Item(CurLoc.Row).SubItems(CurLoc.Col - 1).ForeColor <> Color.DarkGray Then
             If CurLoc.Col = 2 Or CurLoc.Col = 3 Then
-                If bOWCheck(CurLoc.Row) Then
+                If PermisListView.Items.Item(CurLoc.Row).SubItems(CurLoc.Col - 1).Text = Chr(254) Then
                     PermisListView.Items.Item(CurLoc.Row).SubItems(CurLoc.Col - 1).Text = Chr(168)
                     ' Clearing any allow or deny also clears the same column on row 0, because
                     ' full control cannot stay ticked once one of its rights is off.
                     If CurLoc.Col = 2 Then
                         PermisListView.Items.Item(0).SubItems(1).Text = Chr(168)
-                        TodosPermisos.Item(0).perms(CurLoc.Row).allow = False
+                        TodosPermisos.Item(numPers).perms(0).allow = False
                         TodosPermisos.Item(numPers).perms(CurLoc.Row).allow = False
 
                     Else
                         PermisListView.Items.Item(0).SubItems(2).Text = Chr(168)
-                        TodosPermisos.Item(0).perms(CurLoc.Row).deny = False
+                        TodosPermisos.Item(numPers).perms(0).deny = False
                         TodosPermisos.Item(numPers).perms(CurLoc.Row).deny = False
 
                     End If
@@ -183,7 +184,7 @@ Partial Public Class PropiedadesEquipo
                         TodosPermisos.Item(numPers).perms(CurLoc.Row).deny = True
 
                     End If
-                    ' Marks the row so the next click on it takes the clearing branch.
+                    ' Records that this row was last set.
                     bOWCheck(CurLoc.Row) = True
                 End If
             End If
@@ -228,7 +229,11 @@ Partial Public Class PropiedadesEquipo
             End If
         Next
 
-        ' The row comes from FocusedItem, not from Y.
+        ' The row comes from FocusedItem, not from Y. With no focused item, Col is left at 0.
+        If PermisListView.FocusedItem Is Nothing Then
+            miCelda.Col = 0
+            Return miCelda
+        End If
         miCelda.Row = PermisListView.FocusedItem.Index
         Return miCelda
     End Function
@@ -454,8 +459,8 @@ Partial Public Class PropiedadesEquipo
             Next
 
             seleccionado = 0
-            UGNameLabel.Text = UsersGroupsListView.Items.Item(0).Text
             If TodosPermisos.Count > 0 Then
+                UGNameLabel.Text = TodosPermisos.Item(0).usuario
             For i As Integer = 0 To 19 Step 1
                 If TodosPermisos.Item(0).perms(i).allow = True Then
                     PermisListView.Items.Item(i).SubItems.Item(1).Text = Chr(254)
