@@ -58,8 +58,8 @@ Public Class SeguridadCarpeta
     Dim primero As Boolean
     Dim conheredados As Boolean
     ''' <summary>
-    ''' There is one flag per UsersView row, shared by both columns. When it is set, the next click
-    ''' on either column of that row takes the clearing branch in UsersView_MouseUp.
+    ''' There is one flag per UsersView row, shared by both columns. It records that a cell in that
+    ''' row was last set; UsersView_MouseUp decides from the clicked cell's text instead.
     ''' </summary>
     Dim bOWCheck() As Boolean     'Es true cuando ha sido marcado el flag ole correspondiente. false eoc.
     ''' <summary>
@@ -379,6 +379,11 @@ Public Class SeguridadCarpeta
             End If
             W = W + UsersView.Columns.Item(iCol).Width
         Next
+        ' With no focused item, Col is left at 0.
+        If UsersView.FocusedItem Is Nothing Then
+            rVal.Col = 0
+            Return rVal
+        End If
         rVal.Row = UsersView.FocusedItem.Index
         Return rVal
     End Function
@@ -398,20 +403,20 @@ Public Class SeguridadCarpeta
             Next
             Dim CellSel As MyCell
             CellSel = WhichCell(UsersView, e.X, e.Y)
-            ' DarkGray marks a fixed right, and clicks on such a cell are ignored. permisChange
-            ' has already been set at this point.
-            If UsersView.Items(CellSel.Row).SubItems(CellSel.Col - 1).ForeColor = Color.DarkGray Then Exit Sub
+            ' DarkGray marks a fixed right, and clicks on such a cell are ignored, as are clicks
+            ' outside every column (Col 0). permisChange has already been set at this point.
+            If CellSel.Col = 0 OrElse UsersView.Items(CellSel.Row).SubItems(CellSel.Col - 1).ForeColor = Color.DarkGray Then Exit Sub
             If CellSel.Col = 2 Or CellSel.Col = 3 Then
                 ' In the clearing branch, the cleared right also clears the combined rights that
                 ' contain it.
-                If (bOWCheck(CellSel.Row)) Then
+                If UsersView.Items(CellSel.Row).SubItems(CellSel.Col - 1).Text = Chr(254) Then
                     UsersView.Items(CellSel.Row).SubItems(CellSel.Col - 1).Text = Chr(168)
                     UsersView.Items(0).SubItems(CellSel.Col - 1).Text = Chr(168)
                     If CellSel.Col = 2 Then
-                        TodosPermisos(0).perms(CellSel.Row).allow = False
+                        TodosPermisos(siexiste).perms(0).allow = False
                         TodosPermisos(siexiste).perms(CellSel.Row).allow = False
                     Else
-                        TodosPermisos(0).perms(CellSel.Row).deny = False
+                        TodosPermisos(siexiste).perms(0).deny = False
                         TodosPermisos(siexiste).perms(CellSel.Row).deny = False
                     End If
                     ' For rows 1 to 3, rows 1..Row are cleared in the same column, so clearing row
@@ -706,7 +711,7 @@ Public Class SeguridadCarpeta
                         UsersView.Items.Item(j).SubItems.Item(2).Text = Chr(168)
                     End If
                 Next
-            Else
+            ElseIf UsersListView.Items.Count > 0 Then
                 Dim elseleccionado As Integer = 0
                 Dim permisos(5) As allowDeny
                 Dim tot As Permissions
