@@ -235,10 +235,11 @@ Public Class PermisosBuzon
             myCell = WhichCell(UsersView, e.X, e.Y)
             ' Dark gray is the only on-screen record that a right is fixed, so a gray cell ignores
             ' clicks. Changing the gray colouring also changes which cells can be toggled. Col is
-            ' 1-based and SubItems is 0-based, hence Col - 1.
-            If Not UsersView.Items(myCell.Row).SubItems(myCell.Col - 1).ForeColor = Color.DarkGray Then
+            ' 1-based and SubItems is 0-based, hence Col - 1. A click outside every column (Col 0)
+            ' is ignored too.
+            If myCell.Col > 0 AndAlso Not UsersView.Items(myCell.Row).SubItems(myCell.Col - 1).ForeColor = Color.DarkGray Then
                 If (myCell.Col = 2 Or myCell.Col = 3) Then
-                    If bOWCheck(myCell.Row) Then  'if already checked
+                    If UsersView.Items(myCell.Row).SubItems(myCell.Col - 1).Text = Chr(254) Then  'if already checked
                         UsersView.Items(myCell.Row).SubItems(myCell.Col - 1).Text = Chr(168)
                         If myCell.Col = 2 Then
                             TodosPermisos(indexuser).perms(myCell.Row).allow = False
@@ -305,7 +306,11 @@ Public Class PermisosBuzon
             Next
             ' The row comes from the focused item rather than from the click position, so the
             ' clicked row must already have focus when MouseUp fires. FullRowSelect lets a click
-            ' anywhere in the row give it focus.
+            ' anywhere in the row give it focus. With no focused item, Col is left at 0.
+            If .FocusedItem Is Nothing Then
+                myCell.Col = 0
+                Return myCell
+            End If
             myCell.Row = .FocusedItem.Index
             WhichCell = myCell
         End With
@@ -495,8 +500,9 @@ Public Class PermisosBuzon
             Next
 
             seleccionado = 0
-            ' After removal the first cached entry is the one displayed.
-            UGNameLabel.Text = TodosPermisos(0).usuario
+            ' After removal the first cached entry, if any, is the one displayed.
+            If TodosPermisos.Count > 0 Then
+                UGNameLabel.Text = TodosPermisos(0).usuario
             For i = 0 To 4
                 If TodosPermisos(0).perms(i).allow Then
                     UsersView.Items(i).SubItems(1).Text = Chr(254)
@@ -521,6 +527,7 @@ Public Class PermisosBuzon
                     UsersView.Items(i).SubItems(2).Text = Chr(168)
                 End If
             Next
+            End If
             AcceptButton.Enabled = True
             ApplyButton.Enabled = True
             CancelButton.Enabled = True
