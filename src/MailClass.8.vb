@@ -132,6 +132,7 @@ Partial Public Class MailClass
         Catch ex As System.MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
+        If objSD Is Nothing Then Return dacl
         rawDacl = objSD.DiscretionaryAcl
         Dim aceUser As Object = CreateObject("AccessControlEntry")
         ' The ACE Trustee comparison below is an exact string match. GetTrustee must return the
