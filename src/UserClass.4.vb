@@ -285,8 +285,9 @@ Partial Public Class UserClass
             MsgBox("No tiene permisos para eliminar los elementos de " + UserProperty + ex.Message)
         Catch ex As System.ArgumentNullException
             MsgBox("No tiene permisos para eliminar los elementos de una propiedad que es nula " + ex.Message)
+        Finally
+            userEntry.Close()
         End Try
-        userEntry.Close()
     End Sub
 
     Public Shared Sub setUserPropertyObject(ByVal UserName As String, ByVal UserProperty As String, ByVal dat As Object)
@@ -364,9 +365,10 @@ Partial Public Class UserClass
             End Try
         Catch ex As System.UnauthorizedAccessException
             MsgBox("No tienes permisos para realizar un borrado para " + UserProperty + ex.Message)
+        Finally
+            user.Close()
         End Try
 
-        user.Close()
     End Sub
 
     Public Shared Sub setPrimaryGroup(ByVal Usuario As String, ByVal grupo As String)
