@@ -12,8 +12,7 @@ Partial Public Class UserClass
 #Region "pasado a rojo x400"
     ''' <summary>
     ''' Returns True only when securityProtocol holds exactly the bytes 0, 0, 0, 128, the value
-    ''' x400downgrad writes. Throws if no account matches, because dsearch(0) is read without
-    ''' checking Count.
+    ''' x400downgrad writes. Returns False if no account matches.
     ''' </summary>
     Public Shared Function x400downgraded(ByVal User As String) As Boolean
 
@@ -31,6 +30,12 @@ Partial Public Class UserClass
 
         Dim entua As Object
         Dim dsearch As SearchResultCollection = ds.FindAll()
+        If dsearch.Count = 0 Then
+            dsearch.Dispose()
+            ds.Dispose()
+            de.Dispose()
+            Return False
+        End If
         ' GetObject binds through late-bound COM, not through de, so the credentials set on de are
         ' not passed to this bind.
         entua = GetObject(dsearch(0).Path)
