@@ -210,6 +210,7 @@ Public Class NUsuario
                     Catch ex As Exception When NameTextBox.Text = ""
                         MsgBox("Error al conceder permisos de administrador sobre el equipo a un objeto, el nombre del equipo no puede ser vacío " & ex.Message)
                         mensaje += vbCrLf & "Error: al conceder permisos de administrador sobre el equipo a un objeto, el nombre del equipo no puede ser vacío " & ex.Message
+                        NextButton.Text = "Siguiente >"
                         HayError = True
                         NamePanel.Visible = True
                         NamePanel.Dock = DockStyle.Fill
@@ -220,6 +221,7 @@ Public Class NUsuario
                     Catch ex As Exception When administrador = ""
                         MsgBox("Error al conceder permisos de administrador sobre el equipo a un objeto, el objeto al que conceder permisos de administración sobre el equipo no puede ser vacío " & ex.Message)
                         mensaje += vbCrLf & "Error: al conceder permisos de administrador sobre el equipo a un objeto, el objeto al que conceder permisos de administración sobre el equipo no puede ser vacío " & ex.Message
+                        NextButton.Text = "Siguiente >"
                         ResumePanel.Visible = False
                         HayError = True
                         NamePanel.Dock = DockStyle.None
@@ -230,6 +232,7 @@ Public Class NUsuario
                     Catch ex As Exception
                         MsgBox("Error al conceder permisos de administrador sobre el equipo a un objeto " & ex.Message)
                         mensaje += vbCrLf & "Error: al conceder permisos de administrador sobre el equipo a un objeto " & ex.Message
+                        NextButton.Text = "Siguiente >"
                         ResumePanel.Visible = False
                         HayError = True
                         NamePanel.Dock = DockStyle.None
@@ -246,6 +249,7 @@ Public Class NUsuario
                     Catch ex As Exception When NameTextBox.Text = ""
                         MsgBox("Error al asignar el GUID al equipo, el nombre del equipo no puede ser vacío " & ex.Message)
                         mensaje += vbCrLf & "Error: al asignar el GUID al equipo, el nombre del equipo no puede ser vacío " & ex.Message
+                        NextButton.Text = "Siguiente >"
                         HayError = True
                         NamePanel.Visible = True
                         NamePanel.Dock = DockStyle.Fill
@@ -256,6 +260,7 @@ Public Class NUsuario
                     Catch ex As Exception When GUIDTextBox.Text = ""
                         MsgBox("Error al asignar el GUID al equipo, el GUID del equipo no puede ser vacío " & ex.Message)
                         mensaje += vbCrLf & "Error: al asignar el GUID al equipo, el GUID del equipo no puede ser vacío " & ex.Message
+                        NextButton.Text = "Siguiente >"
                         ResumePanel.Visible = False
                         HayError = True
                         NamePanel.Dock = DockStyle.None
@@ -266,6 +271,7 @@ Public Class NUsuario
                     Catch ex As Exception
                         MsgBox("Error al asignar el GUID al equipo " & ex.Message)
                         mensaje += vbCrLf & "Error: al asignar el GUID al equipo " & ex.Message
+                        NextButton.Text = "Siguiente >"
                         ResumePanel.Visible = False
                         HayError = True
                         NamePanel.Dock = DockStyle.None
