@@ -207,6 +207,7 @@ Public Class NuevoEquipo
                 MsgBox("Error al crear un nuevo equipo, el nombre del equipo no puede ser vacío " & ex.Message)
                 Log = Log + vbNewLine + "Error: al crear un nuevo equipo, el nombre del equipo no puede ser vacío " + ex.Message
                 HayError = True
+                NextButton.Text = "Siguiente >"
                 NamePanel.Visible = True
                 NamePanel.Dock = DockStyle.Fill
                 ManagedByPanel.Visible = False
@@ -217,6 +218,7 @@ Public Class NuevoEquipo
                 MsgBox("Error al crear un nuevo equipo, la dirección en la que crear el equipo no puede ser vacío " & ex.Message)
                 Log = Log + vbNewLine + "Error: al crear un nuevo equipo, la dirección en la que crear el equipo no puede ser vacío " + ex.Message
                 HayError = True
+                NextButton.Text = "Siguiente >"
                 NamePanel.Visible = True
                 NamePanel.Dock = DockStyle.Fill
                 ManagedByPanel.Visible = False
@@ -227,6 +229,7 @@ Public Class NuevoEquipo
                 MsgBox("Error al crear un nuevo equipo " & ex.Message)
                 Log = Log + vbNewLine + "Error: al crear un nuevo equipo " + ex.Message
                 HayError = True
+                NextButton.Text = "Siguiente >"
                 NamePanel.Visible = True
                 NamePanel.Dock = DockStyle.Fill
                 ManagedByPanel.Visible = False
@@ -253,6 +256,7 @@ Public Class NuevoEquipo
                         MsgBox("Error al conceder permisos de administrador sobre el equipo a un objeto, el nombre del equipo no puede ser vacío " & ex.Message)
                         Log = Log + vbNewLine + "Error: al conceder permisos de administrador sobre el equipo a un objeto, el nombre del equipo no puede ser vacío " + ex.Message
                         HayError = True
+                        NextButton.Text = "Siguiente >"
                         NamePanel.Visible = True
                         NamePanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = False
@@ -295,6 +299,7 @@ Public Class NuevoEquipo
                         MsgBox("Error al asignar el GUID al equipo, el nombre del equipo no puede ser vacío " & ex.Message)
                         Log = Log + vbNewLine + "Error: al asignar el GUID al equipo, el nombre del equipo no puede ser vacío " + ex.Message
                         HayError = True
+                        NextButton.Text = "Siguiente >"
                         NamePanel.Visible = True
                         NamePanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = False
