@@ -607,6 +607,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al habilitar el correo y crear el buzón del usuario, el nombre de login debe tener algun valor " + exp.Message)
                             log = log & vbCrLf & "Error: al habilitar el correo y crear el buzón del usuario, el nombre de login debe tener algun valor " + exp.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             PasswordPanel.Dock = DockStyle.None
                             NamePanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = False
@@ -616,6 +619,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al habilitar el correo y crear el buzón del usuario, el nombre de mailstore debe tener algun valor " + exp2.Message)
                             log = log & vbCrLf & "Error: al habilitar el correo y crear el buzón del usuario, el nombre de mailstore debe tener algun valor " + exp2.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             MailPanel.Dock = DockStyle.Fill
                             MailPanel.Visible = True
@@ -625,6 +631,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al habilitar el correo y crear el buzón del usuario, el nombre de servidor debe tener algun valor " + exp3.Message)
                             log = log & vbCrLf & "Error: al habilitar el correo y crear el buzón del usuario, el nombre de servidor debe tener algun valor " + exp3.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             MailPanel.Dock = DockStyle.Fill
                             MailPanel.Visible = True
@@ -634,6 +643,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al habilitar el correo y crear el buzón del usuario " + ex.Message)
                             log = log & vbCrLf & "Error: al habilitar el correo y crear el buzón del usuario " + ex.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             MailPanel.Dock = DockStyle.Fill
                             MailPanel.Visible = True
@@ -660,6 +672,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario tenga que actualizar el password al acceder por primera vez, El usuario no puede ser nulo " + ex2.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario tenga que actualizar el password al acceder por primera vez, El usuario no puede ser nulo " + ex2.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -669,6 +684,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario tenga que actualizar el password al acceder por primera vez " + ex.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario tenga que actualizar el password al acceder por primera vez " + ex.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -688,6 +706,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario tenga que actualizar el password al acceder por primera vez, El usuario no puede ser nulo " + ex3.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario tenga que actualizar el password al acceder por primera vez, El usuario no puede ser nulo " + ex3.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -697,6 +718,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario tenga que actualizar el password al acceder por primera vez " + ex.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario tenga que actualizar el password al acceder por primera vez " + ex.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -714,6 +738,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario no pueda actualizar el password, El usuario no puede ser nulo " + ex2.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario no pueda actualizar el password, El usuario no puede ser nulo " + ex2.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -723,6 +750,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario no pueda actualizar el password " + ex.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario no pueda actualizar el password " + ex.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -739,6 +769,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el password del usuario no expire nunca, El usuario no puede ser nulo " + ex2.Message)
                             log = log & vbCrLf & "Error: al establecer que el password del usuario no expire nunca, El usuario no puede ser nulo " + ex2.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -748,6 +781,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el password del usuario no expire nunca " + ex.Message)
                             log = log & vbCrLf & "Error: al establecer que el password del usuario no expire nunca " + ex.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -765,6 +801,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al deshabilitar la nueva cuenta de usuario, el nombre de login del usuario no puede ser vacío " + exp.Message)
                             log = log & vbCrLf & "Error: al deshabilitar la nueva cuenta de usuario, el nombre de login del usuario no puede ser vacío " + exp.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -774,6 +813,9 @@ Public Class NuevoUsuario
                             MsgBox("Error al deshabilitar la nueva cuenta de usuario " + ex.Message)
                             log = log & vbCrLf & "Error: al deshabilitar la nueva cuenta de usuario " + ex.Message
                             HayError = True
+                            NextButton.Text = "Siguiente >"
+                            ResumePanel.Dock = DockStyle.None
+                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
