@@ -113,8 +113,8 @@ Public Class NuevoGrupo
             Cursor = Cursors.Default
 
 
-            ' HayError is set by CrearGrupo. On failure the form stays open on the name page so
-            ' the user can retry.
+            ' HayError is set by CrearGrupo. On failure the form stays open so the user can
+            ' retry.
             If Not HayError Then
                 Close()
             End If
@@ -327,6 +327,7 @@ Public Class NuevoGrupo
                 Resultado = True
             Else
                 MsgBox("Error al crear al usuario.")
+                HayError = True
                 Resultado = False
             End If
         Catch ex As Exception
