@@ -165,10 +165,13 @@ Public Class TareasExch
                     MsgBox("No se ha seleccionado ninguna Tarea")
                 End If
             ElseIf NuevoBuzónPanel.Visible Then
+                If MailboxStoreComboBox.SelectedItem Is Nothing Or ServerComboBox.SelectedItem Is Nothing Then
+                    MsgBox("Se han de seleccionar el MailboxStore y Servidor para crear el buzón")
+                    Exit Sub
+                End If
                 Dim datos As String()
                 ' Store entries are expected in "a/b/..." form, and datos(1) is the second
-                ' segment. With no store or server selected, the NullReferenceException goes to
-                ' the outer Catch, which logs it and leaves the panel as it is.
+                ' segment.
                 datos = MailboxStoreComboBox.SelectedItem.ToString.Split("/")
                 Me.Cursor = Cursors.WaitCursor
 
