@@ -1068,10 +1068,10 @@ Partial Public Class UserProperties
                     Dim groupotherinfo As String
 
                     groupotherinfo = groupClass.getGroupadress(grouparray(index))
-                    ' The group's own "/name" is removed from its path to leave the folder. For
-                    ' example "domain/Users/Staff" for the group "Staff" becomes "domain/Users".
-                    ' Every occurrence of "/name" is removed, not only the last.
-                    groupstr(1) = groupotherinfo.Replace("/" & grouparray(index), "")
+                    ' The group's own trailing "/name" is removed from its path to leave the
+                    ' folder. For example "domain/Users/Staff" for the group "Staff" becomes
+                    ' "domain/Users".
+                    groupstr(1) = If(groupotherinfo.EndsWith("/" & grouparray(index), StringComparison.Ordinal), groupotherinfo.Substring(0, groupotherinfo.Length - grouparray(index).Length - 1), groupotherinfo)
                     TempNode = New ListViewItem(groupstr)
                     GroupsListView.Items.Add(TempNode)
 
