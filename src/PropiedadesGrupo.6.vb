@@ -98,8 +98,10 @@ Partial Public Class PropiedadesGrupo
                         ObjectPanel.Visible = False
                         SecurityPanel.Visible = False
                     End Try
+                    Dim samCambiado As Boolean = False
                     Try
                         groupClass.SetGroupProperty(Me.Grupo, "sAMAccountName", NameTextBox.Text)
+                        samCambiado = True
                     Catch ex As Exception
                         MsgBox("Error al asignar el nombre de Login al grupo " + ex.Message)
                         log = log + vbNewLine + "Error: al asignar el nombre de Login al grupo " + ex.Message
@@ -116,9 +118,11 @@ Partial Public Class PropiedadesGrupo
                         SecurityPanel.Visible = False
                     End Try
                     ' From here on every section addresses the group by the new name. This switch
-                    ' happens whether or not the two writes above succeeded.
-                    Me.Grupo = NameTextBox.Text
-                    NameLabel.Text = NameTextBox.Text
+                    ' happens only when the sAMAccountName write succeeded.
+                    If samCambiado Then
+                        Me.Grupo = NameTextBox.Text
+                        NameLabel.Text = NameTextBox.Text
+                    End If
                     ' Dn is refreshed here because the permission section builds its ACE calls
                     ' against it.
                     Dn = groupClass.GetGroupProperty(Me.Grupo, "distinguishedName")
@@ -663,6 +667,7 @@ Partial Public Class PropiedadesGrupo
                     Catch ex As Exception
                         MsgBox("Error al asignar un nick para el mail " + ex.Message)
                         log = log + vbNewLine + "Error: al asignar un nick para el mail " + ex.Message
+                        error_en_log = True
                         GeneralPanel.Visible = False
                         ExchGeneralPanel.Dock = DockStyle.Fill
                         MembersPanel.Visible = False
@@ -1060,6 +1065,12 @@ Partial Public Class PropiedadesGrupo
                 ' included.
                 Dim j As Integer = 0
                 Dim smtpList As New List(Of Object)
+                Dim valoresProxy As Object = groupClass.GetGroupPropertyObject(Me.Grupo, "proxyAddresses")
+                If TypeOf valoresProxy Is Object() Then
+                    smtpList.AddRange(CType(valoresProxy, Object()))
+                ElseIf TypeOf valoresProxy Is String Then
+                    smtpList.Add(valoresProxy)
+                End If
 
                 'Eliminación de la lista de direcciones de mail
                 Try
