@@ -324,6 +324,10 @@ Partial Public Class PropiedadesGrupo
 
             For user = 0 To TodosPermisos.Count - 1
                 If TodosPermisos.Item(user).usuario = li.Text Then
+                    If TodosPermisos.Item(user).fallido AndAlso TodosPermisos.Item(user).modificado = False Then
+                        TodosPermisos.RemoveAt(user)
+                        Exit For
+                    End If
                     contain = True
                     userOFF = user
                     Exit For
@@ -335,6 +339,7 @@ Partial Public Class PropiedadesGrupo
 
                 ' allowDeny has 10 entries, one per permission row 0 to 9.
                 Dim allowDeny(9) As allowDeny
+                Dim fallo As Boolean = False
                 Dim est() As Boolean
                 For i = 0 To 9
                     Try
@@ -356,8 +361,10 @@ Partial Public Class PropiedadesGrupo
                             allowDeny(i).deny = False
                         End If
                     Catch ex As Exception
+                        fallo = True
                         ' On a failed lookup the row stays at its default values. It is cached
-                        ' with the rest, so selecting the user again does not repeat the lookup.
+                        ' with the rest as failed, so selecting the user again repeats the lookup
+                        ' unless the entry was edited.
                         ' The security panel is brought to the front the same way as from the
                         ' toolbar button.
                         MsgBox("Error al obtener el permiso " & PermisListView.Items(i).SubItems(0).Text & "sobre el grupo" & ListaObjetos & "concedido a " & UsersGroupsListView.Items(userOnList).Text & ex.Message)
@@ -379,6 +386,7 @@ Partial Public Class PropiedadesGrupo
                 ' A freshly loaded entry starts unmodified; only a click in PermisListView marks
                 ' it.
                 user.modificado = False
+                user.fallido = fallo
 
                 user.usuario = UsersGroupsListView.Items(userOnList).Text
                 TodosPermisos.Add(user)
