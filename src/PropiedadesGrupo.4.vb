@@ -227,10 +227,9 @@ Partial Public Class PropiedadesGrupo
                         MsgBox("El usuario ya pertenece a ese grupo")
                     ElseIf Objeto <> "" Then
                         Dim direccion As String = groupClass.getGroupadress(Objeto)
-                        ' This keeps the container path by cutting "/name" out of the address,
-                        ' e.g. "dom/Grupos/Ventas" gives "dom/Grupos". Replace removes every
-                        ' occurrence of that text.
-                        Dim ruta As String = direccion.Replace("/" & Objeto, "")
+                        ' This keeps the container path by cutting the trailing "/name" off the
+                        ' address, e.g. "dom/Grupos/Ventas" gives "dom/Grupos".
+                        Dim ruta As String = If(direccion.EndsWith("/" & Objeto, StringComparison.Ordinal), direccion.Substring(0, direccion.Length - Objeto.Length - 1), direccion)
                         Dim Items(1) As String
                         Items(0) = Objeto
                         Items(1) = ruta
