@@ -378,11 +378,10 @@ Partial Public Class PropiedadesGrupo
                     Dim TempGroup As String() = New String(1) {}
                     TempGroup(0) = Groups.Item(i)
                     Dim Adress As String = groupClass.getGroupadress(Groups.Item(i))
-                    ' This removes "/" plus the group's name from its address to leave the
-                    ' containing folder, so "example.com/Grupos/Ventas" gives
-                    ' "example.com/Grupos". Replace removes every occurrence, including any inside
-                    ' the path.
-                    TempGroup(1) = Adress.Replace("/" + Groups.Item(i), "")
+                    ' This removes the trailing "/" plus the group's name from its address to
+                    ' leave the containing folder, so "example.com/Grupos/Ventas" gives
+                    ' "example.com/Grupos".
+                    TempGroup(1) = If(Adress.EndsWith("/" + Groups.Item(i), StringComparison.Ordinal), Adress.Substring(0, Adress.Length - Groups.Item(i).Length - 1), Adress)
                     lsvItem = New System.Windows.Forms.ListViewItem(TempGroup)
                     GroupsListView.Items.Add(lsvItem)
                 Next i
@@ -1013,6 +1012,7 @@ Partial Public Class PropiedadesGrupo
         ' ascending sort set earlier, that is the alphabetically first principal name, not the
         ' first one GetDaclNamesNT returned.
         J = 0
+        Dim fallo As Boolean = False
         For I = 0 To 9
             Try
                 Dim temp As Boolean()
@@ -1033,6 +1033,7 @@ Partial Public Class PropiedadesGrupo
                     DACE(I).deny = False
                 End If
             Catch ex As Exception
+                fallo = True
                 MsgBox("Error al obtener el permiso " + PermisListView.Items(I).SubItems(0).Text + "sobre el grupo" + Grupo1 + "concedido a " + UsersGroupsListView.Items(J).Text + ex.Message)
                 LogCadena = LogCadena + vbCrLf + "Error al obtener el permiso " + PermisListView.Items(I).SubItems(0).Text + "sobre el grupo" + Grupo1 + "concedido a " + UsersGroupsListView.Items(J).Text + ex.Message
                 err = True
@@ -1050,6 +1051,7 @@ Partial Public Class PropiedadesGrupo
         Next I
         PERM.perms = DACE
         PERM.modificado = False
+        PERM.fallido = fallo
         ' Only the principal at index J = 0 is evaluated, and this line has no Try around it. If
         ' UsersGroupsListView has no entries, each pass of the loop above fails, and then this
         ' line throws out of the Load handler.
