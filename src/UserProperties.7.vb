@@ -19,9 +19,8 @@ Partial Public Class UserProperties
         If Cell.Col > 0 AndAlso PermisListView.Items(Cell.Row).SubItems(Cell.Col - 1).ForeColor <> Color.DarkGray Then
             If Cell.Col = 2 Or Cell.Col = 3 Then
 
-                ' bOWCheck holds one flag per row, shared by both columns. True means the last
-                ' click set a cell in that row, so this click clears it.
-                If bOWCheck(Cell.Row) = True Then
+                ' When the clicked cell is set, the click clears it instead of setting it.
+                If PermisListView.Items(Cell.Row).SubItems(Cell.Col - 1).Text = Chr(254) Then
                     'Cambiar la imagen del subitem
                     PermisListView.Items(Cell.Row).SubItems(Cell.Col - 1).Text = Chr(168)
                     ' Clearing any row also clears row 0 in the same column, because row 0 is set
@@ -196,7 +195,11 @@ Partial Public Class UserProperties
             SubitemRight = SubitemRight + PermisListView.Columns(i).Width
         Next
 
-        'Set the order of rows
+        'Set the order of rows. With no focused item, Col is left at 0.
+        If PermisListView.FocusedItem Is Nothing Then
+            NewCell.Col = 0
+            Return NewCell
+        End If
         NewCell.Row = PermisListView.FocusedItem.Index
 
         Return NewCell
