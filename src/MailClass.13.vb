@@ -32,12 +32,16 @@ Partial Class MailClass
         Dim trustee As String
         trustee = GetTrustee(User)
 
+        Dim quitar As New List(Of Object)
         For Each ACE In DACL
             ' Trustees match by exact string equality, so GetTrustee must return the same form the
             ' ACE reports.
             If ACE.trustee = trustee Then
-                DACL.RemoveAce(ACE)
+                quitar.Add(ACE)
             End If
+        Next
+        For Each ACE In quitar
+            DACL.RemoveAce(ACE)
         Next
         ' The edited ACL goes back into the descriptor, and the descriptor back into
         ' MailboxRights, before CommitChanges. Without that, the removals are not part of what
@@ -294,12 +298,13 @@ Partial Class MailClass
         ' the object type is not checked. Any other right removes an ACE that shares at least one
         ' mask bit with AC. For example, a "Lectura" request (131092) removes an ACE with mask 16,
         ' because 131092 And 16 = 16.
+        Dim quitar As New List(Of Object)
         For Each Ace In DACL
             If Ace.trustee = trustee Then
                 If AC = 983551 Then
                     If Ace.accessMask = AC Then
                         If Ace.AceType = aceT Then
-                            DACL.RemoveAce(Ace)
+                            quitar.Add(Ace)
                         End If
                     End If
                 ElseIf (Ace.accessMask And AC) AndAlso Ace.AceType = aceT Then
@@ -307,14 +312,17 @@ Partial Class MailClass
                         ' The object type is compared as exact text, so the GUID strings above
                         ' must use the same braces and letter case the ACE reports.
                         If Ace.objectType = objectTypeGuid Then
-                            DACL.RemoveAce(Ace)
+                            quitar.Add(Ace)
                         End If
                     Else
-                        DACL.RemoveAce(Ace)
+                        quitar.Add(Ace)
                     End If
 
                 End If
             End If
+        Next
+        For Each Ace In quitar
+            DACL.RemoveAce(Ace)
         Next
         ' The same write-back order as for mailboxes applies: ACL into descriptor, descriptor into
         ' ntSecurityDescriptor, then commit.
@@ -435,6 +443,7 @@ Partial Class MailClass
 
         Dim trustee As String
         trustee = GetTrustee(User)
+        Dim quitar As New List(Of Object)
         For Each Ace In DACL
             If Ace.trustee = trustee Then
                 ' Same matching rule as for users. Full control needs an exact mask and ACE type.
@@ -443,20 +452,23 @@ Partial Class MailClass
                 If AC = 983551 Then
                     If Ace.accessMask = AC Then
                         If Ace.AceType = aceT Then
-                            DACL.RemoveAce(Ace)
+                            quitar.Add(Ace)
                         End If
                     End If
                 ElseIf (Ace.accessMask And AC) AndAlso Ace.AceType = aceT Then
                     If Not guid = "vacio" Then
                         If Ace.objectType = objectTypeGuid Then
-                            DACL.RemoveAce(Ace)
+                            quitar.Add(Ace)
                         End If
                     Else
-                        DACL.RemoveAce(Ace)
+                        quitar.Add(Ace)
                     End If
 
                 End If
             End If
+        Next
+        For Each Ace In quitar
+            DACL.RemoveAce(Ace)
         Next
         ' The descriptor must be reassigned to the property before CommitChanges for the edited
         ' DACL to be written.
