@@ -261,16 +261,20 @@ Partial Public Class MailClass
             ' stay identical.
             userADs = UCase(userArray2(0)) & "\" & userArray(0)
             If tipo = False Then
+                Dim quitar As New List(Of Object)
                 For Each Ace In Acl
                     If (Ace.trustee = userADs) Then
                         If (Ace.accessMask And 32) Then
                             If Ace.AceType = 5 Then
                                 If (Ace.objectType = "{BF9679C0-0DE6-11D0-A285-00AA003049E2}") Then
-                                    Acl.RemoveAce(Ace)
+                                    quitar.Add(Ace)
                                 End If
                             End If
                         End If
                     End If
+                Next
+                For Each Ace In quitar
+                    Acl.RemoveAce(Ace)
                 Next
             ElseIf tipo = True Then
                 ' A grant adds a new entry on every call, whether or not an equal one already
