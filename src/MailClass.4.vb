@@ -317,14 +317,13 @@ Partial Public Class MailClass
             ADsearcher.PropertiesToLoad.Add("authOrig")
             sResult = ADsearcher.FindOne()
 
-            ADEntry = sResult.GetDirectoryEntry()
-            ADEntry.Username = Settings.adminLogon
-            ADEntry.Password = Settings.adminPassword
-            ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
-
             If sResult Is Nothing Then
                 Return False
             Else
+                ADEntry = sResult.GetDirectoryEntry()
+                ADEntry.Username = Settings.adminLogon
+                ADEntry.Password = Settings.adminPassword
+                ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 ADEntry = sResult.GetDirectoryEntry()
 
