@@ -314,6 +314,7 @@ Partial Public Class MailClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los objetos con permisos sobre, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
+        If usuario Is Nothing Then Return Lista
 
         Dim crSD = usuario.DiscretionaryAcl
         Dim crSAce As Object = CreateObject("AccessControlEntry")
@@ -411,6 +412,7 @@ Partial Public Class MailClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los objetos con permisos sobre, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
+        If usuario Is Nothing Then Return Lista
 
         Dim crSD = usuario.DiscretionaryAcl
         Dim crSAce As Object = CreateObject("AccessControlEntry")
