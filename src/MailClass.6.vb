@@ -165,8 +165,8 @@ Partial Public Class MailClass
         srcAllResults.Dispose()
         dirSearch.Dispose()
         dirEntry.Dispose()
-        ' If a listed exception is caught here, MasterSecurityDescriptor is still unset when the
-        ' DACL is read below.
+        ' If a listed exception is caught here, MasterSecurityDescriptor is still unset and the
+        ' four flags are returned as False.
         Try
             MasterSecurityDescriptor = MasterEntry.MailboxRights
         Catch ex_format As FormatException
@@ -186,6 +186,9 @@ Partial Public Class MailClass
         Catch ex_md As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex_md.Message)
         End Try
+        If MasterSecurityDescriptor Is Nothing Then
+            Return nobjReturn
+        End If
         DACL = MasterSecurityDescriptor.DiscretionaryAcl
         ACE = CreateObject("AccessControlEntry")
         Dim trusAccountName As String = GetTrustee(User)
