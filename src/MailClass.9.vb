@@ -120,6 +120,7 @@ Partial Public Class MailClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
+        If Sec Is Nothing Then Return acePermis
 
         Dim Dacl = Sec.DiscretionaryAcl
         Dim Ace As Object = CreateObject("AccessControlEntry")
