@@ -76,6 +76,7 @@ Partial Public Class MailClass
 
                         Dim rcon2 As SearchResultCollection
                         rcon2 = GenericClass.GetMailBoxStores(hhhhhhh)
+                        If rcon2 Is Nothing Then Continue For
 
                         For Each MailBoxSt As Object In rcon2
                             ' If several stores on matching servers share this cn, the last one
@@ -322,6 +323,7 @@ Partial Public Class MailClass
                         Dim hhhhhhh As String = SVR.GetDirectoryEntry.Properties("distinguishedName").Value.ToString
                         Dim rcon2 As SearchResultCollection
                         rcon2 = GenericClass.GetMailBoxStores(hhhhhhh)
+                        If rcon2 Is Nothing Then Continue For
 
                         For Each MailBoxSt As Object In rcon2
                             If MailBoxSt.GetDirectoryEntry.Properties("cn").Value.ToString = MailboxStoreName Then
