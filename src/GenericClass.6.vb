@@ -55,6 +55,7 @@ Partial Public Class GenericClass
                 If server = configurationContainerSearchresult.GetDirectoryEntry.Properties("cn").Value.ToString() Then
                     DNServer = configurationContainerSearchresult.GetDirectoryEntry.Properties("distinguishedName").Value.ToString()
                     StoresResult = GetMailBoxStores(DNServer)
+                    If StoresResult Is Nothing Then Continue For
 
                     For Each dsPathMBResultEntry In StoresResult
                         ' The first store whose cn matches is returned. Any later store with the
