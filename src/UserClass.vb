@@ -70,6 +70,7 @@ Partial Public Class UserClass
     End Function
 
     Shared Function GetUserlogonNCN(ByVal UserDN As String) As String
+        Dim rsAll As SearchResultCollection = Nothing
         Try
             ' Search for user
             Dim entry As New DirectoryEntry
@@ -82,7 +83,6 @@ Partial Public Class UserClass
             ds.Filter = "(&(objectClass=user) (cn=" + EscaparFiltroLdap(UserDN) + "))"
             ds.SearchScope = SearchScope.Subtree
             Dim rs As SearchResult
-            Dim rsAll As SearchResultCollection
             rsAll = ds.FindAll
             If rsAll.Count = 0 Then
                 Return "No hay Datos"
@@ -106,6 +106,8 @@ Partial Public Class UserClass
             MsgBox("Error al acceder al nombre canónico del usuario, Error al acceder a al ubicación física del dato " & excepcionCampo.Message)
         Catch excepcionCampoN As System.MissingFieldException
             MsgBox("Error al acceder al nombre canónico del usuario, Error al acceder a al ubicación física del dato, no existe " & excepcionCampoN.Message)
+        Finally
+            If rsAll IsNot Nothing Then rsAll.Dispose()
         End Try
     End Function
 
@@ -146,6 +148,7 @@ Partial Public Class UserClass
     End Function
 
     Public Shared Function getUserDirectoryEntry(ByVal UserName As String) As DirectoryEntry
+        Dim resultados As SearchResultCollection = Nothing
         Try
             Dim root As New DirectoryEntry
             root.Username = Settings.adminLogon
@@ -158,7 +161,6 @@ Partial Public Class UserClass
             ' * passes through unescaped, so a partial name can match several accounts, and the
             ' first one found is returned.
             search.Filter = "(&(objectClass=user) (sAMAccountName=" + EscaparFiltroLdap(UserName) + "))"
-            Dim resultados As SearchResultCollection
             Dim userDirectoryEntry As DirectoryEntry
             resultados = search.FindAll
 
@@ -181,6 +183,8 @@ Partial Public Class UserClass
             MsgBox("Error al acceder al directorio activo, Error al acceder a al ubicación física del dato " & excepcionCampo.Message)
         Catch excepcionCampoN As System.MissingFieldException
             MsgBox("Error al acceder al directorio activo, Error al acceder a al ubicación física del dato, no existe " & excepcionCampoN.Message)
+        Finally
+            If resultados IsNot Nothing Then resultados.Dispose()
         End Try
     End Function
 
@@ -206,10 +210,12 @@ Partial Public Class UserClass
         results = search.FindAll
         ' Unlike GetUserlogonN, no match returns an empty string here, not "No hay Datos".
         If results.Count = 0 Then
+            results.Dispose()
             Return ""
         Else
             result = results(0)
         End If
+        results.Dispose()
         Dim userDN As String
         Try
             userDN = result.GetDirectoryEntry.Properties("distinguishedName").Value.ToString
@@ -256,10 +262,12 @@ Partial Public Class UserClass
             ' Both a missing user and a missing attribute return an empty string. Nothing is
             ' returned only after a caught exception, because GetUserProperty is then left
             ' unassigned.
+            results.Dispose()
             Return ""
         Else
             result = results(0)
         End If
+        results.Dispose()
 
         ' UserProperty must be an LDAP attribute name such as "mail". For a multi-valued
         ' attribute, Value is an array, and ToString then gives the array type name instead of the
@@ -305,10 +313,12 @@ Partial Public Class UserClass
         If results.Count = 0 Then
             ' An empty string means no match or no value. Nothing means a caught exception
             ' occurred while reading the value.
+            results.Dispose()
             Return ""
         Else
             result = results(0)
         End If
+        results.Dispose()
 
         If result.GetDirectoryEntry.Properties(UserProperty).Value IsNot Nothing Then
             Try
