@@ -145,6 +145,8 @@ Partial Public Class MailClass
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al conceder el permiso al usuario se viola una restricción " + ex.Message)
         End Try
+        DE.Dispose()
+        objRoot.Dispose()
     End Sub
 
     ''' <summary>
@@ -287,6 +289,7 @@ Partial Public Class MailClass
         End If
 
         DE = New DirectoryEntry(ResultPtrc.Item(0).Path) 'my new object directory base DN 
+        ResultPtrc.Dispose()
         DE.Username = WindowsApplication1.Settings.adminLogon
         DE.Password = WindowsApplication1.Settings.adminPassword
         DE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
@@ -335,6 +338,9 @@ Partial Public Class MailClass
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar el permiso al usuario se viola una buzón " + ex.Message)
         End Try
+        DE.Dispose()
+        Search.Dispose()
+        objRoot.Dispose()
     End Sub
     Shared Sub RemoveAceFromDaclNT(ByVal User As String, ByVal logonU As String, ByVal Permission As String, ByVal tipo As String)
         Dim Ace
@@ -458,6 +464,8 @@ Partial Public Class MailClass
         DE.Properties("ntSecurityDescriptor").Value = Secure
         ' There is no handler here, so a failed commit raises to the caller.
         DE.CommitChanges()
+        DE.Dispose()
+        objRoot.Dispose()
     End Sub
 
     ''' <summary>
@@ -481,6 +489,7 @@ Partial Public Class MailClass
         Dim ResultPtrc As SearchResultCollection = Search.FindAll
         Dim listaP As New List(Of String)
         DE = New DirectoryEntry(ResultPtrc.Item(0).Path) 'my new object directory base DN 
+        ResultPtrc.Dispose()
         DE.Username = WindowsApplication1.Settings.adminLogon
         DE.Password = WindowsApplication1.Settings.adminPassword
         DE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
@@ -512,6 +521,9 @@ Partial Public Class MailClass
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar los permisos al usuario " + User + " se viola una restricción " + ex.Message)
         End Try
+        DE.Dispose()
+        Search.Dispose()
+        objRoot.Dispose()
     End Sub
 
     ''' <summary>
