@@ -58,6 +58,9 @@ Partial Class MailClass
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar los permisos al usuario " & User & " se viola una restricción " & ex.Message())
         End Try
+        group.Dispose()
+        search.Dispose()
+        Users.Dispose()
     End Sub
     Public Shared Sub RemoveAceFromDaclUserNT(ByVal User As String, ByVal logonU As String, ByVal Permission As String, ByVal tipo As String)
 
@@ -482,6 +485,8 @@ Partial Class MailClass
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar el permiso al usuario se viola una restricción " & ex.Message())
         End Try
+        Group.Dispose()
+        Users.Dispose()
 
 
     End Sub
