@@ -233,6 +233,7 @@ Partial Public Class MailClass
             ADEntry.Dispose()
             connection.Dispose()
             ADsearcher.Dispose()
+            ADEntry2.Dispose()
 
             sResult = Nothing
         End Try
