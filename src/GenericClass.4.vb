@@ -127,7 +127,7 @@ Partial Public Class GenericClass
 
         Dim Adrdesa As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
 
-        searchEntry = New DirectoryEntry(Adrdesa)
+        searchEntry = New DirectoryEntry(Adrdesa, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim ADSearcher As New DirectorySearcher(searchEntry)
         ' Only msExchExchangeServer objects whose serverRole equals 0 are listed. The same filter
@@ -185,7 +185,7 @@ Partial Public Class GenericClass
 
         Dim Adrdesa As String = "LDAP://" + rootEntryExch2007.Properties("configurationNamingContext").Value
 
-        searchEntryExch2007 = New DirectoryEntry(Adrdesa)
+        searchEntryExch2007 = New DirectoryEntry(Adrdesa, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim ADSearcher As New DirectorySearcher(searchEntryExch2007)
         ' The organization container holds msExchMixedMode, which decides whether servers are
@@ -212,7 +212,7 @@ Partial Public Class GenericClass
                 If searchResultAdmin.GetDirectoryEntry.Properties("cn").Value.ToString = AdminGroup Then
                     ' Rooting the new search at the matched group's path keeps the subtree search
                     ' to servers inside that group.
-                    Dim UnidadOrganizativaEntry As New DirectoryEntry(searchResultAdmin.Path)
+                    Dim UnidadOrganizativaEntry As New DirectoryEntry(searchResultAdmin.Path, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
                     Dim ADSearcherServer As New DirectorySearcher(UnidadOrganizativaEntry)
                     ADSearcherServer.Filter = "(&(objectClass=msExchExchangeServer)(serverRole=0))"
                     ADSearcherServer.SearchScope = SearchScope.Subtree
@@ -274,7 +274,7 @@ Partial Public Class GenericClass
 
         Dim Adrdesa As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
 
-        searchEntry = New DirectoryEntry(Adrdesa)
+        searchEntry = New DirectoryEntry(Adrdesa, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim ADSearcher As New DirectorySearcher(searchEntry)
         ADSearcher.Filter = "((objectClass=msExchAdminGroup))"
