@@ -45,49 +45,49 @@ Partial Public Class GenericClass
         resultSearchConfigurationAllServers = configurationContainerSearcher.FindAll()
         Try
 
-        Dim DNServer As String
-        ' Each server is checked inside its own Try. If one server raises a caught error, a
-        ' message is shown and the loop moves on to the next server.
-        For Each configurationContainerSearchresult In resultSearchConfigurationAllServers
-            Try
-                ' Only the server's cn is compared, so server must be the short server name and
-                ' not its distinguished name.
-                If server = configurationContainerSearchresult.GetDirectoryEntry.Properties("cn").Value.ToString() Then
-                    DNServer = configurationContainerSearchresult.GetDirectoryEntry.Properties("distinguishedName").Value.ToString()
-                    StoresResult = GetMailBoxStores(DNServer)
-                    If StoresResult Is Nothing Then Continue For
+            Dim DNServer As String
+            ' Each server is checked inside its own Try. If one server raises a caught error, a
+            ' message is shown and the loop moves on to the next server.
+            For Each configurationContainerSearchresult In resultSearchConfigurationAllServers
+                Try
+                    ' Only the server's cn is compared, so server must be the short server name and
+                    ' not its distinguished name.
+                    If server = configurationContainerSearchresult.GetDirectoryEntry.Properties("cn").Value.ToString() Then
+                        DNServer = configurationContainerSearchresult.GetDirectoryEntry.Properties("distinguishedName").Value.ToString()
+                        StoresResult = GetMailBoxStores(DNServer)
+                        If StoresResult Is Nothing Then Continue For
 
-                    For Each dsPathMBResultEntry In StoresResult
-                        ' The first store whose cn matches is returned. Any later store with the
-                        ' same name is ignored.
-                        If mailboxobject = dsPathMBResultEntry.GetDirectoryEntry.Properties("cn").Value.ToString() Then
-                            DN = dsPathMBResultEntry.GetDirectoryEntry.Properties("distinguishedName").Value.ToString()
-                            Return DN
-                        End If
-                    Next
-                End If
-            Catch ex0 As FormatException
-                MsgBox("Error del acceso a los alamcenes de buzones del servidor, Error de formato del acceso al servidor   " & ex0.Message)
-            Catch ex1 As AccessViolationException
-                MsgBox("Error del acceso a los alamcenes de buzones del servidor, No tienes permisos para acceder a los almacenes de buzones del servidor " & ex1.Message)
-            Catch ex2 As ArgumentOutOfRangeException
-                MsgBox("Error del acceso a los alamcenes de buzones del servidor, Se ha intentado obtener un dato con un índice fuera de rango " & ex2.Message)
-            Catch ex3 As OperationCanceledException
-                MsgBox("Error del acceso a los alamcenes de buzones del servidor, Se está intentando obtener un dato involucrado en una operación cancelada " & ex3.Message)
+                        For Each dsPathMBResultEntry In StoresResult
+                            ' The first store whose cn matches is returned. Any later store with the
+                            ' same name is ignored.
+                            If mailboxobject = dsPathMBResultEntry.GetDirectoryEntry.Properties("cn").Value.ToString() Then
+                                DN = dsPathMBResultEntry.GetDirectoryEntry.Properties("distinguishedName").Value.ToString()
+                                Return DN
+                            End If
+                        Next
+                    End If
+                Catch ex0 As FormatException
+                    MsgBox("Error del acceso a los alamcenes de buzones del servidor, Error de formato del acceso al servidor   " & ex0.Message)
+                Catch ex1 As AccessViolationException
+                    MsgBox("Error del acceso a los alamcenes de buzones del servidor, No tienes permisos para acceder a los almacenes de buzones del servidor " & ex1.Message)
+                Catch ex2 As ArgumentOutOfRangeException
+                    MsgBox("Error del acceso a los alamcenes de buzones del servidor, Se ha intentado obtener un dato con un índice fuera de rango " & ex2.Message)
+                Catch ex3 As OperationCanceledException
+                    MsgBox("Error del acceso a los alamcenes de buzones del servidor, Se está intentando obtener un dato involucrado en una operación cancelada " & ex3.Message)
 
-            Catch ex4 As OperationAbortedException
-                MsgBox("Error del acceso a los alamcenes de buzones del servidor, Se está intentando obtener un dato involucrado en una operación abortada " & ex4.Message)
-            Catch ex5 As OutOfMemoryException
-                MsgBox("Error del acceso a los alamcenes de buzones del servidor, La memoria está totalmente ocupada " & ex5.Message)
-            Catch ex6 As FieldAccessException
-                MsgBox("Error del acceso a los alamcenes de buzones del servidor, Error al acceder a al ubicación física del dato " & ex6.Message)
-            Catch ex7 As MissingFieldException
-                MsgBox("Error del acceso a los alamcenes de buzones del servidor, Error al acceder a al ubicación física del dato, no existe " & ex7.Message)
+                Catch ex4 As OperationAbortedException
+                    MsgBox("Error del acceso a los alamcenes de buzones del servidor, Se está intentando obtener un dato involucrado en una operación abortada " & ex4.Message)
+                Catch ex5 As OutOfMemoryException
+                    MsgBox("Error del acceso a los alamcenes de buzones del servidor, La memoria está totalmente ocupada " & ex5.Message)
+                Catch ex6 As FieldAccessException
+                    MsgBox("Error del acceso a los alamcenes de buzones del servidor, Error al acceder a al ubicación física del dato " & ex6.Message)
+                Catch ex7 As MissingFieldException
+                    MsgBox("Error del acceso a los alamcenes de buzones del servidor, Error al acceder a al ubicación física del dato, no existe " & ex7.Message)
 
-            End Try
-        Next
+                End Try
+            Next
         Finally
-            DirectCast(resultSearchConfigurationAllServers, IDisposable).Dispose()
+            resultSearchConfigurationAllServers.Dispose()
             configurationContainerSearcher.Dispose()
             dsPathContainerEntry.Dispose()
             ConfigurationContainerEntry.Dispose()

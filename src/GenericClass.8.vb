@@ -56,27 +56,27 @@ Partial Public Class GenericClass
 
             Try
                 Using entrada As DirectoryEntry = searchResult.GetDirectoryEntry
-                Dim contenedor As String = entrada.Properties("objectCategory").Value.ToString
+                    Dim contenedor As String = entrada.Properties("objectCategory").Value.ToString
 
 
-                ' The comma is found before ToUpper, which keeps the length, so the index still
-                ' fits. Example: "CN=Person,CN=Schema,..." gives 9, then "CN=PERSON", then
-                ' "PERSON". With no comma the index is -1 and Substring throws
-                ' ArgumentOutOfRangeException, which skips the row.
-                Dim posicion As Integer = contenedor.IndexOf(",")
-                Dim tamano As Integer = contenedor.Length
+                    ' The comma is found before ToUpper, which keeps the length, so the index still
+                    ' fits. Example: "CN=Person,CN=Schema,..." gives 9, then "CN=PERSON", then
+                    ' "PERSON". With no comma the index is -1 and Substring throws
+                    ' ArgumentOutOfRangeException, which skips the row.
+                    Dim posicion As Integer = contenedor.IndexOf(",")
+                    Dim tamano As Integer = contenedor.Length
 
-                contenedor = contenedor.ToUpper()
-                contenedor = contenedor.Substring(0, posicion)
-                ' Removes every "CN=", not just the leading one.
-                contenedor = contenedor.Replace("CN=", "")
-                Dim contenedorParaLaTabla As String = contenedor
-                ' A property with no value makes Value Nothing. The NullReferenceException that
-                ' follows is not among the caught types and ends the method.
-                myRow("HiddenName") = entrada.Properties("Name").Value.ToString
-                myRow("objectCategory") = contenedorParaLaTabla
-                myRow("distinguishedName") = entrada.Properties("distinguishedName").Value.ToString
-                myTable.Rows.Add(myRow)
+                    contenedor = contenedor.ToUpper()
+                    contenedor = contenedor.Substring(0, posicion)
+                    ' Removes every "CN=", not just the leading one.
+                    contenedor = contenedor.Replace("CN=", "")
+                    Dim contenedorParaLaTabla As String = contenedor
+                    ' A property with no value makes Value Nothing. The NullReferenceException that
+                    ' follows is not among the caught types and ends the method.
+                    myRow("HiddenName") = entrada.Properties("Name").Value.ToString
+                    myRow("objectCategory") = contenedorParaLaTabla
+                    myRow("distinguishedName") = entrada.Properties("distinguishedName").Value.ToString
+                    myTable.Rows.Add(myRow)
                 End Using
 
             Catch ex As FormatException
@@ -190,9 +190,9 @@ Partial Public Class GenericClass
         For Each searchResult As SearchResult In searchResultCollection2
             Try
                 Using entradaNodo As DirectoryEntry = searchResult.GetDirectoryEntry()
-                Dim nododelistado As String = entradaNodo.Properties("distinguishedName").Value.ToString
+                    Dim nododelistado As String = entradaNodo.Properties("distinguishedName").Value.ToString
 
-                Todoslosnodos.Add(nododelistado)
+                    Todoslosnodos.Add(nododelistado)
                 End Using
             Catch ex As FormatException
                 MsgBox("Error info nodo, Error de formato al obtener un nodo para el árbol general  " & dn & ex.Message)

@@ -55,7 +55,6 @@ Partial Public Class MailClass
 
         ' logonU becomes the object part of the ADsPath on the configured server.
         de2 = New System.DirectoryServices.DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & logonU)
-        Try
 
         de2.Username = Settings.adminLogon
         de2.Password = Settings.adminPassword
@@ -149,9 +148,7 @@ Partial Public Class MailClass
 
         de2.CommitChanges()
 
-        Finally
-            de2.Dispose()
-        End Try
+        de2.Dispose()
 
     End Sub
 

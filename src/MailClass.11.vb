@@ -133,7 +133,6 @@ Partial Public Class MailClass
 
         ' logonU is appended after the server name, so it must be the object's distinguished name.
         target = New System.DirectoryServices.DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & logonU)
-        Try
 
         target.Username = Settings.adminLogon
         target.Password = Settings.adminPassword
@@ -286,10 +285,8 @@ Partial Public Class MailClass
             MsgBox("Error, Al conceder el permiso al usuario se viola una restricción " & ex.Message)
         End Try
 
-        Finally
-            target.Dispose()
-            dEntry.Dispose()
-        End Try
+        target.Dispose()
+        dEntry.Dispose()
 
     End Sub
 

@@ -95,79 +95,79 @@ Partial Public Class PropiedadesEquipo
 
                 i = 0
                 If UsersGroupsListView.Items.Count > 0 Then
-                Dim todos(19) As allowDeny
+                    Dim todos(19) As allowDeny
 
-                For n = 0 To 19
-                    'Machacamos las variables de permisos vistos para el siguiente objeto
-                    Try
+                    For n = 0 To 19
+                        'Machacamos las variables de permisos vistos para el siguiente objeto
+                        Try
 
-                        ' Entries 0 and 1 of the result are the allow and deny state; entries 2
-                        ' and 3 are kept as fijoA and fijoD and only change the colour of a set
-                        ' box.
-                        Dim permisosvistos() As Boolean = MailClass.GetAcePermissionComputerNT(UsersGroupsListView.Items(i).Text, DN, PermisListView.Items(n).SubItems(0).Text)
-                        todos(n).fijoA = permisosvistos(2)
-                        todos(n).fijoD = permisosvistos(3)
-                        If permisosvistos(0) Then
-                            todos(n).allow = True
+                            ' Entries 0 and 1 of the result are the allow and deny state; entries 2
+                            ' and 3 are kept as fijoA and fijoD and only change the colour of a set
+                            ' box.
+                            Dim permisosvistos() As Boolean = MailClass.GetAcePermissionComputerNT(UsersGroupsListView.Items(i).Text, DN, PermisListView.Items(n).SubItems(0).Text)
+                            todos(n).fijoA = permisosvistos(2)
+                            todos(n).fijoD = permisosvistos(3)
+                            If permisosvistos(0) Then
+                                todos(n).allow = True
+                            Else
+                                todos(n).allow = False
+                            End If
+                            If permisosvistos(1) Then
+                                todos(n).deny = True
+                            Else
+                                todos(n).deny = False
+                            End If
+                            'PASO2: Pintado
+                        Catch ex As Exception
+                            MsgBox("Error al asignar el permiso" & PermisListView.Items(n).SubItems(0).Text & "para el equipo" & Equipo & " a " & UsersGroupsListView.Items(i).Text & ex.Message)
+                            error_cadena = error_cadena & vbCrLf & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(i).Text & ex.Message
+                            hubo_error = True
+                            SecurityPanel.Visible = True
+                            SecurityPanel.Dock = DockStyle.Fill
+                            ManagedByPanel.Visible = False
+                            OSPanel.Visible = False
+                            GeneralPanel.Visible = False
+                            MemberOfPanel.Visible = False
+                            ObjectPanel.Visible = False
+                        End Try
+
+                    Next
+                    Dim todosme As Permissions
+
+                    todosme.modificado = False
+                    todosme.perms = todos
+                    todosme.usuario = UsersGroupsListView.Items(i).Text
+                    'y lo guardamos en el listado de items
+                    TodosPermisos.Add(todosme)
+                    'seleccionamos el primero de la lista y escribimos las casillas en el permlistview
+
+                    UGNameLabel.Text = TodosPermisos(0).usuario
+                    ' A set box whose fijo flag is True is drawn dark gray; every other box is black.
+                    For j = 0 To 19
+                        If TodosPermisos(0).perms(j).allow Then
+                            PermisListView.Items(j).SubItems(1).Text = Chr(254)
+                            If TodosPermisos(0).perms(j).fijoA Then
+                                PermisListView.Items(j).SubItems(1).ForeColor = Color.DarkGray
+                            Else
+                                PermisListView.Items(j).SubItems(1).ForeColor = Color.Black
+                            End If
                         Else
-                            todos(n).allow = False
-                        End If
-                        If permisosvistos(1) Then
-                            todos(n).deny = True
-                        Else
-                            todos(n).deny = False
-                        End If
-                        'PASO2: Pintado
-                    Catch ex As Exception
-                        MsgBox("Error al asignar el permiso" & PermisListView.Items(n).SubItems(0).Text & "para el equipo" & Equipo & " a " & UsersGroupsListView.Items(i).Text & ex.Message)
-                        error_cadena = error_cadena & vbCrLf & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(i).Text & ex.Message
-                        hubo_error = True
-                        SecurityPanel.Visible = True
-                        SecurityPanel.Dock = DockStyle.Fill
-                        ManagedByPanel.Visible = False
-                        OSPanel.Visible = False
-                        GeneralPanel.Visible = False
-                        MemberOfPanel.Visible = False
-                        ObjectPanel.Visible = False
-                    End Try
-
-                Next
-                Dim todosme As Permissions
-
-                todosme.modificado = False
-                todosme.perms = todos
-                todosme.usuario = UsersGroupsListView.Items(i).Text
-                'y lo guardamos en el listado de items
-                TodosPermisos.Add(todosme)
-                'seleccionamos el primero de la lista y escribimos las casillas en el permlistview
-
-                UGNameLabel.Text = TodosPermisos(0).usuario
-                ' A set box whose fijo flag is True is drawn dark gray; every other box is black.
-                For j = 0 To 19
-                    If TodosPermisos(0).perms(j).allow Then
-                        PermisListView.Items(j).SubItems(1).Text = Chr(254)
-                        If TodosPermisos(0).perms(j).fijoA Then
-                            PermisListView.Items(j).SubItems(1).ForeColor = Color.DarkGray
-                        Else
+                            PermisListView.Items(j).SubItems(1).Text = Chr(168)
                             PermisListView.Items(j).SubItems(1).ForeColor = Color.Black
                         End If
-                    Else
-                        PermisListView.Items(j).SubItems(1).Text = Chr(168)
-                        PermisListView.Items(j).SubItems(1).ForeColor = Color.Black
-                    End If
-                    If TodosPermisos(0).perms(j).deny Then
-                        PermisListView.Items(j).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(0).perms(j).fijoD Then
-                            PermisListView.Items(j).SubItems(2).ForeColor = Color.DarkGray
+                        If TodosPermisos(0).perms(j).deny Then
+                            PermisListView.Items(j).SubItems(2).Text = Chr(254)
+                            If TodosPermisos(0).perms(j).fijoD Then
+                                PermisListView.Items(j).SubItems(2).ForeColor = Color.DarkGray
+                            Else
+                                PermisListView.Items(j).SubItems(2).ForeColor = Color.Black
+                            End If
+
                         Else
+                            PermisListView.Items(j).SubItems(2).Text = Chr(168)
                             PermisListView.Items(j).SubItems(2).ForeColor = Color.Black
                         End If
-
-                    Else
-                        PermisListView.Items(j).SubItems(2).Text = Chr(168)
-                        PermisListView.Items(j).SubItems(2).ForeColor = Color.Black
-                    End If
-                Next
+                    Next
                 End If
                 PrimeraSeguridad = False
                 Me.Cursor = Cursors.Default

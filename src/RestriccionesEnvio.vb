@@ -370,19 +370,19 @@ Public Class RestriccionesEnvio
                             cadena = cadena + vbCrLf + "Error: el tamaño del mensaje de salida no es válido: " + Me.sendKBtextbox.Text
                             anError = True
                         Else
-                        cadena = cadena + vbCrLf + "Establecer el tamaño máximo del mensaje en KB como: " + vbCrLf + CStr(tamaño)
-                        Try
-                            MailClass.SetSendingMessageSize(Usuario, tamaño)
-                        Catch ex As Exception When tamaño = ""
-                            MsgBox("Error al establecer el tamaño de los mensajes de salida, el tamaño no puede ser vacio " + ex.Message)
-                            cadena = cadena + vbCrLf + "Error: al establecer el tamaño de los mensajes de salida, el tamaño no puede ser vacio " + ex.Message
-                            anError = True
+                            cadena = cadena + vbCrLf + "Establecer el tamaño máximo del mensaje en KB como: " + vbCrLf + CStr(tamaño)
+                            Try
+                                MailClass.SetSendingMessageSize(Usuario, tamaño)
+                            Catch ex As Exception When tamaño = ""
+                                MsgBox("Error al establecer el tamaño de los mensajes de salida, el tamaño no puede ser vacio " + ex.Message)
+                                cadena = cadena + vbCrLf + "Error: al establecer el tamaño de los mensajes de salida, el tamaño no puede ser vacio " + ex.Message
+                                anError = True
 
-                        Catch ex As Exception
-                            MsgBox("Error al establecer el tamaño de los mensajes de salida " + ex.Message)
-                            cadena = cadena + vbCrLf + "Error: al establecer el tamaño de los mensajes de salida " + ex.Message
-                            anError = True
-                        End Try
+                            Catch ex As Exception
+                                MsgBox("Error al establecer el tamaño de los mensajes de salida " + ex.Message)
+                                cadena = cadena + vbCrLf + "Error: al establecer el tamaño de los mensajes de salida " + ex.Message
+                                anError = True
+                            End Try
                         End If
 
                     Else

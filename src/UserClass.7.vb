@@ -230,55 +230,55 @@ Partial Public Class UserClass
         state.StartImpersonation(adminLogon, userDNSDomain, adminPassword)
         Try
 
-        user.Username = adminLogon
-        user.Password = adminPassword
+            user.Username = adminLogon
+            user.Password = adminPassword
 
-        user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
-
-
-
-        Dim CHANGE_PASSWORD_GUID As Guid
-        ' This GUID identifies the User-Change-Password extended right. It must match the GUID in
-        ' ChangePasswordDenied and AllowPasswordDenied.
-        CHANGE_PASSWORD_GUID = New Guid("{AB721A53-1E2F-11D0-9819-00AA0040529B}")
-        Dim aclSettings As ActiveDirectorySecurity = user.ObjectSecurity
-        Dim everyoneSID As New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)
-        Dim selfSID As New SecurityIdentifier(WellKnownSidType.SelfSid, Nothing)
-        Dim allowMeChangeMyPasswordRule As ActiveDirectoryAccessRule = _
-            New ActiveDirectoryAccessRule(everyoneSID, ActiveDirectoryRights.ExtendedRight, _
-            AccessControlType.Allow, CHANGE_PASSWORD_GUID)
-
-        Dim denyMeChangeMyPasswordRule As ActiveDirectoryAccessRule = _
-            New ActiveDirectoryAccessRule(everyoneSID, ActiveDirectoryRights.ExtendedRight, _
-            AccessControlType.Deny, CHANGE_PASSWORD_GUID)
-
-        Dim allowOtherChangeMyPasswordRule As ActiveDirectoryAccessRule = _
-            New ActiveDirectoryAccessRule(selfSID, ActiveDirectoryRights.ExtendedRight, _
-            AccessControlType.Allow, CHANGE_PASSWORD_GUID)
+            user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
-        Dim denyOtherChangeMyPasswordRule As ActiveDirectoryAccessRule = _
-            New ActiveDirectoryAccessRule(selfSID, ActiveDirectoryRights.ExtendedRight, _
-            AccessControlType.Deny, CHANGE_PASSWORD_GUID)
+
+            Dim CHANGE_PASSWORD_GUID As Guid
+            ' This GUID identifies the User-Change-Password extended right. It must match the GUID in
+            ' ChangePasswordDenied and AllowPasswordDenied.
+            CHANGE_PASSWORD_GUID = New Guid("{AB721A53-1E2F-11D0-9819-00AA0040529B}")
+            Dim aclSettings As ActiveDirectorySecurity = user.ObjectSecurity
+            Dim everyoneSID As New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)
+            Dim selfSID As New SecurityIdentifier(WellKnownSidType.SelfSid, Nothing)
+            Dim allowMeChangeMyPasswordRule As ActiveDirectoryAccessRule = _
+                New ActiveDirectoryAccessRule(everyoneSID, ActiveDirectoryRights.ExtendedRight, _
+                AccessControlType.Allow, CHANGE_PASSWORD_GUID)
+
+            Dim denyMeChangeMyPasswordRule As ActiveDirectoryAccessRule = _
+                New ActiveDirectoryAccessRule(everyoneSID, ActiveDirectoryRights.ExtendedRight, _
+                AccessControlType.Deny, CHANGE_PASSWORD_GUID)
+
+            Dim allowOtherChangeMyPasswordRule As ActiveDirectoryAccessRule = _
+                New ActiveDirectoryAccessRule(selfSID, ActiveDirectoryRights.ExtendedRight, _
+                AccessControlType.Allow, CHANGE_PASSWORD_GUID)
 
 
-        ' RemoveAccessRuleSpecific removes only a rule that matches exactly, so other rules for
-        ' these trustees stay.
-        aclSettings.RemoveAccessRuleSpecific(allowMeChangeMyPasswordRule)
-        aclSettings.AddAccessRule(denyMeChangeMyPasswordRule)
+            Dim denyOtherChangeMyPasswordRule As ActiveDirectoryAccessRule = _
+                New ActiveDirectoryAccessRule(selfSID, ActiveDirectoryRights.ExtendedRight, _
+                AccessControlType.Deny, CHANGE_PASSWORD_GUID)
 
-        aclSettings.RemoveAccessRuleSpecific(allowOtherChangeMyPasswordRule)
-        aclSettings.AddAccessRule(denyOtherChangeMyPasswordRule)
 
-        Try
-            ' The ACL edits above change only the local copy from ObjectSecurity. They reach the
-            ' directory only here.
-            user.CommitChanges()
-        Catch ex As System.UnauthorizedAccessException
-            MsgBox("Error al no permitir que el usuario pueda actualizar el password, No posees permisos para realizar esta acción " & ex.Message)
-        Catch ex As System.Data.ConstraintException
-            MsgBox("Error al no permitir que el usuario pueda actualizar el password, Esta acción infringe una restricción " & ex.Message)
-        End Try
+            ' RemoveAccessRuleSpecific removes only a rule that matches exactly, so other rules for
+            ' these trustees stay.
+            aclSettings.RemoveAccessRuleSpecific(allowMeChangeMyPasswordRule)
+            aclSettings.AddAccessRule(denyMeChangeMyPasswordRule)
+
+            aclSettings.RemoveAccessRuleSpecific(allowOtherChangeMyPasswordRule)
+            aclSettings.AddAccessRule(denyOtherChangeMyPasswordRule)
+
+            Try
+                ' The ACL edits above change only the local copy from ObjectSecurity. They reach the
+                ' directory only here.
+                user.CommitChanges()
+            Catch ex As System.UnauthorizedAccessException
+                MsgBox("Error al no permitir que el usuario pueda actualizar el password, No posees permisos para realizar esta acción " & ex.Message)
+            Catch ex As System.Data.ConstraintException
+                MsgBox("Error al no permitir que el usuario pueda actualizar el password, Esta acción infringe una restricción " & ex.Message)
+            End Try
 
         Finally
             state.EndImpersonation()
@@ -546,46 +546,46 @@ Partial Public Class UserClass
         state.StartImpersonation(adminLogon, userDNSDomain, adminPassword)
         Try
 
-        user.Username = adminLogon
+            user.Username = adminLogon
 
-        user.Password = adminPassword
-
-
-        user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
+            user.Password = adminPassword
 
 
-        Dim CHANGE_PASSWORD_GUID As Guid
-        CHANGE_PASSWORD_GUID = New Guid("{AB721A53-1E2F-11D0-9819-00AA0040529B}")
-        Dim aclSettings As ActiveDirectorySecurity = user.ObjectSecurity
-        Dim everyoneSID As New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)
-        Dim selfSID As New SecurityIdentifier(WellKnownSidType.SelfSid, Nothing)
-        Dim allowMeChangeMyPasswordRule As ActiveDirectoryAccessRule = _
-            New ActiveDirectoryAccessRule(everyoneSID, ActiveDirectoryRights.ExtendedRight, _
-            AccessControlType.Allow, CHANGE_PASSWORD_GUID)
-
-        Dim denyMeChangeMyPasswordRule As ActiveDirectoryAccessRule = _
-            New ActiveDirectoryAccessRule(everyoneSID, ActiveDirectoryRights.ExtendedRight, _
-            AccessControlType.Deny, CHANGE_PASSWORD_GUID)
-
-        Dim denyOtherChangeMyPasswordRule As ActiveDirectoryAccessRule = _
-           New ActiveDirectoryAccessRule(selfSID, ActiveDirectoryRights.ExtendedRight, _
-           AccessControlType.Deny, CHANGE_PASSWORD_GUID)
+            user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
-        Dim allowOtherChangeMyPasswordRule As ActiveDirectoryAccessRule = _
-            New ActiveDirectoryAccessRule(selfSID, ActiveDirectoryRights.ExtendedRight, _
-            AccessControlType.Allow, CHANGE_PASSWORD_GUID)
+            Dim CHANGE_PASSWORD_GUID As Guid
+            CHANGE_PASSWORD_GUID = New Guid("{AB721A53-1E2F-11D0-9819-00AA0040529B}")
+            Dim aclSettings As ActiveDirectorySecurity = user.ObjectSecurity
+            Dim everyoneSID As New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)
+            Dim selfSID As New SecurityIdentifier(WellKnownSidType.SelfSid, Nothing)
+            Dim allowMeChangeMyPasswordRule As ActiveDirectoryAccessRule = _
+                New ActiveDirectoryAccessRule(everyoneSID, ActiveDirectoryRights.ExtendedRight, _
+                AccessControlType.Allow, CHANGE_PASSWORD_GUID)
+
+            Dim denyMeChangeMyPasswordRule As ActiveDirectoryAccessRule = _
+                New ActiveDirectoryAccessRule(everyoneSID, ActiveDirectoryRights.ExtendedRight, _
+                AccessControlType.Deny, CHANGE_PASSWORD_GUID)
+
+            Dim denyOtherChangeMyPasswordRule As ActiveDirectoryAccessRule = _
+               New ActiveDirectoryAccessRule(selfSID, ActiveDirectoryRights.ExtendedRight, _
+               AccessControlType.Deny, CHANGE_PASSWORD_GUID)
 
 
-        aclSettings.RemoveAccessRuleSpecific(denyMeChangeMyPasswordRule)
-        aclSettings.AddAccessRule(allowMeChangeMyPasswordRule)
+            Dim allowOtherChangeMyPasswordRule As ActiveDirectoryAccessRule = _
+                New ActiveDirectoryAccessRule(selfSID, ActiveDirectoryRights.ExtendedRight, _
+                AccessControlType.Allow, CHANGE_PASSWORD_GUID)
 
-        aclSettings.RemoveAccessRuleSpecific(denyOtherChangeMyPasswordRule)
-        aclSettings.AddAccessRule(allowOtherChangeMyPasswordRule)
 
-        ' No exception is caught here, so a failed commit reaches the caller after EndImpersonation
-        ' has run.
-        user.CommitChanges()
+            aclSettings.RemoveAccessRuleSpecific(denyMeChangeMyPasswordRule)
+            aclSettings.AddAccessRule(allowMeChangeMyPasswordRule)
+
+            aclSettings.RemoveAccessRuleSpecific(denyOtherChangeMyPasswordRule)
+            aclSettings.AddAccessRule(allowOtherChangeMyPasswordRule)
+
+            ' No exception is caught here, so a failed commit reaches the caller after EndImpersonation
+            ' has run.
+            user.CommitChanges()
 
         Finally
             state.EndImpersonation()

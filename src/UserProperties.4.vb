@@ -187,78 +187,78 @@ Partial Public Class UserProperties
             ' c is never assigned, so it stays 0. Only the holder in row 0 of UsersGroupsListView
             ' is queried and stored.
             If UsersGroupsListView.Items.Count > 0 Then
-            Dim c As Integer
-            Dim pp(27) As allowDeny
-            Dim ppp() As Boolean
-            Dim P As Permissions
-            For b = 0 To 27
-                Try
-                    ' The result is read by position: 0 sets allow, 1 sets deny, 2 goes to fijoA
-                    ' and 3 to fijoD.
-                    ppp = MailClass.GetAcePermissionUserNT(UsersGroupsListView.Items(c).Text, DN, PermisListView.Items(b).SubItems(0).Text)
-                    pp(b).fijoA = ppp(2)
-                    pp(b).fijoD = ppp(3)
-                    If ppp(0) Then
-                        pp(b).allow = True
-                    Else
-                        pp(b).allow = False
-                    End If
-                    If ppp(1) Then
-                        pp(b).deny = True
-                        ' Continue For skips the reset below, so deny stays True.
-                        Continue For
-                    End If
-                    pp(b).deny = False
-                Catch ex As Exception
-                    MsgBox("Error al obtener el permiso " & PermisListView.Items(b).SubItems(0).Text & "sobre el usuario " & DN & " de " & UsersGroupsListView.Items(c).Text & ex.Message)
-                    GeneralPanel.Visible = False
-                    SecurityPanel.Dock = DockStyle.Fill
-                    AccountPanel.Visible = False
-                    ProfilePanel.Visible = False
-                    ExchGneralPanel.Visible = False
-                    EchMailPanel.Visible = False
-                    EchGenFeaturesPanel.Visible = False
-                    ExchAdvFeaturesPanel.Visible = False
-                    ObjectPanel.Visible = False
-                    MemberOfPanel.Visible = False
-                    SecurityPanel.Visible = True
-                End Try
-            Next
+                Dim c As Integer
+                Dim pp(27) As allowDeny
+                Dim ppp() As Boolean
+                Dim P As Permissions
+                For b = 0 To 27
+                    Try
+                        ' The result is read by position: 0 sets allow, 1 sets deny, 2 goes to fijoA
+                        ' and 3 to fijoD.
+                        ppp = MailClass.GetAcePermissionUserNT(UsersGroupsListView.Items(c).Text, DN, PermisListView.Items(b).SubItems(0).Text)
+                        pp(b).fijoA = ppp(2)
+                        pp(b).fijoD = ppp(3)
+                        If ppp(0) Then
+                            pp(b).allow = True
+                        Else
+                            pp(b).allow = False
+                        End If
+                        If ppp(1) Then
+                            pp(b).deny = True
+                            ' Continue For skips the reset below, so deny stays True.
+                            Continue For
+                        End If
+                        pp(b).deny = False
+                    Catch ex As Exception
+                        MsgBox("Error al obtener el permiso " & PermisListView.Items(b).SubItems(0).Text & "sobre el usuario " & DN & " de " & UsersGroupsListView.Items(c).Text & ex.Message)
+                        GeneralPanel.Visible = False
+                        SecurityPanel.Dock = DockStyle.Fill
+                        AccountPanel.Visible = False
+                        ProfilePanel.Visible = False
+                        ExchGneralPanel.Visible = False
+                        EchMailPanel.Visible = False
+                        EchGenFeaturesPanel.Visible = False
+                        ExchAdvFeaturesPanel.Visible = False
+                        ObjectPanel.Visible = False
+                        MemberOfPanel.Visible = False
+                        SecurityPanel.Visible = True
+                    End Try
+                Next
 
-            ' This is one Permissions entry for the queried holder. modificado starts False
-            ' because nothing has been edited yet.
-            P.perms = pp
-            P.modificado = False
-            P.usuario = UsersGroupsListView.Items(c).Text
-            TodosPermisos.Add(P)
-            UGNameLabel.Text = TodosPermisos(0).usuario
-            For b = 0 To 27
-                ' A granted right shows the Chr(254) glyph, in dark gray when fijoA is set and
-                ' black otherwise. A right that is not granted shows Chr(168) in black. The deny
-                ' column below follows the same rule with fijoD.
-                If TodosPermisos(0).perms(b).allow Then
-                    PermisListView.Items(b).SubItems(1).Text = Chr(254)
-                    If TodosPermisos(0).perms(b).fijoA Then
-                        PermisListView.Items(b).SubItems(1).ForeColor = System.Drawing.Color.DarkGray
+                ' This is one Permissions entry for the queried holder. modificado starts False
+                ' because nothing has been edited yet.
+                P.perms = pp
+                P.modificado = False
+                P.usuario = UsersGroupsListView.Items(c).Text
+                TodosPermisos.Add(P)
+                UGNameLabel.Text = TodosPermisos(0).usuario
+                For b = 0 To 27
+                    ' A granted right shows the Chr(254) glyph, in dark gray when fijoA is set and
+                    ' black otherwise. A right that is not granted shows Chr(168) in black. The deny
+                    ' column below follows the same rule with fijoD.
+                    If TodosPermisos(0).perms(b).allow Then
+                        PermisListView.Items(b).SubItems(1).Text = Chr(254)
+                        If TodosPermisos(0).perms(b).fijoA Then
+                            PermisListView.Items(b).SubItems(1).ForeColor = System.Drawing.Color.DarkGray
+                        Else
+                            PermisListView.Items(b).SubItems(1).ForeColor = System.Drawing.Color.Black
+                        End If
                     Else
+                        PermisListView.Items(b).SubItems(1).Text = Chr(168)
                         PermisListView.Items(b).SubItems(1).ForeColor = System.Drawing.Color.Black
                     End If
-                Else
-                    PermisListView.Items(b).SubItems(1).Text = Chr(168)
-                    PermisListView.Items(b).SubItems(1).ForeColor = System.Drawing.Color.Black
-                End If
-                If TodosPermisos(0).perms(b).deny Then
-                    PermisListView.Items(b).SubItems(2).Text = Chr(254)
-                    If TodosPermisos(0).perms(b).fijoD Then
-                        PermisListView.Items(b).SubItems(2).ForeColor = System.Drawing.Color.DarkGray
+                    If TodosPermisos(0).perms(b).deny Then
+                        PermisListView.Items(b).SubItems(2).Text = Chr(254)
+                        If TodosPermisos(0).perms(b).fijoD Then
+                            PermisListView.Items(b).SubItems(2).ForeColor = System.Drawing.Color.DarkGray
+                        Else
+                            PermisListView.Items(b).SubItems(2).ForeColor = System.Drawing.Color.Black
+                        End If
                     Else
+                        PermisListView.Items(b).SubItems(2).Text = Chr(168)
                         PermisListView.Items(b).SubItems(2).ForeColor = System.Drawing.Color.Black
                     End If
-                Else
-                    PermisListView.Items(b).SubItems(2).Text = Chr(168)
-                    PermisListView.Items(b).SubItems(2).ForeColor = System.Drawing.Color.Black
-                End If
-            Next
+                Next
             End If
             primera = False
             PrimeraSeguridad = False

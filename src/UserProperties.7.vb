@@ -421,30 +421,30 @@ Partial Public Class UserProperties
             If TodosPermisos.Count > 0 Then
                 UGNameLabel.Text = TodosPermisos(0).usuario
 
-            For i = 0 To 27
-                If TodosPermisos(0).perms(i).allow Then
-                    PermisListView.Items(i).SubItems(1).Text = Chr(254)
-                    If TodosPermisos(0).perms(i).fijoA Then
-                        PermisListView.Items(i).SubItems(1).ForeColor = Color.DarkGray
+                For i = 0 To 27
+                    If TodosPermisos(0).perms(i).allow Then
+                        PermisListView.Items(i).SubItems(1).Text = Chr(254)
+                        If TodosPermisos(0).perms(i).fijoA Then
+                            PermisListView.Items(i).SubItems(1).ForeColor = Color.DarkGray
+                        Else
+                            PermisListView.Items(i).SubItems(1).ForeColor = Color.Black
+                        End If
                     Else
+                        PermisListView.Items(i).SubItems(1).Text = Chr(168)
                         PermisListView.Items(i).SubItems(1).ForeColor = Color.Black
                     End If
-                Else
-                    PermisListView.Items(i).SubItems(1).Text = Chr(168)
-                    PermisListView.Items(i).SubItems(1).ForeColor = Color.Black
-                End If
-                If TodosPermisos(0).perms(i).deny Then
-                    PermisListView.Items(i).SubItems(2).Text = Chr(254)
-                    If TodosPermisos(0).perms(i).fijoD Then
-                        PermisListView.Items(i).SubItems(2).ForeColor = Color.DarkGray
+                    If TodosPermisos(0).perms(i).deny Then
+                        PermisListView.Items(i).SubItems(2).Text = Chr(254)
+                        If TodosPermisos(0).perms(i).fijoD Then
+                            PermisListView.Items(i).SubItems(2).ForeColor = Color.DarkGray
+                        Else
+                            PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
+                        End If
                     Else
+                        PermisListView.Items(i).SubItems(2).Text = Chr(168)
                         PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
                     End If
-                Else
-                    PermisListView.Items(i).SubItems(2).Text = Chr(168)
-                    PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
-                End If
-            Next
+                Next
             End If
             AcceptButton.Enabled = True
             ApplyButton.Enabled = True
