@@ -44,7 +44,7 @@ Public Class WMIClass
             ' The moniker carries no credentials, so this query runs as the account running the
             ' tool, not as the stored admin logon.
             Dim objWMI = GetObject("winmgmts:{impersonationLevel=impersonate}!\\" & computer & "\root\cimv2")
-            Dim colItems = objWMI.ExecQuery("Select * from Win32_LogonSession Where LogonType = 0")
+            Dim colItems = objWMI.ExecQuery("Select * from Win32_LogonSession Where LogonType = 2")
             Dim objItem
             Dim colItems2
             Dim objItem2
@@ -94,35 +94,38 @@ Public Class WMIClass
             imp.StartImpersonation([Settings].adminLogon.Split("\")(1), [Settings].userDNSDomain, [Settings].adminPassword)
             Dim direct As String
             direct = dir
-            ' Impersonation starts before this test because Directory.Exists reports False for a
-            ' path the caller cannot read. Checking first as the current user could wrongly skip a
-            ' folder the admin can reach.
-            If (IO.Directory.Exists(direct)) Then
-                Dim fs, f
-                fs = CreateObject("Scripting.FileSystemObject")
-                f = fs.GetFolder(direct)
-                ' A folder whose FileSystemObject attribute value is above 21 is refused as a
-                ' system folder. deleteFolderArbol, renameFolder, editableFolder and
-                ' SFolderelements3 use the same threshold, so change them together.
-                If f.Attributes > 21 Then
-                    MsgBox("No se pueden modificar las carpertas de sistema")
-                Else
-                    Try
-                        ' CreateDirectory builds every missing level, so a nombre that holds
-                        ' backslashes creates nested folders here too.
-                        IO.Directory.CreateDirectory(direct & "\" & nombre)
-                    Catch ex As AccessViolationException
-                        MsgBox("Error al crear la nueva carpeta, no tiene permisos para crear carpetas " & ex.Message)
-                    Catch ex As ArgumentNullException
-                        MsgBox("Error al crear la nueva carpeta, la dirección en la que crear la carpeta no puede contener partes null " & ex.Message)
-                    Catch ex As FormatException
-                        MsgBox("Error al crear la nueva carpeta, el formato de la dirección en la que crear la carpeta no es válido " & ex.Message)
-                    Catch ex As Data.DuplicateNameException
-                        MsgBox("Error al crear la nueva carpeta, ya existe una carpeta con ese nombre " & ex.Message)
-                    End Try
+            Try
+                ' Impersonation starts before this test because Directory.Exists reports False for a
+                ' path the caller cannot read. Checking first as the current user could wrongly skip a
+                ' folder the admin can reach.
+                If (IO.Directory.Exists(direct)) Then
+                    Dim fs, f
+                    fs = CreateObject("Scripting.FileSystemObject")
+                    f = fs.GetFolder(direct)
+                    ' A folder whose FileSystemObject attribute value is above 21 is refused as a
+                    ' system folder. deleteFolderArbol, renameFolder, editableFolder and
+                    ' SFolderelements3 use the same threshold, so change them together.
+                    If f.Attributes > 21 Then
+                        MsgBox("No se pueden modificar las carpertas de sistema")
+                    Else
+                        Try
+                            ' CreateDirectory builds every missing level, so a nombre that holds
+                            ' backslashes creates nested folders here too.
+                            IO.Directory.CreateDirectory(direct & "\" & nombre)
+                        Catch ex As AccessViolationException
+                            MsgBox("Error al crear la nueva carpeta, no tiene permisos para crear carpetas " & ex.Message)
+                        Catch ex As ArgumentNullException
+                            MsgBox("Error al crear la nueva carpeta, la dirección en la que crear la carpeta no puede contener partes null " & ex.Message)
+                        Catch ex As FormatException
+                            MsgBox("Error al crear la nueva carpeta, el formato de la dirección en la que crear la carpeta no es válido " & ex.Message)
+                        Catch ex As Data.DuplicateNameException
+                            MsgBox("Error al crear la nueva carpeta, ya existe una carpeta con ese nombre " & ex.Message)
+                        End Try
+                    End If
                 End If
-            End If
-            imp.EndImpersonation()
+            Finally
+                imp.EndImpersonation()
+            End Try
         Catch e As ManagementException
             MessageBox.Show("An error occured while querying for WMI data: " & e.Message)
         End Try
@@ -154,25 +157,28 @@ Public Class WMIClass
             direct = dir
             Dim imp As New Impersonation
             imp.StartImpersonation([Settings].adminLogon.Split("\")(1), [Settings].userDNSDomain, [Settings].adminPassword)
-            If (IO.Directory.Exists(direct)) Then
-                Dim fs, f
-                fs = CreateObject("Scripting.FileSystemObject")
-                f = fs.GetFolder(direct)
-                If (Not (f.Attributes > 21)) Then
-                    Try
-                        IO.Directory.Delete(direct, True)
-                    Catch ex As AccessViolationException
-                        MsgBox("Error al eliminar la nueva carpeta, no tiene permisos para eliminar carpetas " & ex.Message)
-                    Catch ex As ArgumentNullException
-                        MsgBox("Error al eliminar la nueva carpeta, la dirección de la carpeta no puede contener partes null " & ex.Message)
-                    Catch ex As FormatException
-                        MsgBox("Error al eliminar la nueva carpeta, el formato de la dirección de la carpeta no es válido " & ex.Message)
-                    End Try
-                Else
-                    MsgBox("No se pueden modificar las carpertas de sistema")
+            Try
+                If (IO.Directory.Exists(direct)) Then
+                    Dim fs, f
+                    fs = CreateObject("Scripting.FileSystemObject")
+                    f = fs.GetFolder(direct)
+                    If (Not (f.Attributes > 21)) Then
+                        Try
+                            IO.Directory.Delete(direct, True)
+                        Catch ex As AccessViolationException
+                            MsgBox("Error al eliminar la nueva carpeta, no tiene permisos para eliminar carpetas " & ex.Message)
+                        Catch ex As ArgumentNullException
+                            MsgBox("Error al eliminar la nueva carpeta, la dirección de la carpeta no puede contener partes null " & ex.Message)
+                        Catch ex As FormatException
+                            MsgBox("Error al eliminar la nueva carpeta, el formato de la dirección de la carpeta no es válido " & ex.Message)
+                        End Try
+                    Else
+                        MsgBox("No se pueden modificar las carpertas de sistema")
+                    End If
                 End If
-            End If
-            imp.EndImpersonation()
+            Finally
+                imp.EndImpersonation()
+            End Try
         Catch e As ManagementException
             MessageBox.Show("An error occured while querying for WMI data: " & e.Message)
         End Try
@@ -186,46 +192,49 @@ Public Class WMIClass
         Try
             Dim imp As New Impersonation
             imp.StartImpersonation([Settings].adminLogon.Split("\")(1), [Settings].userDNSDomain, [Settings].adminPassword)
-            Dim Split1 As String()
-            Split1 = dir.Split("\")
-            ' A path of one or two parts is a server or a share, and it is refused. A folder is
-            ' also refused when its last part is the name of an existing share at the server root.
-            ' Or evaluates both sides, so isDirectory runs even for short paths.
-            If (Split1.Length <= 2 Or isDirectory("\\" & Split1(0) & "\" & Split1(Split1.Length - 1))) Then
-                MsgBox("No se pueden renombrar ni los servidores ni los recursos compartidos")
-            Else
-                Dim fs, f
-                fs = CreateObject("Scripting.FileSystemObject")
-                f = fs.GetFolder("\\" & dir)
-                If (Not (f.Attributes > 21)) Then
-                    Dim aux As String
-                    aux = ""
-                    ' The parent path is rebuilt from every part but the last. For
-                    ' "srv\data\docs\a", aux becomes "\srv\data\docs", and the target becomes
-                    ' "\\srv\data\docs\" plus nuevo.
-                    For i As Integer = 0 To Split1.Length - 2
-                        aux = aux & "\" & Split1(i)
-                    Next
-                    Dim actual As String
-                    actual = aux
-                    Try
-                        ' Source and target share the same parent, so Move acts as a rename. It
-                        ' fails when a folder named nuevo already exists there.
-                        IO.Directory.Move("\\" & dir, "\" & actual & "\" & nuevo)
-                    Catch ex As AccessViolationException
-                        MsgBox("Error al renombrar la nueva carpeta, no tiene permisos para renombrar carpetas " & ex.Message)
-                    Catch ex As ArgumentNullException
-                        MsgBox("Error al renombrar la nueva carpeta, la dirección de la carpeta a renombrar no puede contener partes null " & ex.Message)
-                    Catch ex As FormatException
-                        MsgBox("Error al renombrar la nueva carpeta, el formato de la dirección de la carpeta a renombrar no es válido " & ex.Message)
-                    Catch ex As Data.DuplicateNameException
-                        MsgBox("Error al renombrar la nueva carpeta, ya existe una carpeta con ese nombre " & ex.Message)
-                    End Try
+            Try
+                Dim Split1 As String()
+                Split1 = dir.Split("\")
+                ' A path of one or two parts is a server or a share, and it is refused. A folder is
+                ' also refused when its last part is the name of an existing share at the server root.
+                ' Or evaluates both sides, so isDirectory runs even for short paths.
+                If (Split1.Length <= 2 Or isDirectory("\\" & Split1(0) & "\" & Split1(Split1.Length - 1))) Then
+                    MsgBox("No se pueden renombrar ni los servidores ni los recursos compartidos")
                 Else
-                    MsgBox("No se pueden modificar las carpertas de sistema")
+                    Dim fs, f
+                    fs = CreateObject("Scripting.FileSystemObject")
+                    f = fs.GetFolder("\\" & dir)
+                    If (Not (f.Attributes > 21)) Then
+                        Dim aux As String
+                        aux = ""
+                        ' The parent path is rebuilt from every part but the last. For
+                        ' "srv\data\docs\a", aux becomes "\srv\data\docs", and the target becomes
+                        ' "\\srv\data\docs\" plus nuevo.
+                        For i As Integer = 0 To Split1.Length - 2
+                            aux = aux & "\" & Split1(i)
+                        Next
+                        Dim actual As String
+                        actual = aux
+                        Try
+                            ' Source and target share the same parent, so Move acts as a rename. It
+                            ' fails when a folder named nuevo already exists there.
+                            IO.Directory.Move("\\" & dir, "\" & actual & "\" & nuevo)
+                        Catch ex As AccessViolationException
+                            MsgBox("Error al renombrar la nueva carpeta, no tiene permisos para renombrar carpetas " & ex.Message)
+                        Catch ex As ArgumentNullException
+                            MsgBox("Error al renombrar la nueva carpeta, la dirección de la carpeta a renombrar no puede contener partes null " & ex.Message)
+                        Catch ex As FormatException
+                            MsgBox("Error al renombrar la nueva carpeta, el formato de la dirección de la carpeta a renombrar no es válido " & ex.Message)
+                        Catch ex As Data.DuplicateNameException
+                            MsgBox("Error al renombrar la nueva carpeta, ya existe una carpeta con ese nombre " & ex.Message)
+                        End Try
+                    Else
+                        MsgBox("No se pueden modificar las carpertas de sistema")
+                    End If
                 End If
-            End If
-            imp.EndImpersonation()
+            Finally
+                imp.EndImpersonation()
+            End Try
         Catch e As ManagementException
             MessageBox.Show("An error occured while querying for WMI data: " & e.Message)
         End Try
@@ -278,6 +287,8 @@ Public Class WMIClass
                 MsgBox("Error al renombrar el perfíl, el formato de la dirección o del nuevo nombre no es válida " & ex.Message)
             Catch ex As Data.DuplicateNameException
                 MsgBox("Error al renombrar el perfíl, ya existe un perfíl con ese nombre " & ex.Message)
+            Finally
+                imp.EndImpersonation()
             End Try
         Catch e As ManagementException
             MessageBox.Show("An error occured while querying for WMI data: " & e.Message)
@@ -314,13 +325,17 @@ Public Class WMIClass
             dir = "\\" & computer & "\C$\Documents and Settings\" & name
             ' Only a directory with that name counts as a profile. A file of the same name returns
             ' False, and so does a missing entry.
-            If (IO.Directory.Exists(dir)) Then
-                Return True
-            ElseIf (IO.File.Exists(dir)) Then
-                Return False
-            Else
-                Return False
-            End If
+            Try
+                If (IO.Directory.Exists(dir)) Then
+                    Return True
+                ElseIf (IO.File.Exists(dir)) Then
+                    Return False
+                Else
+                    Return False
+                End If
+            Finally
+                imp.EndImpersonation()
+            End Try
         Catch e As ManagementException
             MessageBox.Show("An error occured while querying for WMI data: " & e.Message)
         End Try
@@ -449,37 +464,52 @@ Public Class WMIClass
                 proxyen = 0
             End If
             Try
-                key2.SetDWORDValue(&H80000001, keyPath, value, proxyen)
+                Dim resultado = key2.SetDWORDValue(&H80000001, keyPath, value, proxyen)
+                If resultado <> 0 Then
+                    MsgBox("Error al establecer el estado(habilitado/deshabilitado) de Internet Explorer, código de error " & resultado)
+                End If
             Catch ex As AccessViolationException
                 MsgBox("Error al establecer el estado(habilitado/deshabilitado) de Internet Explorer, no tiene permisos para establecer el estado de internet explorer " & ex.Message)
             Catch ex As ArgumentNullException
                 MsgBox("Error al establecer el estado(habilitado/deshabilitado) de Internet Explorer, no puede haber argumentos nulos " & ex.Message)
             Catch ex As FormatException
                 MsgBox("Error al establecer el estado(habilitado/deshabilitado) de Internet Explorer, uno o varios argumentos no están en el formato adecuado " & ex.Message)
+            Catch ex As Exception
+                MsgBox("Error al establecer el estado(habilitado/deshabilitado) de Internet Explorer " & ex.Message)
             End Try
             value = "ProxyServer" 'Indica la dirección del proxy 
             Dim direccion = proxy
             Try
                 ' proxy and exceptions are written exactly as given. An empty string is stored as
                 ' an empty value, not as a deletion.
-                key2.SetStringValue(&H80000001, keyPath, value, direccion)
+                Dim resultado = key2.SetStringValue(&H80000001, keyPath, value, direccion)
+                If resultado <> 0 Then
+                    MsgBox("Error al establecer el proxy para Internet Explorer, código de error " & resultado)
+                End If
             Catch ex As AccessViolationException
                 MsgBox("Error al establecer el proxy para Internet Explorer, no tiene permisos para establecer el proxy para internet explorer " & ex.Message)
             Catch ex As ArgumentNullException
                 MsgBox("Error al establecer el proxy para Internet Explorer, no puede haber argumentos nulos " & ex.Message)
             Catch ex As FormatException
                 MsgBox("Error al establecer el proxy para Internet Explorer uno o varios argumentos no están en el formato adecuado " & ex.Message)
+            Catch ex As Exception
+                MsgBox("Error al establecer el proxy para Internet Explorer " & ex.Message)
             End Try
             value = "ProxyOverride" 'Indica las excepciones para las que no se usa el proxy
             Dim excepciones = exceptions
             Try
-                key2.SetStringValue(&H80000001, keyPath, value, excepciones)
+                Dim resultado = key2.SetStringValue(&H80000001, keyPath, value, excepciones)
+                If resultado <> 0 Then
+                    MsgBox("Error al establecer las excepciones para Internet Explorer, código de error " & resultado)
+                End If
             Catch ex As AccessViolationException
                 MsgBox("Error al establecer las excepciones para Internet Explorer, no tiene permisos para establecer el proxy para internet explorer " & ex.Message)
             Catch ex As ArgumentNullException
                 MsgBox("Error al establecer las excepciones para Internet Explorer, no puede haber argumentos nulos " & ex.Message)
             Catch ex As FormatException
                 MsgBox("Error al establecer las excepciones para Internet Explorer uno o varios argumentos no están en el formato adecuado " & ex.Message)
+            Catch ex As Exception
+                MsgBox("Error al establecer las excepciones para Internet Explorer " & ex.Message)
             End Try
         Catch ex As Exception
             MessageBox.Show("Nombre de máquina no válido: " & ex.Message)
@@ -539,9 +569,9 @@ Public Class WMIClass
             MsgBox("Error al obtener los permisos,  acceder a al ubicación física del dato en el large integer " & ex.Message)
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
+        Finally
+            imp.EndImpersonation()
         End Try
-
-        imp.EndImpersonation()
 
         Return permisos_generales
     End Function
@@ -568,7 +598,7 @@ Public Class WMIClass
 
             For Each aRule In rules
                 fsarX = CType(aRule, System.Security.AccessControl.FileSystemAccessRule)
-                MsgBox(fsarX.InheritanceFlags & "Container: " & System.Security.AccessControl.InheritanceFlags.ContainerInherit & "Object: " & System.Security.AccessControl.InheritanceFlags.ObjectInherit)
+                System.Diagnostics.Debug.WriteLine(fsarX.InheritanceFlags & "Container: " & System.Security.AccessControl.InheritanceFlags.ContainerInherit & "Object: " & System.Security.AccessControl.InheritanceFlags.ObjectInherit)
                 ' Unlike getElementsP, an identity is listed only when it holds at least one
                 ' inherited rule. Identities with only explicit rules are left out.
                 If permisos_generales.Contains(fsarX.IdentityReference.Value) = False AndAlso fsarX.IsInherited Then 'Para que no aparezcan repetidos
@@ -764,77 +794,80 @@ Public Class WMIClass
     Public Shared Function AddPermission(ByVal carpeta As String, ByVal user As String, ByVal permis As String, ByVal tipo As String)
         Dim imp As New Impersonation
         imp.StartImpersonation([Settings].adminLogon.Split("\")(1), [Settings].userDNSDomain, [Settings].adminPassword)
-        ' These two calls sit outside the Try, so a folder that cannot be opened raises to the
-        ' caller before any rule is built. Edits to dirSecurity change nothing on disk until
-        ' SetAccessControl writes them back.
-        Dim dirInfo = New System.IO.DirectoryInfo(carpeta)
-        Dim dirSecurity = dirInfo.GetAccessControl()
+        ' These two calls sit outside the Try that builds the rule, so a folder that cannot be
+        ' opened raises to the caller before any rule is built. Edits to dirSecurity change
+        ' nothing on disk until SetAccessControl writes them back.
         Try
-            'Crear ACL nuevo sobre la carpeta con herencia a contenedores y objetos
-            If permis = "Control total" Then
-                ' Only the exact text "allow" gives an Allow rule. Every other value of tipo
-                ' produces a Deny rule, and the same holds for every label below.
-                If tipo = "allow" Then
-                    ' AddAccessRule merges with an existing explicit rule of the same identity,
-                    ' type and flags instead of adding a second one. Adding Write to a user who
-                    ' already holds Read leaves one Allow rule with both.
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+            Dim dirInfo = New System.IO.DirectoryInfo(carpeta)
+            Dim dirSecurity = dirInfo.GetAccessControl()
+            Try
+                'Crear ACL nuevo sobre la carpeta con herencia a contenedores y objetos
+                If permis = "Control total" Then
+                    ' Only the exact text "allow" gives an Allow rule. Every other value of tipo
+                    ' produces a Deny rule, and the same holds for every label below.
+                    If tipo = "allow" Then
+                        ' AddAccessRule merges with an existing explicit rule of the same identity,
+                        ' type and flags instead of adding a second one. Adding Write to a user who
+                        ' already holds Read leaves one Allow rule with both.
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
-                End If
-            ElseIf permis = "Modificar" Then
-                If tipo = "allow" Then
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+                    End If
+                ElseIf permis = "Modificar" Then
+                    If tipo = "allow" Then
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
-                End If
-            ElseIf permis = "Lectura y ejecución" Then
-                If tipo = "allow" Then
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+                    End If
+                ElseIf permis = "Lectura y ejecución" Then
+                    If tipo = "allow" Then
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
-                End If
-            ElseIf permis = "Mostrar el contenido de la carpeta" Then
-                If tipo = "allow" Then
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadData, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadData, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+                    End If
+                ElseIf permis = "Mostrar el contenido de la carpeta" Then
+                    If tipo = "allow" Then
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadData, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadData, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
-                End If
-            ElseIf permis = "Leer" Then
-                If tipo = "allow" Then
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Read, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Read, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+                    End If
+                ElseIf permis = "Leer" Then
+                    If tipo = "allow" Then
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Read, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Read, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
-                End If
-            ElseIf permis = "Escribir" Then
-                If tipo = "allow" Then
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Write, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Write, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+                    End If
+                ElseIf permis = "Escribir" Then
+                    If tipo = "allow" Then
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Write, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Write, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
+                    End If
                 End If
-            End If
-        Catch e As AccessViolationException
-            MsgBox("Error al crear un permiso sobre la carpeta " & e.Message)
-        Catch e As Data.ConstraintException
-            MsgBox("Error, al crear un permiso sobre la carpeta se viola una restricción " & e.Message)
+            Catch e As AccessViolationException
+                MsgBox("Error al crear un permiso sobre la carpeta " & e.Message)
+            Catch e As Data.ConstraintException
+                MsgBox("Error, al crear un permiso sobre la carpeta se viola una restricción " & e.Message)
+            End Try
+            'Aplicar el objeto DirectorySecurity al DirectoryInfo
+            Try
+                ' Only this write makes the change take effect. It also runs when permis matched no
+                ' label, and then the unchanged descriptor is written back.
+                dirInfo.SetAccessControl(dirSecurity)
+            Catch ex As AccessViolationException
+                MsgBox("No se poseen permisos para añadir permisos a la carpeta " & ex.Message)
+            Catch e As Data.ConstraintException
+                MsgBox("Error, Al conceder el permiso sobre la carpeta se viola una restricción " & e.Message)
+            End Try
+        Finally
+            imp.EndImpersonation()
         End Try
-        'Aplicar el objeto DirectorySecurity al DirectoryInfo
-        Try
-            ' Only this write makes the change take effect. It also runs when permis matched no
-            ' label, and then the unchanged descriptor is written back.
-            dirInfo.SetAccessControl(dirSecurity)
-        Catch ex As AccessViolationException
-            MsgBox("No se poseen permisos para añadir permisos a la carpeta " & ex.Message)
-        Catch e As Data.ConstraintException
-            MsgBox("Error, Al conceder el permiso sobre la carpeta se viola una restricción " & e.Message)
-        End Try
-        imp.EndImpersonation()
     End Function
     ''' <summary>
     ''' Removes the chosen right, for the given Allow or Deny type, from user's explicit rule. The
@@ -977,6 +1010,8 @@ Public Class WMIClass
                     dSec.RemoveAccessRule(fsarX)
                 End If
             Next
+            dSec.SetAccessRuleProtection(True, False)
+            dirInfo.SetAccessControl(dSec)
         Catch ex1 As FormatException
             MsgBox("Error de formato al obtener los permisos sobre " & carpeta & ex1.Message)
         Catch ex As AccessViolationException

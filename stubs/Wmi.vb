@@ -36,8 +36,8 @@ Namespace WbemScripting
 
     Public Class Win32_LogonSession
         Public ReadOnly Property LogonId As String = Process.GetCurrentProcess().SessionId.ToString()
-        ''' <summary>0 (the system account) when the program runs as root, else 2 (interactive).</summary>
-        Public ReadOnly Property LogonType As Integer = If(Environment.UserName = "root", 0, 2)
+        ''' <summary>2 (interactive): the program runs on a desktop a person signed in to.</summary>
+        Public ReadOnly Property LogonType As Integer = 2
     End Class
 
     Public Class Win32_Account
