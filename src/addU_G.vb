@@ -130,6 +130,7 @@ Public Class Añadir
         Dim itemDetail As ListViewItem
         Dim selectedItems As ListView.SelectedListViewItemCollection
         selectedItems = Me.ResultsListView.SelectedItems
+        seleccionado = -1
         For Each itemDetail In selectedItems
             ' MultiSelect is off, so there is at most one selected item.
             seleccionado = itemDetail.Index()
@@ -146,7 +147,7 @@ Public Class Añadir
                 usuario = ResultsListView.Items(seleccionado).SubItems(0).Text
             ElseIf ResultsListView.Items(seleccionado).SubItems(1).Text = "user" Then
                 Dim separar() As String = ResultsListView.Items(seleccionado).SubItems(0).Text.Split(CChar("("))
-                Dim busca() As String = separar(1).Split(CChar("@"))
+                Dim busca() As String = separar(separar.Length - 1).Split(CChar("@"))
                 usuario = busca(0)
             Else
                 Dim separar() As String = ResultsListView.Items(seleccionado).SubItems(0).Text.Split(CChar("("))
