@@ -61,59 +61,63 @@ Public Class AdminTool
         Dim externalAddressSufixCifrado As String
         Dim ExternalAddressSufix As String
 
-        Do While stream.AtEndOfStream <> True
-            valor = stream.ReadLine
-            ' Each line must be "key:value". Only the text between the first and second colon is
-            ' used as the value, and a line without a colon raises an index error.
-            arrayVar = Split(valor, ":")
-            var = arrayVar(0)
+        Try
+            Do While stream.AtEndOfStream <> True
+                valor = stream.ReadLine
+                If Len(Trim(valor)) = 0 Then Continue Do
+                ' Each line must be "key:value". Only the text between the first and second colon is
+                ' used as the value, and a line without a colon raises an index error.
+                arrayVar = Split(valor, ":")
+                var = arrayVar(0)
 
-            'En cada iteraccion cojo el par valor:variable (ej. Usuario:client)
-            valorEncriptado = arrayVar(1)
-            ' Keys match without regard to case and unknown keys are ignored. If a key repeats,
-            ' the later line wins.
-            Select Case UCase(var)
-                Case "USUARIO"
-                    username = valorEncriptado
-                    ' Each value is stored encrypted and is decrypted before it goes into the
-                    ' settings.
-                    adminLogon = EncriptClass.DesEncripta(username)
-                    My.Settings.adminLogon = adminLogon
+                'En cada iteraccion cojo el par valor:variable (ej. Usuario:client)
+                valorEncriptado = arrayVar(1)
+                ' Keys match without regard to case and unknown keys are ignored. If a key repeats,
+                ' the later line wins.
+                Select Case UCase(var)
+                    Case "USUARIO"
+                        username = valorEncriptado
+                        ' Each value is stored encrypted and is decrypted before it goes into the
+                        ' settings.
+                        adminLogon = EncriptClass.DesEncripta(username)
+                        My.Settings.adminLogon = adminLogon
 
-                Case "PASSWORD"
-                    pass = valorEncriptado
-                    adminPass = EncriptClass.DesEncripta(pass)
-                    My.Settings.adminPassword = adminPass
+                    Case "PASSWORD"
+                        pass = valorEncriptado
+                        adminPass = EncriptClass.DesEncripta(pass)
+                        My.Settings.adminPassword = adminPass
 
-                Case "SERVERNAME"
-                    servername = valorEncriptado
-                    ldapServerName = EncriptClass.DesEncripta(servername)
-                    My.Settings.ldapServerName = ldapServerName
+                    Case "SERVERNAME"
+                        servername = valorEncriptado
+                        ldapServerName = EncriptClass.DesEncripta(servername)
+                        My.Settings.ldapServerName = ldapServerName
 
-                Case "DNSDOMAIN"
-                    dnsdomainpc = valorEncriptado
-                    userDNSDomain = EncriptClass.DesEncripta(dnsdomainpc)
-                    My.Settings.userDNSDomain = userDNSDomain
+                    Case "DNSDOMAIN"
+                        dnsdomainpc = valorEncriptado
+                        userDNSDomain = EncriptClass.DesEncripta(dnsdomainpc)
+                        My.Settings.userDNSDomain = userDNSDomain
 
-                Case "USERDOMAIN"
-                    domain = valorEncriptado
-                    userDomain = EncriptClass.DesEncripta(domain)
-                    My.Settings.userDomain = userDomain
+                    Case "USERDOMAIN"
+                        domain = valorEncriptado
+                        userDomain = EncriptClass.DesEncripta(domain)
+                        My.Settings.userDomain = userDomain
 
-                Case "ADROOT"
-                    adRootCifrado = valorEncriptado
-                    ADRoot = EncriptClass.DesEncripta(adRootCifrado)
-                    My.Settings.ADRoot = ADRoot
+                    Case "ADROOT"
+                        adRootCifrado = valorEncriptado
+                        ADRoot = EncriptClass.DesEncripta(adRootCifrado)
+                        My.Settings.ADRoot = ADRoot
 
-                Case "EXTERNALADDRESSSUFIX"
-                    externalAddressSufixCifrado = valorEncriptado
-                    ExternalAddressSufix = EncriptClass.DesEncripta(externalAddressSufixCifrado)
-                    My.Settings.ExternalAddressSufix = ExternalAddressSufix
+                    Case "EXTERNALADDRESSSUFIX"
+                        externalAddressSufixCifrado = valorEncriptado
+                        ExternalAddressSufix = EncriptClass.DesEncripta(externalAddressSufixCifrado)
+                        My.Settings.ExternalAddressSufix = ExternalAddressSufix
 
-            End Select
-        Loop
+                End Select
+            Loop
 
-        stream.Close()
+        Finally
+            stream.Close()
+        End Try
 
     End Sub
 
