@@ -21,6 +21,7 @@ Public Class recursosCompartidosArbol
         ServerComboBox.Text = ""
         ServerComboBox.Items.Clear()
         TreeView1.Nodes.Clear()
+        ContextMenuStrip1.Enabled = False
         Label2.Text = ""
     End Sub
     'When the form loads the items that have to be ready
@@ -187,6 +188,8 @@ Public Class recursosCompartidosArbol
                             Try
                                 Cursor = Cursors.WaitCursor
                                 WMIClass.createFolderArbol("\\" + TreeView1.SelectedNode.FullPath.ToString(), nombre)
+                                logEntry = logEntry + vbCrLf + "Carpeta creada"
+                                logEntry = logEntry + vbCrLf + "Se ha creado una carpeta dentro de los recursos compartidos del servidor"
                                 Cursor = Cursors.Default
                             Catch ex As Exception When nombre = ""
                                 MsgBox("Error al crear la carpeta, el nombre de la nueva carpeta no puede ser vacío " + ex.Message)
@@ -196,13 +199,11 @@ Public Class recursosCompartidosArbol
                                 logEntry = logEntry + vbCrLf + "Error: al crear la carpeta " + ex.Message
                             End Try
                             Cursor = Cursors.Default
-                            logEntry = logEntry + vbCrLf + "Carpeta creada"
                             index = TreeView1.SelectedNode.Index
                             ' Rebuilds the whole tree from the shares, so the selection, expansion
                             ' and loaded subfolders are all lost.
                             actualizaArbol()
                             Cursor = Cursors.Default
-                            logEntry = logEntry + vbCrLf + "Se ha creado una carpeta dentro de los recursos compartidos del servidor"
                         End If
                     End If
                 End If
@@ -234,6 +235,7 @@ Public Class recursosCompartidosArbol
                         Try
                             ' Rename gets FullPath without the leading "\\".
                             WMIClass.renameFolder(TreeView1.SelectedNode.FullPath.ToString(), nombre)
+                            logEntry = logEntry + vbCrLf + "Nombre de la carpeta cambiado"
                         Catch ex As Exception When nombre = ""
                             MsgBox("Error al renombrar la carpeta, el nombre a asignar a la carpeta no puede ser vacío " + ex.Message)
                             logEntry = logEntry + vbCrLf + "Error: al renombrar la carpeta, el nombre a asignar a la carpeta no puede ser vacío " + ex.Message
@@ -241,7 +243,6 @@ Public Class recursosCompartidosArbol
                             MsgBox("Error al renombrar la carpeta " + ex.Message)
                             logEntry = logEntry + vbCrLf + "Error: al renombrar la carpeta " + ex.Message
                         End Try
-                        logEntry = logEntry + vbCrLf + "Nombre de la carpeta cambiado"
                         actualizaArbol()
                     End If
                 Else
@@ -279,6 +280,7 @@ Public Class recursosCompartidosArbol
                             logEntry = logEntry + vbCrLf + "dirección de la carpeta:\\" + TreeView1.SelectedNode.FullPath.ToString() + vbCrLf + "Eliminando carpeta..."
                             Try
                                 WMIClass.deleteFolderArbol("\\" + TreeView1.SelectedNode.FullPath.ToString())
+                                logEntry = logEntry + vbCrLf + "Carpeta eliminada"
                                 Cursor = Cursors.Default
                             Catch ex As Exception
                                 Cursor = Cursors.Default
@@ -286,7 +288,6 @@ Public Class recursosCompartidosArbol
                                 logEntry = logEntry + vbCrLf + "Error: al eliminar la carpeta " + ex.Message
                             End Try
                             Cursor = Cursors.Default
-                            logEntry = logEntry + vbCrLf + "Carpeta eliminada"
                             actualizaArbol()
                         End If
                     End If
@@ -319,6 +320,7 @@ Public Class recursosCompartidosArbol
                         logEntry = logEntry + vbCrLf + "Nombre nuevo para la carpeta:" + nombre + vbCrLf + "dirección de la carpeta:\\" + TreeView1.SelectedNode.FullPath.ToString() + vbCrLf + "Renombrando carpeta..."
                         Try
                             WMIClass.renameFolder(TreeView1.SelectedNode.FullPath.ToString(), nombre)
+                            logEntry = logEntry + vbCrLf + "Nombre de la carpeta cambiado"
                         Catch ex As Exception When nombre = ""
                             MsgBox("Error al renombrar la carpeta, el nombre a asignar a la carpeta no puede ser vacío " + ex.Message)
                             logEntry = logEntry + vbCrLf + "Error: al renombrar la carpeta, el nombre a asignar a la carpeta no puede ser vacío " + ex.Message
@@ -326,7 +328,6 @@ Public Class recursosCompartidosArbol
                             MsgBox("Error al renombrar la carpeta " + ex.Message)
                             logEntry = logEntry + vbCrLf + "Error: al renombrar la carpeta " + ex.Message
                         End Try
-                        logEntry = logEntry + vbCrLf + "Nombre de la carpeta cambiado"
                         actualizaArbol()
                     End If
                 Else
