@@ -311,8 +311,9 @@ Partial Public Class UserProperties
                 HConnComboBox1.Enabled = False
                 TextBox3.Enabled = False
                 ' If TextBox3 held text, clearing it raises TextBox3_TextChanged, and that handler
-                ' sets HConnectPath to True after the assignment above.
+                ' sets HConnectPath to True, so the flag is cleared again afterwards.
                 TextBox3.Text = ""
+                HConnectPath = False
 
             End If
             AcceptButton.Enabled = True
