@@ -251,15 +251,18 @@ Public Class WMIClass
             imp.StartImpersonation([Settings].adminLogon.Split("\")(1), [Settings].userDNSDomain, [Settings].adminPassword)
             Dim edit As Boolean
             edit = True
-            Dim Split1 As String()
-            Split1 = dir.Split("\")
-            Dim fs, f
-            fs = CreateObject("Scripting.FileSystemObject")
-            f = fs.GetFolder(dir)
-            If f.Attributes > 21 Then
-                edit = False
-            End If
-            imp.EndImpersonation()
+            Try
+                Dim Split1 As String()
+                Split1 = dir.Split("\")
+                Dim fs, f
+                fs = CreateObject("Scripting.FileSystemObject")
+                f = fs.GetFolder(dir)
+                If f.Attributes > 21 Then
+                    edit = False
+                End If
+            Finally
+                imp.EndImpersonation()
+            End Try
             editableFolder = edit
         Catch e As ManagementException
             MessageBox.Show("An error occured while querying for WMI data: " & e.Message)
@@ -349,31 +352,34 @@ Public Class WMIClass
             Dim Folderelements As New List(Of String)
             Dim imp As New Impersonation
             imp.StartImpersonation([Settings].adminLogon.Split("\")(1), [Settings].userDNSDomain, [Settings].adminPassword)
-            Dim Auxiliar As String
-            Dim equipo, compartido As String
-            ' Substring(2) drops the leading \\, so "\\srv\data\docs" gives equipo "srv" and
-            ' compartido "docs". A direccion shorter than two characters throws
-            ' ArgumentOutOfRangeException.
-            Auxiliar = direccion.Substring(2)
-            Dim Split2 As String()
-            Split2 = Auxiliar.Split("\")
-            equipo = Split2(0)
+            Try
+                Dim Auxiliar As String
+                Dim equipo, compartido As String
+                ' Substring(2) drops the leading \\, so "\\srv\data\docs" gives equipo "srv" and
+                ' compartido "docs". A direccion shorter than two characters throws
+                ' ArgumentOutOfRangeException.
+                Auxiliar = direccion.Substring(2)
+                Dim Split2 As String()
+                Split2 = Auxiliar.Split("\")
+                equipo = Split2(0)
 
-            compartido = Split2(Split2.Length - 1)
+                compartido = Split2(Split2.Length - 1)
 
-            Dim fs, f, sub_
-            fs = CreateObject("Scripting.FileSystemObject")
-            f = fs.GetFolder(direccion)
-            If (Not (f.Attributes > 21)) Then
-                sub_ = f.Subfolders
-                If sub_.count > 0 Then
-                    For Each Shared_ In sub_
-                        Dim Address As String = Shared_.Name
-                        Folderelements.Add(Address)
-                    Next Shared_
+                Dim fs, f, sub_
+                fs = CreateObject("Scripting.FileSystemObject")
+                f = fs.GetFolder(direccion)
+                If (Not (f.Attributes > 21)) Then
+                    sub_ = f.Subfolders
+                    If sub_.count > 0 Then
+                        For Each Shared_ In sub_
+                            Dim Address As String = Shared_.Name
+                            Folderelements.Add(Address)
+                        Next Shared_
+                    End If
                 End If
-            End If
-            imp.EndImpersonation()
+            Finally
+                imp.EndImpersonation()
+            End Try
             Return Folderelements 'Y devolvemos esta lista de strings
         Catch e As ManagementException 'En caso de haber errores:
             MessageBox.Show("An error occured while querying for WMI data: " & e.Message)
@@ -622,9 +628,9 @@ Public Class WMIClass
             MsgBox("Error al obtener los permisos,  acceder a al ubicación física del dato en el large integer " & ex.Message)
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
+        Finally
+            imp.EndImpersonation()
         End Try
-
-        imp.EndImpersonation()
 
         Return permisos_generales
     End Function
@@ -780,9 +786,10 @@ Public Class WMIClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
 
+        Finally
+            imp.EndImpersonation()
         End Try
 
-        imp.EndImpersonation()
         Return usuarios
     End Function
     ''' <summary>
@@ -878,69 +885,72 @@ Public Class WMIClass
     Public Shared Function RemovePermission(ByVal carpeta As String, ByVal user As String, ByVal permis As String, ByVal tipo As String)
         Dim imp As New Impersonation
         imp.StartImpersonation([Settings].adminLogon.Split("\")(1), [Settings].userDNSDomain, [Settings].adminPassword)
-        Dim dirInfo = New System.IO.DirectoryInfo(carpeta)
-        Dim dirSecurity = dirInfo.GetAccessControl()
         Try
-            'Eliminar el ACL de la carpeta con herencia a contenedores y objetos
-            If permis = "Control total" Then
-                If tipo = "allow" Then
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+            Dim dirInfo = New System.IO.DirectoryInfo(carpeta)
+            Dim dirSecurity = dirInfo.GetAccessControl()
+            Try
+                'Eliminar el ACL de la carpeta con herencia a contenedores y objetos
+                If permis = "Control total" Then
+                    If tipo = "allow" Then
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
-                End If
-            ElseIf permis = "Modificar" Then
-                If tipo = "allow" Then
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+                    End If
+                ElseIf permis = "Modificar" Then
+                    If tipo = "allow" Then
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
-                End If
-            ElseIf permis = "Lectura y ejecución" Then
-                If tipo = "allow" Then
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+                    End If
+                ElseIf permis = "Lectura y ejecución" Then
+                    If tipo = "allow" Then
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
-                End If
-            ElseIf permis = "Mostrar el contenido de la carpeta" Then
-                If tipo = "allow" Then
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadData, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadData, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+                    End If
+                ElseIf permis = "Mostrar el contenido de la carpeta" Then
+                    If tipo = "allow" Then
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadData, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.ReadData, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
-                End If
-            ElseIf permis = "Leer" Then
-                If tipo = "allow" Then
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Read, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Read, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+                    End If
+                ElseIf permis = "Leer" Then
+                    If tipo = "allow" Then
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Read, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Read, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
-                End If
-            ElseIf permis = "Escribir" Then
-                If tipo = "allow" Then
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Write, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
-                Else
-                    dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Write, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
+                    End If
+                ElseIf permis = "Escribir" Then
+                    If tipo = "allow" Then
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Write, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+                    Else
+                        dirSecurity.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), System.Security.AccessControl.FileSystemRights.Write, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Deny))
 
+                    End If
                 End If
-            End If
-        Catch e As AccessViolationException
-            MsgBox("Error al eliminar un permiso de la lista de permisos sobre la carpeta, se viola una restricción " & e.Message)
-        Catch e As Data.ConstraintException
-            MsgBox("Error, al eliminar un permiso de la lista de permisos sobre la carpeta, error de formato " & e.Message)
+            Catch e As AccessViolationException
+                MsgBox("Error al eliminar un permiso de la lista de permisos sobre la carpeta, se viola una restricción " & e.Message)
+            Catch e As Data.ConstraintException
+                MsgBox("Error, al eliminar un permiso de la lista de permisos sobre la carpeta, error de formato " & e.Message)
+            End Try
+            'Aplicar el objeto DirectorySecurity al DirectoryInfo
+            Try
+                ' Writing back applies the removal. It runs even after a caught error above, and then
+                ' the descriptor is written as it stands.
+                dirInfo.SetAccessControl(dirSecurity)
+            Catch ex As AccessViolationException
+                MsgBox("No se poseen permisos para añadir permisos a la carpeta " & ex.Message)
+            Catch e As Data.ConstraintException
+                MsgBox("Error, Al conceder el permiso sobre la carpeta se viola una restricción " & e.Message)
+            End Try
+        Finally
+            imp.EndImpersonation()
         End Try
-        'Aplicar el objeto DirectorySecurity al DirectoryInfo
-        Try
-            ' Writing back applies the removal. It runs even after a caught error above, and then
-            ' the descriptor is written as it stands.
-            dirInfo.SetAccessControl(dirSecurity)
-        Catch ex As AccessViolationException
-            MsgBox("No se poseen permisos para añadir permisos a la carpeta " & ex.Message)
-        Catch e As Data.ConstraintException
-            MsgBox("Error, Al conceder el permiso sobre la carpeta se viola una restricción " & e.Message)
-        End Try
-        imp.EndImpersonation()
     End Function
     ''' <summary>
     ''' Strips the user's explicit rights by removing, for that user, every rights mask and
@@ -958,37 +968,39 @@ Public Class WMIClass
         Dim fsarX As System.Security.AccessControl.FileSystemAccessRule
         Dim aRule As System.Security.AccessControl.AccessRule
 
-        dirInfo = New System.IO.DirectoryInfo(carpeta)
-        dSec = dirInfo.GetAccessControl
-        ' The rule collection is a separate snapshot, so removals made on dSec inside the loop do
-        ' not change what the loop visits. These three calls sit outside the Try, so an error
-        ' reading the folder's rules reaches the caller.
-        rules = dSec.GetAccessRules(True, True, System.Type.GetType("System.Security.Principal.NTAccount"))
         Try
-            For Each aRule In rules
-                fsarX = CType(aRule, System.Security.AccessControl.FileSystemAccessRule)
-                ' The rule built here always names user, with ContainerInherit and ObjectInherit
-                ' and no propagation flags. Only the rights mask and the Allow/Deny type come from
-                ' the visited rule, whoever that rule belongs to.
-                dSec.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), fsarX.FileSystemRights, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, fsarX.AccessControlType))
-            Next
-        Catch e As AccessViolationException
-            MsgBox("Error al obtener la lista de permisos, se viola una restricción " & e.Message)
-        Catch e As Data.ConstraintException
-            MsgBox("Error al obtener la lista de permisos, error de formato " & e.Message)
-        End Try
+            dirInfo = New System.IO.DirectoryInfo(carpeta)
+            dSec = dirInfo.GetAccessControl
+            ' The rule collection is a separate snapshot, so removals made on dSec inside the loop do
+            ' not change what the loop visits. These three calls sit outside the Try that catches,
+            ' so an error reading the folder's rules reaches the caller.
+            rules = dSec.GetAccessRules(True, True, System.Type.GetType("System.Security.Principal.NTAccount"))
+            Try
+                For Each aRule In rules
+                    fsarX = CType(aRule, System.Security.AccessControl.FileSystemAccessRule)
+                    ' The rule built here always names user, with ContainerInherit and ObjectInherit
+                    ' and no propagation flags. Only the rights mask and the Allow/Deny type come from
+                    ' the visited rule, whoever that rule belongs to.
+                    dSec.RemoveAccessRule(New System.Security.AccessControl.FileSystemAccessRule(MailClass.GetTrustee(user), fsarX.FileSystemRights, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, fsarX.AccessControlType))
+                Next
+            Catch e As AccessViolationException
+                MsgBox("Error al obtener la lista de permisos, se viola una restricción " & e.Message)
+            Catch e As Data.ConstraintException
+                MsgBox("Error al obtener la lista de permisos, error de formato " & e.Message)
+            End Try
 
-        Try
-            ' The folder changes only with this write. It runs even when the loop stopped on a
-            ' caught error, and then it keeps whatever removals were already made.
-            dirInfo.SetAccessControl(dSec)
-        Catch ex As AccessViolationException
-            MsgBox("No se poseen permisos para añadir permisos a la carpeta " & ex.Message)
-        Catch e As Data.ConstraintException
-            MsgBox("Error, Al conceder el permiso sobre la carpeta se viola una restricción " & e.Message)
+            Try
+                ' The folder changes only with this write. It runs even when the loop stopped on a
+                ' caught error, and then it keeps whatever removals were already made.
+                dirInfo.SetAccessControl(dSec)
+            Catch ex As AccessViolationException
+                MsgBox("No se poseen permisos para añadir permisos a la carpeta " & ex.Message)
+            Catch e As Data.ConstraintException
+                MsgBox("Error, Al conceder el permiso sobre la carpeta se viola una restricción " & e.Message)
+            End Try
+        Finally
+            imp.EndImpersonation()
         End Try
-
-        imp.EndImpersonation()
     End Function
     Public Shared Sub RemoveHPerms(ByVal carpeta As String)
         Dim imp As New Impersonation
@@ -1029,9 +1041,9 @@ Public Class WMIClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
 
+        Finally
+            imp.EndImpersonation()
         End Try
-
-        imp.EndImpersonation()
     End Sub
     ''' <summary>
     ''' Same matching and same four result flags as GetPermission. Explicit rules count here as
@@ -1168,9 +1180,10 @@ Public Class WMIClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
 
+        Finally
+            imp.EndImpersonation()
         End Try
 
-        imp.EndImpersonation()
         Return usuarios
     End Function
 End Class
