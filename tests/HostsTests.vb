@@ -102,6 +102,7 @@ Public Class HostsTests
                     desde = log.IndexOf(l, desde)
                     Assert.True(desde >= 0, "falta en el log: " & l)
                 Next
+                Assert.Contains(Environment.UserDomainName & "\" & Environment.UserName, log.Split(ControlChars.Lf))
             Finally
                 Cerrar(r)
                 For Each d In {"/FS02/Proyectos/t10-Sevilla", "/FS02/Proyectos/t10-Sevilla2010"}
@@ -118,6 +119,7 @@ Public Class HostsTests
             Try
                 Directory.CreateDirectory("/FS02/Proyectos/t10-Toledo")
                 r = Abrir("FS02")
+                Dim antes = Registro().Length
                 Ir(r, "\\FS02\Proyectos", "\\FS02\Proyectos\t10-Toledo")
                 u.Cuando("NombreNuevaCarpeta", Sub(f)
                                                    Nombre(f, "")
@@ -132,6 +134,7 @@ Public Class HostsTests
                 Assert.Equal("No se puede eliminar un Recurso Compartido", u.Mensajes(2))
                 Assert.True(Directory.Exists("/FS02/Proyectos/t10-Toledo"))
                 Assert.True(Directory.Exists("/FS02/Proyectos/Madrid"))
+                Assert.DoesNotContain("Nombre de la carpeta cambiado", Registro().Substring(antes))
             Finally
                 Cerrar(r)
                 Directory.Delete("/FS02/Proyectos/t10-Toledo", True)

@@ -13,6 +13,21 @@ Public Class StartTests
         Finally
             form.Close()
         End Try
+        ' A blank line, as an editor leaves one, is skipped and the lines after it are still read.
+        Dim conf = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Conf", "Conf.txt")
+        Dim lineas = IO.File.ReadAllLines(conf)
+        Try
+            IO.File.WriteAllLines(conf, lineas.Take(5).Concat({""}).Concat(lineas.Skip(5)).Concat({""}))
+            WindowsApplication1.My.Settings.ADRoot = ""
+            form = New AdminTool()
+            form.Show()
+            form.Close()
+            Assert.Equal("DC=ejemplo,DC=test", Settings.ADRoot)
+        Finally
+            IO.File.Delete(conf) ' a new file, even where a failed Load left the old one open
+            IO.File.WriteAllLines(conf, lineas)
+            WindowsApplication1.My.Settings.ADRoot = "DC=ejemplo,DC=test"
+        End Try
     End Sub
 
     <Fact>
