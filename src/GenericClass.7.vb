@@ -271,8 +271,7 @@ Partial Public Class GenericClass
         srResults.Dispose()
     End Sub
     ''' <summary>
-    ''' Enables an account with two separate read-modify-write commits on the same entry. The second
-    ''' commit reads the value that the first one left in the cache.
+    ''' Enables an account with one read-modify-write commit of userAccountControl.
     ''' </summary>
     Public Shared Sub EnableAccount(ByVal Name As String)
         Dim adRoot As New DirectoryEntry
@@ -288,18 +287,6 @@ Partial Public Class GenericClass
             Dim de As DirectoryEntry = New DirectoryEntry(res.Path)
             de.Username = adminLogon
             de.Password = adminPassword
-            Dim valor As Integer = de.Properties("userAccountControl").Value
-            de.Properties("userAccountControl").Value = valor And Not &H2
-            Try
-                de.CommitChanges()
-            Catch exc As System.UnauthorizedAccessException
-                MsgBox("Error al habilitar la cuenta, no tiene permisos para habilitar la cuenta " & exc.Message)
-            Catch exc1 As System.Data.ConstraintException
-                MsgBox("Error al habilitar la cuenta, el habilitar la cuenta viola una regla preexistente " & exc1.Message)
-            Catch exc2 As System.ArgumentNullException
-                MsgBox("Error al habilitar la cuenta, no se ha encontrado el objeto a habilitar " & exc2.Message)
-            End Try
-
             ' Clears ACCOUNTDISABLE (&H2) and keeps every other bit. Example: 514 (&H202) becomes
             ' 512 (&H200).
             Dim val As Int32 = de.Properties("userAccountControl").Value

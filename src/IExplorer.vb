@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Public Class IExplorer
 
     ''' <summary>
-    ''' True when the loaded bypass list contained ";&lt;local&gt;". It carries that marker over to
+    ''' True when the loaded bypass list ended with ";&lt;local&gt;". It carries that marker over to
     ''' the save without showing it in ExceptionsTextBox.
     ''' </summary>
     Dim local As Boolean

@@ -333,8 +333,6 @@ Partial Public Class MailClass
 
                     End If
                 Next
-            Else
-                MsgBox("Error con el Mailbox")
             End If
             If String.IsNullOrEmpty(mailboxstore) Then
                 MsgBox("Error con el Mailbox")

@@ -164,6 +164,10 @@ Public Class NuevoUsuario
                 ' closing.
                 If HayError = False Then
                     Me.Close()
+                Else
+                    NextButton.Text = "Siguiente >"
+                    ResumePanel.Dock = DockStyle.None
+                    ResumePanel.Visible = False
                 End If
 
             End If
@@ -607,9 +611,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al habilitar el correo y crear el buzón del usuario, el nombre de login debe tener algun valor " + exp.Message)
                             log = log & vbCrLf & "Error: al habilitar el correo y crear el buzón del usuario, el nombre de login debe tener algun valor " + exp.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             PasswordPanel.Dock = DockStyle.None
                             NamePanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = False
@@ -619,9 +620,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al habilitar el correo y crear el buzón del usuario, el nombre de mailstore debe tener algun valor " + exp2.Message)
                             log = log & vbCrLf & "Error: al habilitar el correo y crear el buzón del usuario, el nombre de mailstore debe tener algun valor " + exp2.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             MailPanel.Dock = DockStyle.Fill
                             MailPanel.Visible = True
@@ -631,9 +629,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al habilitar el correo y crear el buzón del usuario, el nombre de servidor debe tener algun valor " + exp3.Message)
                             log = log & vbCrLf & "Error: al habilitar el correo y crear el buzón del usuario, el nombre de servidor debe tener algun valor " + exp3.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             MailPanel.Dock = DockStyle.Fill
                             MailPanel.Visible = True
@@ -643,9 +638,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al habilitar el correo y crear el buzón del usuario " + ex.Message)
                             log = log & vbCrLf & "Error: al habilitar el correo y crear el buzón del usuario " + ex.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             MailPanel.Dock = DockStyle.Fill
                             MailPanel.Visible = True
@@ -672,9 +664,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario tenga que actualizar el password al acceder por primera vez, El usuario no puede ser nulo " + ex2.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario tenga que actualizar el password al acceder por primera vez, El usuario no puede ser nulo " + ex2.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -684,9 +673,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario tenga que actualizar el password al acceder por primera vez " + ex.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario tenga que actualizar el password al acceder por primera vez " + ex.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -706,9 +692,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario tenga que actualizar el password al acceder por primera vez, El usuario no puede ser nulo " + ex3.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario tenga que actualizar el password al acceder por primera vez, El usuario no puede ser nulo " + ex3.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -718,9 +701,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario tenga que actualizar el password al acceder por primera vez " + ex.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario tenga que actualizar el password al acceder por primera vez " + ex.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -738,9 +718,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario no pueda actualizar el password, El usuario no puede ser nulo " + ex2.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario no pueda actualizar el password, El usuario no puede ser nulo " + ex2.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -750,9 +727,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el usuario no pueda actualizar el password " + ex.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario no pueda actualizar el password " + ex.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -769,9 +743,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el password del usuario no expire nunca, El usuario no puede ser nulo " + ex2.Message)
                             log = log & vbCrLf & "Error: al establecer que el password del usuario no expire nunca, El usuario no puede ser nulo " + ex2.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -781,9 +752,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al establecer que el password del usuario no expire nunca " + ex.Message)
                             log = log & vbCrLf & "Error: al establecer que el password del usuario no expire nunca " + ex.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -801,9 +769,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al deshabilitar la nueva cuenta de usuario, el nombre de login del usuario no puede ser vacío " + exp.Message)
                             log = log & vbCrLf & "Error: al deshabilitar la nueva cuenta de usuario, el nombre de login del usuario no puede ser vacío " + exp.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True
@@ -813,9 +778,6 @@ Public Class NuevoUsuario
                             MsgBox("Error al deshabilitar la nueva cuenta de usuario " + ex.Message)
                             log = log & vbCrLf & "Error: al deshabilitar la nueva cuenta de usuario " + ex.Message
                             HayError = True
-                            NextButton.Text = "Siguiente >"
-                            ResumePanel.Dock = DockStyle.None
-                            ResumePanel.Visible = False
                             NamePanel.Dock = DockStyle.None
                             PasswordPanel.Dock = DockStyle.Fill
                             PasswordPanel.Visible = True

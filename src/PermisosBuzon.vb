@@ -306,7 +306,7 @@ Public Class PermisosBuzon
             Next
             ' The row comes from the focused item rather than from the click position, so the
             ' clicked row must already have focus when MouseUp fires. FullRowSelect lets a click
-            ' anywhere in the row give it focus. With no focused item, Col is left at 0.
+            ' anywhere in the row give it focus. With no focused item, Col is set to 0.
             If .FocusedItem Is Nothing Then
                 myCell.Col = 0
                 Return myCell
@@ -503,30 +503,30 @@ Public Class PermisosBuzon
             ' After removal the first cached entry, if any, is the one displayed.
             If TodosPermisos.Count > 0 Then
                 UGNameLabel.Text = TodosPermisos(0).usuario
-            For i = 0 To 4
-                If TodosPermisos(0).perms(i).allow Then
-                    UsersView.Items(i).SubItems(1).Text = Chr(254)
-                    If TodosPermisos(0).perms(i).fijoA Then
-                        UsersView.Items(i).SubItems(1).ForeColor = Color.DarkGray
+                For i = 0 To 4
+                    If TodosPermisos(0).perms(i).allow Then
+                        UsersView.Items(i).SubItems(1).Text = Chr(254)
+                        If TodosPermisos(0).perms(i).fijoA Then
+                            UsersView.Items(i).SubItems(1).ForeColor = Color.DarkGray
+                        Else
+                            UsersView.Items(i).SubItems(1).ForeColor = Color.Black
+                        End If
                     Else
                         UsersView.Items(i).SubItems(1).ForeColor = Color.Black
+                        UsersView.Items(i).SubItems(1).Text = Chr(168)
                     End If
-                Else
-                    UsersView.Items(i).SubItems(1).ForeColor = Color.Black
-                    UsersView.Items(i).SubItems(1).Text = Chr(168)
-                End If
-                If TodosPermisos(0).perms(i).deny Then
-                    UsersView.Items(i).SubItems(2).Text = Chr(254)
-                    If TodosPermisos(0).perms(i).fijoD Then
-                        UsersView.Items(i).SubItems(2).ForeColor = Color.DarkGray
+                    If TodosPermisos(0).perms(i).deny Then
+                        UsersView.Items(i).SubItems(2).Text = Chr(254)
+                        If TodosPermisos(0).perms(i).fijoD Then
+                            UsersView.Items(i).SubItems(2).ForeColor = Color.DarkGray
+                        Else
+                            UsersView.Items(i).SubItems(2).ForeColor = Color.Black
+                        End If 'ALTERNATIVE IF (FALSE SI vs OBJECTACE)
                     Else
                         UsersView.Items(i).SubItems(2).ForeColor = Color.Black
-                    End If 'ALTERNATIVE IF (FALSE SI vs OBJECTACE)
-                Else
-                    UsersView.Items(i).SubItems(2).ForeColor = Color.Black
-                    UsersView.Items(i).SubItems(2).Text = Chr(168)
-                End If
-            Next
+                        UsersView.Items(i).SubItems(2).Text = Chr(168)
+                    End If
+                Next
             End If
             AcceptButton.Enabled = True
             ApplyButton.Enabled = True

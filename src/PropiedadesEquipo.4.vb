@@ -229,7 +229,7 @@ Partial Public Class PropiedadesEquipo
             End If
         Next
 
-        ' The row comes from FocusedItem, not from Y. With no focused item, Col is left at 0.
+        ' The row comes from FocusedItem, not from Y. With no focused item, Col is set to 0.
         If PermisListView.FocusedItem Is Nothing Then
             miCelda.Col = 0
             Return miCelda

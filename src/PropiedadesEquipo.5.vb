@@ -236,16 +236,8 @@ Partial Public Class PropiedadesEquipo
             Dim existe As Boolean = False
             Dim GrupoP As String
             'miramos que no lo tenga ya para no meterlo dos veces
-            Dim grupos As List(Of String) = New List(Of String)
-            ' The duplicate check compares against the groups GetComputerGroups returns for
-            ' Equipo and against rows already in GroupsListView.
-            grupos = GenericClass.GetComputerGroups(Equipo)
-            existe = False
-            For i = 0 To grupos.Count - 1
-                If grupos(i) = Objeto Then
-                    existe = True
-                End If
-            Next
+            ' The duplicate check compares against the rows in GroupsListView, which the load
+            ' filled from the directory and which a save writes back whole.
             For Each lvItem As ListViewItem In GroupsListView.Items
                 If lvItem.SubItems(0).Text = Objeto Then
                     existe = True

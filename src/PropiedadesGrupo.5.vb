@@ -297,7 +297,7 @@ Partial Public Class PropiedadesGrupo
 
         Next
         ' Row is the focused item's index, not worked out from Y. With no focused item, Col is
-        ' left at 0.
+        ' set to 0.
         If PermisListView.FocusedItem Is Nothing Then
             WhichCell.Col = 0
             Exit Function

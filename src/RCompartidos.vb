@@ -21,10 +21,10 @@ Public Class RCompartidos
         ' All three are required, since the ToString calls below need both selections.
         If FolderTextBox.Text = "" OrElse SharedElementsComboBox.SelectedItem Is Nothing OrElse ServerComboBox.SelectedItem Is Nothing Then
             ' No le vamos a permitir que pase nada mas :S
-            MessageBox.Show("Debe indicar el nombre de la carpeta, el servidor y el recurso compartido.")
+            MsgBox("Debe indicar el nombre de la carpeta, el servidor y el recurso compartido.")
         Else
             WMIClass.createFolder(SharedElementsComboBox.SelectedItem.ToString, ServerComboBox.SelectedItem.ToString, FolderTextBox.Text)
-            ' Closes only once the folder has been created.
+            ' Closes only after the create call, never while a field is missing.
             Me.Close()
         End If
     End Sub

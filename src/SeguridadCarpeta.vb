@@ -379,7 +379,7 @@ Public Class SeguridadCarpeta
             End If
             W = W + UsersView.Columns.Item(iCol).Width
         Next
-        ' With no focused item, Col is left at 0.
+        ' With no focused item, Col is set to 0.
         If UsersView.FocusedItem Is Nothing Then
             rVal.Col = 0
             Return rVal

@@ -334,12 +334,9 @@ Public Class TareasExch
 
 
             ElseIf EndPanel.Visible Then
-                ' The log is written and the form closed; if a step set HayError it is logged as an error.
-                If Not HayError Then
-                    Log(My.Application.Info.DirectoryPath & "\Log", salida, False, MessageBoxIcon.Information)
-                Else
-                    Log(My.Application.Info.DirectoryPath & "\Log", salida, False, MessageBoxIcon.Error)
-                End If
+                ' The log is written and the form closed; if a step set HayError it is logged as
+                ' an error.
+                Log(My.Application.Info.DirectoryPath & "\Log", salida, False, If(HayError, MessageBoxIcon.Error, MessageBoxIcon.Information))
                 Me.Close()
             End If
         Catch ex As Exception

@@ -122,7 +122,7 @@ Partial Public Class UserClass
 
 
         End If
-        ' Only AccessViolationException is caught; any other failure from CommitChanges reaches
+        ' Only UnauthorizedAccessException is caught; any other failure from CommitChanges reaches
         ' the caller.
         Try
             entua.CommitChanges()

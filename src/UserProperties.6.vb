@@ -222,13 +222,6 @@ Partial Public Class UserProperties
             identifyitems(1) = pathCanonico
             Dim lvitem As New ListViewItem(identifyitems)
             GroupsListView.Items.Add(lvitem)
-            If groupsToRemove = True Then
-                For a = 0 To removeGroups.Length - 1
-                    If removeGroups(a) = Objeto Then
-                        removeGroups(a) = Nothing
-                    End If
-                Next
-            End If
             If primera = False Then
                 AcceptButton.Enabled = True
                 CancelButton.Enabled = True

@@ -195,7 +195,7 @@ Partial Public Class UserProperties
             SubitemRight = SubitemRight + PermisListView.Columns(i).Width
         Next
 
-        'Set the order of rows. With no focused item, Col is left at 0.
+        'Set the order of rows. With no focused item, Col is set to 0.
         If PermisListView.FocusedItem Is Nothing Then
             NewCell.Col = 0
             Return NewCell

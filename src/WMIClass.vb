@@ -604,7 +604,6 @@ Public Class WMIClass
 
             For Each aRule In rules
                 fsarX = CType(aRule, System.Security.AccessControl.FileSystemAccessRule)
-                System.Diagnostics.Debug.WriteLine(fsarX.InheritanceFlags & "Container: " & System.Security.AccessControl.InheritanceFlags.ContainerInherit & "Object: " & System.Security.AccessControl.InheritanceFlags.ObjectInherit)
                 ' Unlike getElementsP, an identity is listed only when it holds at least one
                 ' inherited rule. Identities with only explicit rules are left out.
                 If permisos_generales.Contains(fsarX.IdentityReference.Value) = False AndAlso fsarX.IsInherited Then 'Para que no aparezcan repetidos
