@@ -465,7 +465,6 @@ Public Class NuevoUsuario
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub ResumePanel_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResumePanel.VisibleChanged
-        Dim mailLine As String
         Dim pccl As String
         Dim nepcl As String
         Dim cplcl As String
@@ -501,8 +500,7 @@ Public Class NuevoUsuario
             End If
             ' Each option is followed by a line break even when it is empty, so unchecked options
             ' leave blank lines.
-            mailLine = "Full name: " & FullNameTextBox.Text & vbCrLf & "User logon name: " & LogonNameTextBox.Text & vbCrLf & pccl & vbCrLf & nepcl & vbCrLf & cplcl & vbCrLf & dalcl & vbCrLf & mbscl
-            ResumeTextBox.Text = mailLine
+            ResumeTextBox.Text = "Full name: " & FullNameTextBox.Text & vbCrLf & "User logon name: " & LogonNameTextBox.Text & vbCrLf & pccl & vbCrLf & nepcl & vbCrLf & cplcl & vbCrLf & dalcl & vbCrLf & mbscl
         End If
     End Sub
     ''' <summary>
@@ -683,11 +681,9 @@ Public Class NuevoUsuario
                     Else
                         ' In Active Directory, writing -1 to pwdLastSet stamps the current time,
                         ' so the user is not forced to change the password at next logon.
-                        ' CInt(-1L) is -1, so the conversion cannot overflow.
-                        Dim Intval As Long = -1
                         log = log & vbCrLf & "El usuario no tiene que cambiar el password en el primer acceso"
                         Try
-                            UserClass.SetUserPropertyInt(LogonNameTextBox.Text, "pwdLastSet", CInt(Intval))
+                            UserClass.SetUserPropertyInt(LogonNameTextBox.Text, "pwdLastSet", -1)
                         Catch ex3 As Exception When LogonNameTextBox.Text = ""
                             MsgBox("Error al establecer que el usuario tenga que actualizar el password al acceder por primera vez, El usuario no puede ser nulo " + ex3.Message)
                             log = log & vbCrLf & "Error: al establecer que el usuario tenga que actualizar el password al acceder por primera vez, El usuario no puede ser nulo " + ex3.Message

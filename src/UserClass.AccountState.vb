@@ -440,13 +440,13 @@ Partial Public Class UserClass
 
         If Not (results Is Nothing) Then
             Dim userEntry As DirectoryEntry = New DirectoryEntry(results.Path)
-            Dim x As ActiveDs.IADsUser
+            Dim adsUser As ActiveDs.IADsUser
             ' Assigning NativeObject to the ActiveDs.IADsUser variable requires the ActiveDs
             ' interop reference and a late-bound conversion.
-            x = userEntry.NativeObject
+            adsUser = userEntry.NativeObject
 
             Try
-                If x.AccountDisabled Then
+                If adsUser.AccountDisabled Then
                     Return (True)
                 Else
                     Return (False)

@@ -162,7 +162,7 @@ Partial Public Class UserClass
             End If
 
             Try
-                If (ExpirePassword(getUserDirectoryEntry(Usuario))) Then
+                If (PasswordNeverExpires(getUserDirectoryEntry(Usuario))) Then
                     Dim fechaExpiracion As Date = GetExpirationTime(Usuario)
                     SetExpirationTime("Copia de " + Usuario, fechaExpiracion)
 
@@ -184,10 +184,9 @@ Partial Public Class UserClass
             End If
 
             'Establecemos que tenga que cambiar el password en el siguiente acceso
-            Dim uestabellacontra As Long = 0
             change += vbNewLine + "El usuario tiene que cambiar el password en el siguiente acceso"
             Try
-                SetUserPropertyInt("Copia de " + Usuario, "pwdLastSet", uestabellacontra)
+                SetUserPropertyInt("Copia de " + Usuario, "pwdLastSet", 0)
             Catch ex As Exception
                 MsgBox("Error al establecer que el usuario tenga que cambiar el password en el siguiente acceso " + ex.Message)
                 change += vbNewLine + "Error: al establecer que el usuario tenga que cambiar el password en el siguiente acceso " + ex.Message
@@ -373,10 +372,10 @@ Partial Public Class UserClass
 
         'Si la propiedad existe mira si es un string
 
-        Dim Stringuser As Boolean
+        Dim esString As Boolean
 
         Try
-            Stringuser = (ADuser.Properties(UserProperty).Value.GetType = GetType(String))
+            esString = (ADuser.Properties(UserProperty).Value.GetType = GetType(String))
         Catch noPermisos As System.AccessViolationException
             MsgBox("No tienes permisos para acceder a la información que dice si el dato es un string " + noPermisos.Message)
         Catch canception As System.OperationCanceledException
@@ -391,7 +390,7 @@ Partial Public Class UserClass
             MsgBox("Error al acceder a al ubicación física del dato, no existe " + missingfield.Message)
         End Try
 
-        Return Stringuser
+        Return esString
     End Function
 
     Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String

@@ -174,7 +174,7 @@ Partial Public Class UserClass
 
         Dim mySearcher2 As DirectorySearcher
         Dim userEntryGroup As DirectoryEntry
-        Dim userGrops() As String
+        Dim userGroups() As String
         Dim Contador1 As Integer
         Try
             'Define the search scope of group
@@ -195,22 +195,22 @@ Partial Public Class UserClass
             Dim Resultlist2 As SearchResultCollection
             Resultlist2 = mySearcher2.FindAll
             ' ReDim takes an upper bound, so three groups found give four slots, indexes 0 to 3.
-            ReDim userGrops(Resultlist2.Count)
+            ReDim userGroups(Resultlist2.Count)
             ' primaryGroupID holds only the relative ID, which GetPrimaryGroup turns into a full
             ' SID.
-            userGrops(0) = GetPrimaryGroup(userentry.Properties("primaryGroupID").Value.ToString, mydistinguishedName)
+            userGroups(0) = GetPrimaryGroup(userentry.Properties("primaryGroupID").Value.ToString, mydistinguishedName)
 
             Contador1 = 1 'La matriz de grupos se abre +1 para el primarygroup el cual está en el valor cero.
 
             For Each sr As SearchResult In Resultlist2
                 Dim gEntry As DirectoryEntry = New DirectoryEntry(sr.Path)
                 ' Names follow the order of the search results and start at index 1.
-                userGrops(Contador1) = gEntry.Properties("sAMAccountName").Value.ToString
+                userGroups(Contador1) = gEntry.Properties("sAMAccountName").Value.ToString
                 gEntry.Dispose()
                 Contador1 = Contador1 + 1
             Next
             Resultlist2.Dispose()
-            Return userGrops
+            Return userGroups
 
         Catch ex1 As FormatException
             MsgBox("Error al acceder a los grupos de los que es miembro el usuario, Error de formato del dato al obtener los grupos de  " + UserName + ex1.Message)

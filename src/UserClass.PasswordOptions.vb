@@ -402,14 +402,14 @@ Partial Public Class UserClass
 
 #End Region
 
-#Region "ExpirePassword"
+#Region "PasswordNeverExpires"
 
     ''' <summary>
     ''' Returns True when the never-expires bit is set and False when it is clear. A missing
     ''' attribute converts to 0 and gives False. After a caught exception the function also returns
     ''' False.
     ''' </summary>
-    Public Shared Function ExpirePassword(ByVal de As DirectoryEntry) As Boolean
+    Public Shared Function PasswordNeverExpires(ByVal de As DirectoryEntry) As Boolean
 
         de.Username = adminLogon
         de.Password = adminPassword

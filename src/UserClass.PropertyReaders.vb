@@ -25,7 +25,7 @@ Partial Public Class UserClass
         Dim tSearchResult As SearchResult
         Dim tSearchResultCollection As SearchResultCollection = tDirectorySearcher.FindAll()
 
-        Dim tString As Boolean
+        Dim tValue As Boolean
 
 
         If tSearchResultCollection.Count = 0 Then
@@ -38,7 +38,7 @@ Partial Public Class UserClass
             Try
                 ' Only the exception types listed below are caught. Any other type, such as a
                 ' COMException raised by the directory, propagates to the caller.
-                tString = tSearchResult.GetDirectoryEntry.Properties(UserProperty).Value
+                tValue = tSearchResult.GetDirectoryEntry.Properties(UserProperty).Value
             Catch ex As FormatException
                 MsgBox("Error al acceder al atributo del usuario, Error de formato del dato a obtener en  " & UserProperty & ex.Message)
             Catch ex As AccessViolationException
@@ -59,7 +59,7 @@ Partial Public Class UserClass
 
         End If
 
-        Return tString
+        Return tValue
     End Function
 
 
@@ -272,7 +272,7 @@ Partial Public Class UserClass
         Dim tSearchResult As SearchResult
         Dim tSearchResultCollection As SearchResultCollection = tDirectorySearcher.FindAll()
 
-        Dim tString As Object
+        Dim tValue As Object
 
 
         If tSearchResultCollection.Count = 0 Then
@@ -284,7 +284,7 @@ Partial Public Class UserClass
 
             'Obtiene la ruta del usuario a través del objeto DirectoryEntry del objeto SearchResult
             Try
-                tString = tSearchResult.GetDirectoryEntry.Properties(UserProperty).Value
+                tValue = tSearchResult.GetDirectoryEntry.Properties(UserProperty).Value
             Catch ex As FormatException
                 MsgBox("Error al acceder al atributo del usuario, Error de formato del dato a obtener en  " & UserProperty & ex.Message)
             Catch ex As AccessViolationException
@@ -305,6 +305,6 @@ Partial Public Class UserClass
 
         End If
 
-        Return tString
+        Return tValue
     End Function
 End Class

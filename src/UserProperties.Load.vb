@@ -393,9 +393,9 @@ Partial Public Class UserProperties
         ' and check when the ADS_UF_DONT_EXPIRE_PASSWD flag is ON
         'extract the second property
         Try
-            ' ExpirePassword and ChangePasswordDenied take the DirectoryEntry returned by
+            ' PasswordNeverExpires and ChangePasswordDenied take the DirectoryEntry returned by
             ' getUserDirectoryEntry rather than the user name.
-            If UserClass.ExpirePassword(UserClass.getUserDirectoryEntry(Usuario)) = True Then
+            If UserClass.PasswordNeverExpires(UserClass.getUserDirectoryEntry(Usuario)) = True Then
                 passNoexpira = True
                 OptionsCheckedListBox.SetItemChecked(2, True)
             Else

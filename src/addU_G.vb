@@ -159,20 +159,20 @@ Public Class Añadir
                 If Formular.Visible = True Then
                     'Si es el padre, introducimos el usuario y/o grupo en el listview
                     If Formular.Name = "PropiedadesGrupo" Then
-                        Dim Agrupado As PropiedadesGrupo = CType(Formular, PropiedadesGrupo)
-                        Agrupado.LoadObject(usuario)
+                        Dim formGrupo As PropiedadesGrupo = CType(Formular, PropiedadesGrupo)
+                        formGrupo.LoadObject(usuario)
                     ElseIf Formular.Name = "Mover" Then
-                        Dim movenos As Mover = CType(Formular, Mover)
-                        movenos.LoadObject(usuario)
+                        Dim formMover As Mover = CType(Formular, Mover)
+                        formMover.LoadObject(usuario)
                     ElseIf Formular.Name = "NuevoEquipo" Then
-                        Dim measaben As NuevoEquipo = CType(Formular, NuevoEquipo)
-                        measaben.loadObjectAdmin(usuario)
+                        Dim formNuevoEquipo As NuevoEquipo = CType(Formular, NuevoEquipo)
+                        formNuevoEquipo.loadObjectAdmin(usuario)
                     ElseIf Formular.Name = "PropiedadesEquipo" Then
-                        Dim cargados As PropiedadesEquipo = CType(Formular, PropiedadesEquipo)
-                        cargados.loadObject(usuario)
+                        Dim formEquipo As PropiedadesEquipo = CType(Formular, PropiedadesEquipo)
+                        formEquipo.loadObject(usuario)
                     ElseIf Formular.Name = "UserProperties" Then
-                        Dim nosuenaniquelanilina As UserProperties = CType(Formular, UserProperties)
-                        nosuenaniquelanilina.LoadObject(usuario)
+                        Dim formUsuario As UserProperties = CType(Formular, UserProperties)
+                        formUsuario.LoadObject(usuario)
                     End If
                 End If
             Next
