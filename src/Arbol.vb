@@ -85,8 +85,8 @@ Public Class Arbol
     ''' designer.
     ''' </summary>
     Private Sub Arbol_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        'Refresca el treeview y el datagrid al pulsar F5 que es el código 116
-        If e.KeyValue = 116 Then
+        'Refresca el treeview y el datagrid al pulsar F5
+        If e.KeyValue = Keys.F5 Then
             Dim nodo As New TreeNode
             nodo = TreeView1.SelectedNode
             ' The root is recognised by its display text. On the root the whole tree is rebuilt,
@@ -111,7 +111,7 @@ Public Class Arbol
     ''' Exchange support is decided once, here. ConExchange is not re-evaluated while the form is
     ''' open.
     ''' </summary>
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Arbol_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Carga inicial del formulario
         'Busca servidores Exchange y si encuentra alguno activa las funciones necesarias para Exchange
         Dim exservers As List(Of String) = GenericClass.CargarServidoresExch()
@@ -161,7 +161,7 @@ Public Class Arbol
 
     End Sub
 
-    Private Sub ActualizarToolStripMenuItem_ClickByVal(ByVal sender As Object, ByVal e As System.EventArgs) Handles ActualizarToolStripMenuItem.Click
+    Private Sub ActualizarToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ActualizarToolStripMenuItem.Click
         'Hace lo mismo que pulsar la tecla F5 en el trewiew
         Dim nodo As New TreeNode
         
@@ -565,9 +565,9 @@ Public Class Arbol
 
         ElseIf a = "COMPUTER" Then
             Cursor = Cursors.WaitCursor
-            Dim MostrarPropiedadesG As New PropiedadesEquipo
-            MostrarPropiedadesG.LoadComputer(parameter)
-            MostrarPropiedadesG.Show(Me)
+            Dim MostrarPropiedadesE As New PropiedadesEquipo
+            MostrarPropiedadesE.LoadComputer(parameter)
+            MostrarPropiedadesE.Show(Me)
             Cursor = Cursors.Default
 
         End If
@@ -881,9 +881,9 @@ Public Class Arbol
         ElseIf DataGridView1.Item("objectCategory", e.RowIndex).Value.ToString = "COMPUTER" Then
             Dim parameter As String = GenericClass.GetComputerlogonN(DataGridView1.Item("distinguishedName", e.RowIndex).Value.ToString)
             Cursor = Cursors.WaitCursor
-            Dim MostrarPropiedadesG As New PropiedadesEquipo
-            MostrarPropiedadesG.LoadComputer(parameter)
-            MostrarPropiedadesG.Show(Me)
+            Dim MostrarPropiedadesE As New PropiedadesEquipo
+            MostrarPropiedadesE.LoadComputer(parameter)
+            MostrarPropiedadesE.Show(Me)
             Cursor = Cursors.Default
 
         End If

@@ -5,7 +5,7 @@ Public Class EliminarRecurso
     ''' <summary>
     ''' Fills the server list once, when the form loads.
     ''' </summary>
-    Private Sub RCompartidos_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub EliminarRecurso_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         servidores = GenericClass.CargarServidoresGeneral
         For i = 0 To servidores.Count - 1
             ServerComboBox.Items.Add(servidores(i))

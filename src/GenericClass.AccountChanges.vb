@@ -164,7 +164,7 @@ Partial Public Class GenericClass
         Dim srResult1 As SearchResult
         Dim srResults1 As SearchResultCollection
 
-        Dim administratorsGroup As DirectoryEntry
+        Dim userEntry As DirectoryEntry
 
         deSearchRoot1.Filter = "(sAMAccountName=" & EscapeLdapFilterValue(Name) & ")"
         deSearchRoot1.SearchScope = SearchScope.Subtree
@@ -175,11 +175,11 @@ Partial Public Class GenericClass
             MsgBox("Usuario no existe")
             Return
         End If
-        administratorsGroup = New DirectoryEntry(srResults(0).Path)
+        userEntry = New DirectoryEntry(srResults(0).Path)
         srResults.Dispose()
 
-        ' This is the member DN to strip. It is the user's entry, despite the variable name.
-        Dim propertyDn = administratorsGroup.Properties("distinguishedName").Value.ToString
+        ' This is the member DN to strip.
+        Dim propertyDn = userEntry.Properties("distinguishedName").Value.ToString
 
         deSearchRoot.Filter = "(&(objectClass=group) (cn=" & EscapeLdapFilterValue(Group) & "))"
         deSearchRoot.SearchScope = SearchScope.Subtree

@@ -1,7 +1,7 @@
 Partial Public Class GenericClass
 
 
-    Public Shared Function ComputerExists(ByVal UserName As String) As Boolean
+    Public Shared Function ComputerExists(ByVal ComputerName As String) As Boolean
 
         Try
 
@@ -18,7 +18,7 @@ Partial Public Class GenericClass
             ' This matches on cn, while the other methods match on sAMAccountName, and a
             ' computer's sAMAccountName normally ends with "$". A name that works here may
             ' therefore not be found by the others.
-            dsFinder.Filter = "(&(objectClass=computer) (cn=" & EscapeLdapFilterValue(UserName) & "))"
+            dsFinder.Filter = "(&(objectClass=computer) (cn=" & EscapeLdapFilterValue(ComputerName) & "))"
 
             'se crea un objeto que contiene el resultado de la búsqueda
             Dim colResults As DirectoryServices.SearchResultCollection
@@ -267,7 +267,7 @@ Partial Public Class GenericClass
 
     End Function
 
-    Public Shared Function GetComputerPropertyOIdentifier(ByVal GName As String, ByVal GProperty As String) As String
+    Public Shared Function GetComputerPropertyOIdentifier(ByVal CName As String, ByVal CProperty As String) As String
 
         Dim myDe As New DirectoryServices.DirectoryEntry
         myDe.Username = Settings.adminLogon
@@ -275,7 +275,7 @@ Partial Public Class GenericClass
         myDe.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         Dim src As New DirectoryServices.DirectorySearcher(myDe)
-        src.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(GName) & "))"
+        src.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(CName) & "))"
         src.SearchScope = DirectoryServices.SearchScope.Subtree
 
         Dim resc As DirectoryServices.SearchResultCollection
@@ -291,10 +291,10 @@ Partial Public Class GenericClass
 
             ' This entry has no explicit credentials, so it is read with those of the process.
             Dim de As New DirectoryServices.DirectoryEntry(resc.Item(0).Path)
-            If de.Properties(GProperty).Value IsNot Nothing Then
+            If de.Properties(CProperty).Value IsNot Nothing Then
                 ' The collection is indexed directly, so one value or several both work. The last
                 ' element is returned.
-                Dim PropertyCollection As DirectoryServices.PropertyValueCollection = de.Properties(GProperty)
+                Dim PropertyCollection As DirectoryServices.PropertyValueCollection = de.Properties(CProperty)
 
                 GetComputerPropertyOIdentifier = PropertyCollection(PropertyCollection.Count - 1).ToString
 
@@ -322,7 +322,7 @@ Partial Public Class GenericClass
     End Function
 
 
-    Public Shared Function GetComputerPropertyLargeInterval(ByVal GName As String, ByVal GProperty As String) As String
+    Public Shared Function GetComputerPropertyLargeInterval(ByVal CName As String, ByVal CProperty As String) As String
 
         Dim myDe As New DirectoryServices.DirectoryEntry
         myDe.Username = Settings.adminLogon
@@ -330,7 +330,7 @@ Partial Public Class GenericClass
         myDe.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         Dim src As New DirectoryServices.DirectorySearcher(myDe)
-        src.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(GName) & "))"
+        src.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(CName) & "))"
         src.SearchScope = DirectoryServices.SearchScope.Subtree
 
         Dim resc As DirectoryServices.SearchResultCollection
@@ -342,27 +342,27 @@ Partial Public Class GenericClass
         ' The entry is read with the credentials of the process; the admin logon is set only on
         ' the search root.
         Dim de As New DirectoryServices.DirectoryEntry(resc.Item(0).Path)
-        Dim gigabytes As ActiveDs.IADsLargeInteger
+        Dim largeInteger As ActiveDs.IADsLargeInteger
         Dim high As Integer
         Dim low As Integer
-        Dim intGigabytes As Long
+        Dim int64Value As Long
         Dim bytes(7) As Byte
 
         Try
-            If de.Properties(GProperty).Value IsNot Nothing Then
+            If de.Properties(CProperty).Value IsNot Nothing Then
 
-                gigabytes = de.Properties(GProperty).Value
-                low = gigabytes.LowPart
-                high = gigabytes.HighPart
+                largeInteger = de.Properties(CProperty).Value
+                low = largeInteger.LowPart
+                high = largeInteger.HighPart
                 ' The two halves are joined as raw bytes so that the low part counts as unsigned.
                 ' For example, HighPart 1 and LowPart -1 give 0x1FFFFFFFF = 8589934591, while
                 ' adding the signed halves would give one less than 2^32.
                 BitConverter.GetBytes(low).CopyTo(bytes, 0)
                 BitConverter.GetBytes(high).CopyTo(bytes, 4)
-                intGigabytes = BitConverter.ToInt64(bytes, 0)
+                int64Value = BitConverter.ToInt64(bytes, 0)
 
                 ' The Long becomes a decimal string because the function returns String.
-                Return intGigabytes
+                Return int64Value
 
             Else
                 ' An unset attribute gives an empty string, not "0".

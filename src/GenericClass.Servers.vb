@@ -15,9 +15,9 @@ Partial Public Class GenericClass
 
         ' Exchange server and administrative group objects live in the configuration partition.
         ' Its distinguished name is read from RootDSE so no domain name is hard-coded.
-        Dim Adrdesa As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
+        Dim configPath As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
 
-        searchEntry = New DirectoryEntry(Adrdesa, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
+        searchEntry = New DirectoryEntry(configPath, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim ADSearcher As New DirectorySearcher(searchEntry)
         ' Both classes are required, so only server objects that are also Exchange servers are
@@ -125,9 +125,9 @@ Partial Public Class GenericClass
         rootEntry.Password = Settings.adminPassword
         rootEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
-        Dim Adrdesa As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
+        Dim configPath As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
 
-        searchEntry = New DirectoryEntry(Adrdesa, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
+        searchEntry = New DirectoryEntry(configPath, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim ADSearcher As New DirectorySearcher(searchEntry)
         ' Only msExchExchangeServer objects whose serverRole equals 0 are listed. The same filter
@@ -183,9 +183,9 @@ Partial Public Class GenericClass
         rootEntryExch2007.Password = Settings.adminPassword
         rootEntryExch2007.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
-        Dim Adrdesa As String = "LDAP://" + rootEntryExch2007.Properties("configurationNamingContext").Value
+        Dim configPath As String = "LDAP://" + rootEntryExch2007.Properties("configurationNamingContext").Value
 
-        searchEntryExch2007 = New DirectoryEntry(Adrdesa, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
+        searchEntryExch2007 = New DirectoryEntry(configPath, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim ADSearcher As New DirectorySearcher(searchEntryExch2007)
         ' The organization container holds msExchMixedMode, which decides whether servers are
@@ -212,8 +212,8 @@ Partial Public Class GenericClass
                 If searchResultAdmin.GetDirectoryEntry.Properties("cn").Value.ToString = AdminGroup Then
                     ' Rooting the new search at the matched group's path keeps the subtree search
                     ' to servers inside that group.
-                    Dim UnidadOrganizativaEntry As New DirectoryEntry(searchResultAdmin.Path, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
-                    Dim ADSearcherServer As New DirectorySearcher(UnidadOrganizativaEntry)
+                    Dim adminGroupEntry As New DirectoryEntry(searchResultAdmin.Path, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
+                    Dim ADSearcherServer As New DirectorySearcher(adminGroupEntry)
                     ADSearcherServer.Filter = "(&(objectClass=msExchExchangeServer)(serverRole=0))"
                     ADSearcherServer.SearchScope = SearchScope.Subtree
                     Dim searchResultServer As SearchResultCollection = ADSearcherServer.FindAll
@@ -241,7 +241,7 @@ Partial Public Class GenericClass
                     End Try
                     searchResultServer.Dispose()
                     ADSearcherServer.Dispose()
-                    UnidadOrganizativaEntry.Dispose()
+                    adminGroupEntry.Dispose()
                 End If
             Next
             searchResultColAdmin.Dispose()
@@ -272,9 +272,9 @@ Partial Public Class GenericClass
         rootEntry.Password = Settings.adminPassword
         rootEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
-        Dim Adrdesa As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
+        Dim configPath As String = "LDAP://" + rootEntry.Properties("configurationNamingContext").Value
 
-        searchEntry = New DirectoryEntry(Adrdesa, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
+        searchEntry = New DirectoryEntry(configPath, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim ADSearcher As New DirectorySearcher(searchEntry)
         ADSearcher.Filter = "((objectClass=msExchAdminGroup))"

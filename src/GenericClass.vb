@@ -68,10 +68,10 @@ Partial Public Class GenericClass
     ''' <summary>
     ''' Pasar un dn logon de un equipo, y me devuelve un Nuevo Usuario (Texto)
     ''' </summary>
-    ''' <param name="UserDN">Es un dn formado por uid (NumEmpleado) - dc (Delegacion) - dc (Subdelegacion)</param>
+    ''' <param name="ComputerDN">Es un dn formado por uid (NumEmpleado) - dc (Delegacion) - dc (Subdelegacion)</param>
     ''' <returns>Nuevo Usuario (Texto)</returns>
     ''' <remarks>Para cargar los datos en el For each</remarks>
-    Public Shared Function GetComputerlogonN(ByVal UserDN As String) As String
+    Public Shared Function GetComputerlogonN(ByVal ComputerDN As String) As String
 
 
         Dim domainEntry As DirectoryEntry = New DirectoryEntry()
@@ -81,7 +81,7 @@ Partial Public Class GenericClass
         Dim computerSearcher As DirectorySearcher = New DirectorySearcher(domainEntry)
         ' Matches on the full distinguished name. At most one object can carry a given DN, so the
         ' first result is the only one.
-        computerSearcher.Filter = "(&(objectClass=computer) (distinguishedName=" & EscapeLdapFilterValue(UserDN) & "))"
+        computerSearcher.Filter = "(&(objectClass=computer) (distinguishedName=" & EscapeLdapFilterValue(ComputerDN) & "))"
         computerSearcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection = computerSearcher.FindAll()
         Dim onecycleResult As SearchResult
@@ -138,11 +138,11 @@ Partial Public Class GenericClass
     ''' <summary>
     ''' Obtener atributo del pc segun nombre login, si el valor del atributo es nulo se da valor vacio
     ''' </summary>
-    ''' <param name="UserName">Nombre Login del pc</param>
-    ''' <param name="UserProperty">Parámetro a devolver</param>
+    ''' <param name="ComputerName">Nombre Login del pc</param>
+    ''' <param name="ComputerProperty">Parámetro a devolver</param>
     ''' <returns>Valor del atributo del pc solicitado</returns>
     ''' <remarks>Se utiliza para obtener un atributo del pc pasando por referencia un desfase de sAMAccount</remarks>
-    Public Shared Function GetComputerProperty(ByVal UserName As String, ByVal UserProperty As String) As String
+    Public Shared Function GetComputerProperty(ByVal ComputerName As String, ByVal ComputerProperty As String) As String
 
         Dim domainEntry As DirectoryEntry = New DirectoryEntry()
         domainEntry.Username = Settings.adminLogon
@@ -150,11 +150,11 @@ Partial Public Class GenericClass
         domainEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim computerSearcher As DirectorySearcher = New DirectorySearcher(domainEntry)
         ' sAMAccountName is unique within a domain, so results(0) is the only match.
-        computerSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
+        computerSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(ComputerName) & "))"
         computerSearcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection = computerSearcher.FindAll()
-        Dim userResult As SearchResult
-        Dim PCLoginAttribute As String = ""
+        Dim computerResult As SearchResult
+        Dim attributeValue As String = ""
 
         ' An unknown computer gives the same "" as an attribute with no value. Callers cannot tell
         ' the two apart.
@@ -165,15 +165,15 @@ Partial Public Class GenericClass
 
         Try
 
-            userResult = results(0)
-            ' UserProperty is used as given. An attribute the entry does not have yields Nothing
+            computerResult = results(0)
+            ' ComputerProperty is used as given. An attribute the entry does not have yields Nothing
             ' here, which is turned into "".
-            If userResult.GetDirectoryEntry().Properties(UserProperty).Value Is Nothing Then
+            If computerResult.GetDirectoryEntry().Properties(ComputerProperty).Value Is Nothing Then
 
-                PCLoginAttribute = ""
+                attributeValue = ""
 
             Else
-                PCLoginAttribute = userResult.GetDirectoryEntry().Properties(UserProperty).Value.ToString()
+                attributeValue = computerResult.GetDirectoryEntry().Properties(ComputerProperty).Value.ToString()
 
             End If
 
@@ -196,7 +196,7 @@ Partial Public Class GenericClass
         End Try
 
         results.Dispose()
-        Return PCLoginAttribute
+        Return attributeValue
 
     End Function
 
@@ -205,7 +205,7 @@ Partial Public Class GenericClass
     ''' directory before reading it. Returns "" when no computer has this sAMAccountName or the
     ''' attribute has no value.
     ''' </summary>
-    Public Shared Function GetComputerPropertyRefresh(ByVal UserName As String, ByVal UserProperty As String) As String
+    Public Shared Function GetComputerPropertyRefresh(ByVal ComputerName As String, ByVal ComputerProperty As String) As String
 
 
         Dim domainEntry As DirectoryEntry = New DirectoryEntry()
@@ -213,11 +213,11 @@ Partial Public Class GenericClass
         domainEntry.Password = Settings.adminPassword
         domainEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim computerSearcher As DirectorySearcher = New DirectorySearcher(domainEntry)
-        computerSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
+        computerSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscapeLdapFilterValue(ComputerName) & "))"
         computerSearcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection = computerSearcher.FindAll()
 
-        Dim PCLoginAttribute As String = ""
+        Dim attributeValue As String = ""
 
         If (results.Count = 0) Then
             results.Dispose()
@@ -230,17 +230,17 @@ Partial Public Class GenericClass
 
         Try
 
-            ' New String(0) is a one-element array, so only UserProperty is loaded into the
+            ' New String(0) is a one-element array, so only ComputerProperty is loaded into the
             ' property cache. This also covers attributes the directory does not send unless they
             ' are named.
-            Computer.RefreshCache(New String(0) {UserProperty})
+            Computer.RefreshCache(New String(0) {ComputerProperty})
 
-            If Computer.Properties(UserProperty).Value Is Nothing Then
+            If Computer.Properties(ComputerProperty).Value Is Nothing Then
 
-                PCLoginAttribute = ""
+                attributeValue = ""
 
             Else
-                PCLoginAttribute = Computer.Properties(UserProperty).Value.ToString()
+                attributeValue = Computer.Properties(ComputerProperty).Value.ToString()
 
             End If
 
@@ -264,7 +264,7 @@ Partial Public Class GenericClass
 
         Computer.Dispose()
         results.Dispose()
-        Return PCLoginAttribute
+        Return attributeValue
 
     End Function
 
@@ -272,10 +272,10 @@ Partial Public Class GenericClass
     ''' <summary>
     ''' Pasar un cn canónico de un equipo, y me devuelve el nombre login del equipo
     ''' </summary>
-    ''' <param name="UserDN">Es un dn formado por cn(nombre canónico del equipo)</param>
+    ''' <param name="ComputerCN">Es un dn formado por cn(nombre canónico del equipo)</param>
     ''' <returns>El Login de Equipo</returns>
     ''' <remarks>Para cargar un computer Combo box</remarks>
-    Public Shared Function GetComputerlogonNCN(ByVal UserDN As String) As String
+    Public Shared Function GetComputerlogonNCN(ByVal ComputerCN As String) As String
 
 
         Dim domainEntry As DirectoryEntry = New DirectoryEntry()
@@ -285,7 +285,7 @@ Partial Public Class GenericClass
         Dim computerSearcher As DirectorySearcher = New DirectorySearcher(domainEntry)
         ' cn is unique only within its container, so computers in different containers can share
         ' it.
-        computerSearcher.Filter = "(&(objectClass=computer) (cn=" & EscapeLdapFilterValue(UserDN) & "))"
+        computerSearcher.Filter = "(&(objectClass=computer) (cn=" & EscapeLdapFilterValue(ComputerCN) & "))"
         computerSearcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection = computerSearcher.FindAll()
         Dim onecycleResult As SearchResult

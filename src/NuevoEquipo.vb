@@ -43,7 +43,7 @@ Public Class NuevoEquipo
     ''' Puts the wizard on the name step. Next stays disabled until a name is typed, and Back until
     ''' the first step is passed.
     ''' </summary>
-    Private Sub LoadNuevoUsuario(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub NuevoEquipo_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         NextButton.Text = "Siguiente>"
         NamePanel.Visible = True
         NamePanel.Dock = DockStyle.Fill
@@ -172,9 +172,9 @@ Public Class NuevoEquipo
             GuidTextBox.Enabled = True
             ' Re-checks the existing GUID text when the box is ticked, since TextChanged does not
             ' fire on ticking.
-            Dim IsNumeric As Boolean = Regex.IsMatch(GuidTextBox.Text, "\A\b[0-9a-fA-F]+\b\Z")
+            Dim esHex As Boolean = Regex.IsMatch(GuidTextBox.Text, "\A\b[0-9a-fA-F]+\b\Z")
 
-            If (GuidTextBox.Text.Length = 32) And (IsNumeric = True) Then
+            If (GuidTextBox.Text.Length = 32) And (esHex = True) Then
                 NextButton.Enabled = True
             Else
                 NextButton.Enabled = False
@@ -356,9 +356,9 @@ Public Class NuevoEquipo
         ' Needs exactly 32 hex digits with no braces or hyphens.
         ' "0123456789abcdef0123456789ABCDEF" passes, while the 36-character hyphenated form fails
         ' both checks.
-        Dim IsNumeric As Boolean = Regex.IsMatch(GuidTextBox.Text, "\A\b[0-9a-fA-F]+\b\Z")
+        Dim esHex As Boolean = Regex.IsMatch(GuidTextBox.Text, "\A\b[0-9a-fA-F]+\b\Z")
 
-        If (GuidTextBox.Text.Length = 32) And (IsNumeric = True) Then
+        If (GuidTextBox.Text.Length = 32) And (esHex = True) Then
             NextButton.Enabled = True
         Else
             NextButton.Enabled = False

@@ -24,7 +24,7 @@ Public Class AdminTool
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", banner, False, MessageBoxIcon.Asterisk)
         Catch ex As Exception
             ' Any exception is logged and then ends the whole application, not just this click.
-            GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", String.Format("Error  – ‘{0}’", ex.Message), 0, MessageBoxIcon.Information)
+            GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", String.Format("Error  – ‘{0}’", ex.Message), False, MessageBoxIcon.Information)
             End
         End Try
     End Sub

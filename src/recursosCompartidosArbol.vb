@@ -25,7 +25,7 @@ Public Class recursosCompartidosArbol
         Label2.Text = ""
     End Sub
     'When the form loads the items that have to be ready
-    Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub recursosCompartidosArbol_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ServerComboBox.Text = ""
         ServerComboBox.Items.Clear()
     End Sub
@@ -122,37 +122,35 @@ Public Class recursosCompartidosArbol
         Cursor = Cursors.WaitCursor
         ' FullPath joins node texts with "\". The root text is the server name, so "\\" + FullPath
         ' is the UNC path, e.g. "SRV01\Datos\Sub" gives "\\SRV01\Datos\Sub".
-        Dim s As String = TreeView1.SelectedNode.FullPath.ToString()
+        Dim s As String = TreeView1.SelectedNode.FullPath
         ' Children are loaded lazily, one level per selection. A node is queried only while it has
         ' no children, so a folder with no subfolders is queried again on every selection.
         If e.Node.Nodes.Count = 0 Then
             crearArbolF("\\" + s, TreeView1.SelectedNode)
         End If
-        ' The menu items are addressed by position: 0 is rename, 1 is security, 2 is copy path,
-        ' following the AddRange order in the designer. Reordering the menu changes which items
-        ' these lines enable. One segment is the server root and two segments is a share root, so
-        ' only rename and security are disabled there. Three or more segments is a subfolder, and
-        ' all three items are enabled.
+        ' One segment is the server root and two segments is a share root, so only rename and
+        ' security are disabled there. Three or more segments is a subfolder, and all three items
+        ' are enabled.
         Dim path() As String = s.Split("\")
         ContextMenuStrip1.Enabled = True
         If path.Count <> 2 Then
             If path.Count <> 1 Then
-                ContextMenuStrip1.Items.Item(0).Enabled = True
-                ContextMenuStrip1.Items.Item(1).Enabled = True
-                ContextMenuStrip1.Items.Item(2).Enabled = True
+                RenombrarCarpetaToolStripMenuItem.Enabled = True
+                SeguridadToolStripMenuItem.Enabled = True
+                CopiarDirecciónDeLaCarpetaAlPortapapelesToolStripMenuItem.Enabled = True
             Else
-                ContextMenuStrip1.Items.Item(0).Enabled = False
-                ContextMenuStrip1.Items.Item(1).Enabled = False
-                ContextMenuStrip1.Items.Item(2).Enabled = True
+                RenombrarCarpetaToolStripMenuItem.Enabled = False
+                SeguridadToolStripMenuItem.Enabled = False
+                CopiarDirecciónDeLaCarpetaAlPortapapelesToolStripMenuItem.Enabled = True
             End If
         Else
-            ContextMenuStrip1.Items.Item(0).Enabled = False
-            ContextMenuStrip1.Items.Item(1).Enabled = False
-            ContextMenuStrip1.Items.Item(2).Enabled = True
+            RenombrarCarpetaToolStripMenuItem.Enabled = False
+            SeguridadToolStripMenuItem.Enabled = False
+            CopiarDirecciónDeLaCarpetaAlPortapapelesToolStripMenuItem.Enabled = True
         End If
         Dim selectedNode As String = e.Node.Name
         'This label Will show the selected folder path
-        Label2.Text = "\\" + TreeView1.SelectedNode.FullPath.ToString()
+        Label2.Text = "\\" + TreeView1.SelectedNode.FullPath
         If e.Node.Nodes.Count > 0 Then
             e.Node.Expand()
         End If
@@ -169,25 +167,25 @@ Public Class recursosCompartidosArbol
             Else
                 ' Any path containing ".LOG" or "REMOVE" (case-sensitive) is refused. The log then
                 ' gets only its header line.
-                If TreeView1.SelectedNode.FullPath.ToString.Contains(".LOG") Or TreeView1.SelectedNode.FullPath.ToString.Contains("REMOVE") Then
+                If TreeView1.SelectedNode.FullPath.Contains(".LOG") Or TreeView1.SelectedNode.FullPath.Contains("REMOVE") Then
                     Cursor = Cursors.Default
                     MsgBox("No se pueden modificar las carpertas de sistema")
                 Else
                     ' TopNode is the first node in view, which is the server root while the tree
                     ' is not scrolled.
                     If TreeView1.SelectedNode.Equals(TreeView1.TopNode) = False Then
-                        If WMIClass.isDirectory("\\" + TreeView1.SelectedNode.FullPath.ToString()) = False Then
+                        If WMIClass.isDirectory("\\" + TreeView1.SelectedNode.FullPath) = False Then
                             MsgBox("Se debe seleccionar una carpeta para poder crear otra dentro de ella")
                             logEntry = logEntry + vbCrLf + "Error: al crear la carpeta, se ha intentado crear la carpeta en un archivo"
                         Else
                             ' The dialog result is not checked. nombre holds whatever loadName
                             ' last stored, which may be a name from an earlier action.
                             NombreNuevaCarpeta.ShowDialog()
-                            logEntry = logEntry + vbCrLf + "Nombre de nueva carpeta:" + nombre + vbCrLf + "dirección de nueva carpeta:\\" + TreeView1.SelectedNode.FullPath.ToString() + vbCrLf + "Creando carpeta..."
+                            logEntry = logEntry + vbCrLf + "Nombre de nueva carpeta:" + nombre + vbCrLf + "dirección de nueva carpeta:\\" + TreeView1.SelectedNode.FullPath + vbCrLf + "Creando carpeta..."
                             Dim index As Integer
                             Try
                                 Cursor = Cursors.WaitCursor
-                                WMIClass.createFolderArbol("\\" + TreeView1.SelectedNode.FullPath.ToString(), nombre)
+                                WMIClass.createFolderArbol("\\" + TreeView1.SelectedNode.FullPath, nombre)
                                 logEntry = logEntry + vbCrLf + "Carpeta creada"
                                 logEntry = logEntry + vbCrLf + "Se ha creado una carpeta dentro de los recursos compartidos del servidor"
                                 Cursor = Cursors.Default
@@ -226,15 +224,15 @@ Public Class recursosCompartidosArbol
             Dim logEntry As String = "-------Renombrar carpeta en recurso compartido-------"
             If TreeView1.SelectedNode Is Nothing = False Then
                 If TreeView1.SelectedNode.Equals(TreeView1.TopNode) = False Then
-                    If WMIClass.isDirectory("\\" + TreeView1.SelectedNode.FullPath.ToString()) = False Then
+                    If WMIClass.isDirectory("\\" + TreeView1.SelectedNode.FullPath) = False Then
                         MsgBox("Se debe seleccionar una carpeta para poder renombrarla")
                         logEntry = logEntry + vbCrLf + "Error: no se ha seleccionado una carpeta para renombrarla"
                     Else
                         NombreNuevaCarpeta.ShowDialog()
-                        logEntry = logEntry + vbCrLf + "Nombre nuevo para la carpeta:" + nombre + vbCrLf + "dirección de la carpeta:\\" + TreeView1.SelectedNode.FullPath.ToString() + vbCrLf + "Renombrando carpeta..."
+                        logEntry = logEntry + vbCrLf + "Nombre nuevo para la carpeta:" + nombre + vbCrLf + "dirección de la carpeta:\\" + TreeView1.SelectedNode.FullPath + vbCrLf + "Renombrando carpeta..."
                         Try
                             ' Rename gets FullPath without the leading "\\".
-                            WMIClass.renameFolder(TreeView1.SelectedNode.FullPath.ToString(), nombre)
+                            WMIClass.renameFolder(TreeView1.SelectedNode.FullPath, nombre)
                             logEntry = logEntry + vbCrLf + "Nombre de la carpeta cambiado"
                         Catch ex As Exception When nombre = ""
                             MsgBox("Error al renombrar la carpeta, el nombre a asignar a la carpeta no puede ser vacío " + ex.Message)
@@ -263,7 +261,7 @@ Public Class recursosCompartidosArbol
             If TreeView1.SelectedNode Is Nothing = False Then
                 Cursor = Cursors.WaitCursor
                 If TreeView1.SelectedNode.Equals(TreeView1.TopNode) = False Then
-                    If WMIClass.isDirectory("\\" + TreeView1.SelectedNode.FullPath.ToString()) = False Then
+                    If WMIClass.isDirectory("\\" + TreeView1.SelectedNode.FullPath) = False Then
                         Cursor = Cursors.Default
                         MsgBox("Se debe seleccionar una carpeta para poder eliminarla")
                         logEntry = logEntry + vbCrLf + "Error: no se ha seleccionado una carpeta para eliminarla"
@@ -272,14 +270,14 @@ Public Class recursosCompartidosArbol
                         ' directory. For example "SRV01\Datos" checks "\\SRV01\Datos".
                         ' "SRV01\Datos\Sub" checks "\\SRV01\Sub", so it is refused if a share
                         ' named Sub exists on that server.
-                        Dim s As String() = TreeView1.SelectedNode.FullPath.ToString().Split("\")
+                        Dim s As String() = TreeView1.SelectedNode.FullPath.Split("\")
                         If WMIClass.isDirectory("\\" + s(0) + "\" + s(s.Length() - 1)) Then
                             Cursor = Cursors.Default
                             MsgBox("No se puede eliminar un Recurso Compartido")
                         Else
-                            logEntry = logEntry + vbCrLf + "dirección de la carpeta:\\" + TreeView1.SelectedNode.FullPath.ToString() + vbCrLf + "Eliminando carpeta..."
+                            logEntry = logEntry + vbCrLf + "dirección de la carpeta:\\" + TreeView1.SelectedNode.FullPath + vbCrLf + "Eliminando carpeta..."
                             Try
-                                WMIClass.deleteFolderArbol("\\" + TreeView1.SelectedNode.FullPath.ToString())
+                                WMIClass.deleteFolderArbol("\\" + TreeView1.SelectedNode.FullPath)
                                 logEntry = logEntry + vbCrLf + "Carpeta eliminada"
                                 Cursor = Cursors.Default
                             Catch ex As Exception
@@ -312,14 +310,14 @@ Public Class recursosCompartidosArbol
             Dim logEntry As String = "-------Renombrar carpeta en recurso compartido-------"
             If TreeView1.SelectedNode Is Nothing = False Then
                 If TreeView1.SelectedNode.Equals(TreeView1.TopNode) = False Then
-                    If WMIClass.isDirectory("\\" + TreeView1.SelectedNode.FullPath.ToString()) = False Then
+                    If WMIClass.isDirectory("\\" + TreeView1.SelectedNode.FullPath) = False Then
                         MsgBox("Se debe seleccionar una carpeta para poder renombrarla")
                         logEntry = logEntry + vbCrLf + "Error: no se ha seleccionado una carpeta para renombrarla"
                     Else
                         NombreNuevaCarpeta.ShowDialog()
-                        logEntry = logEntry + vbCrLf + "Nombre nuevo para la carpeta:" + nombre + vbCrLf + "dirección de la carpeta:\\" + TreeView1.SelectedNode.FullPath.ToString() + vbCrLf + "Renombrando carpeta..."
+                        logEntry = logEntry + vbCrLf + "Nombre nuevo para la carpeta:" + nombre + vbCrLf + "dirección de la carpeta:\\" + TreeView1.SelectedNode.FullPath + vbCrLf + "Renombrando carpeta..."
                         Try
-                            WMIClass.renameFolder(TreeView1.SelectedNode.FullPath.ToString(), nombre)
+                            WMIClass.renameFolder(TreeView1.SelectedNode.FullPath, nombre)
                             logEntry = logEntry + vbCrLf + "Nombre de la carpeta cambiado"
                         Catch ex As Exception When nombre = ""
                             MsgBox("Error al renombrar la carpeta, el nombre a asignar a la carpeta no puede ser vacío " + ex.Message)
@@ -345,16 +343,16 @@ Public Class recursosCompartidosArbol
         ' Uses the same share-root test as deleting, but here it only warns and still goes on to
         ' the permission dialog. SelectedNode is set whenever this menu can be clicked, because
         ' the menu is disabled again each time the tree is rebuilt.
-        Dim s As String() = TreeView1.SelectedNode.FullPath.ToString().Split("\")
+        Dim s As String() = TreeView1.SelectedNode.FullPath.Split("\")
         If WMIClass.isDirectory("\\" + s(0) + "\" + s(s.Length() - 1)) Then
             MsgBox("Al establecer permisos de forma remota en la carpeta raíz de un recurso compartido quitará todos los permisos heredados de dicha carpeta raíz y de todas sus subcarpetas. Para establecer permisos sin quitar los permisos heredados, cambie los permisos en las carpetas secundarias.")
         End If
         ' Even after the share-root warning, the dialog opens only for folders that editableFolder
         ' accepts.
-        If WMIClass.editableFolder("\\" + TreeView1.SelectedNode.FullPath.ToString()) Then
+        If WMIClass.editableFolder("\\" + TreeView1.SelectedNode.FullPath) Then
             Cursor = Cursors.WaitCursor
             ' The folder path must be loaded before the dialog is shown.
-            SeguridadCarpeta.LoadCarpeta("\\" + TreeView1.SelectedNode.FullPath.ToString())
+            SeguridadCarpeta.LoadCarpeta("\\" + TreeView1.SelectedNode.FullPath)
             SeguridadCarpeta.ShowDialog()
             Cursor = Cursors.Default
         Else
