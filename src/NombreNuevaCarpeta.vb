@@ -3,17 +3,17 @@ Public Class NombreNuevaCarpeta
         'Comprueba que el usuario ha escrito un nombre y ha pulsado Aceptar
         If NombreTextBox.Text <> "" Then
             'Previamente, se comprueba que el nombre no contine símbolos no permitidos
-            Dim encontrado As Boolean = True
+            Dim nombreValido As Boolean = True
             ' Uses the file-name set rather than the path set, so path separators such as \ are
             ' rejected as well.
             For Each c As Char In IO.Path.GetInvalidFileNameChars()
                 If NombreTextBox.Text.Contains(c) Then
-                    ' encontrado stays True only when no invalid character is found.
-                    encontrado = False
+                    ' nombreValido stays True only when no invalid character is found.
+                    nombreValido = False
                     Exit For
                 End If
             Next
-            If encontrado Then 'Si todo es correcto, se escribe el nombre en el TreeView
+            If nombreValido Then 'Si todo es correcto, se escribe el nombre en el TreeView
                 recursosCompartidosArbol.loadName(NombreTextBox.Text)
                 Me.Close()
             Else

@@ -260,7 +260,7 @@ Public Class SeguridadCarpeta
             Dim i As ListViewItem
             Me.Cursor = Cursors.WaitCursor
             For Each i In UsersListView.SelectedItems
-                seleccionado = CType(i, ListViewItem).Index
+                seleccionado = i.Index
                 UGNameLabel.Text = i.Text
                 Dim yaestaen As Boolean = False
                 Dim eselemento As Integer = 0
@@ -394,11 +394,11 @@ Public Class SeguridadCarpeta
     Private Sub UsersView_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles UsersView.MouseUp
         If primero = False Then
             permisChange = True
-            Dim siexiste As Integer = 0
+            Dim indiceUsuario As Integer = 0
             ' The last entry whose name matches the label wins. With no match, the index stays 0.
             For j = 0 To TodosPermisos.Count - 1     'Solo para saber el índice del seleccionado
                 If TodosPermisos(j).usuario = UGNameLabel.Text Then
-                    siexiste = j
+                    indiceUsuario = j
                 End If
             Next
             Dim CellSel As MyCell
@@ -413,11 +413,11 @@ Public Class SeguridadCarpeta
                     UsersView.Items(CellSel.Row).SubItems(CellSel.Col - 1).Text = Chr(168)
                     UsersView.Items(0).SubItems(CellSel.Col - 1).Text = Chr(168)
                     If CellSel.Col = 2 Then
-                        TodosPermisos(siexiste).perms(0).allow = False
-                        TodosPermisos(siexiste).perms(CellSel.Row).allow = False
+                        TodosPermisos(indiceUsuario).perms(0).allow = False
+                        TodosPermisos(indiceUsuario).perms(CellSel.Row).allow = False
                     Else
-                        TodosPermisos(siexiste).perms(0).deny = False
-                        TodosPermisos(siexiste).perms(CellSel.Row).deny = False
+                        TodosPermisos(indiceUsuario).perms(0).deny = False
+                        TodosPermisos(indiceUsuario).perms(CellSel.Row).deny = False
                     End If
                     ' For rows 1 to 3, rows 1..Row are cleared in the same column, so clearing row
                     ' 3 also clears rows 1 and 2. Row 0 was cleared just above.
@@ -425,9 +425,9 @@ Public Class SeguridadCarpeta
                         For j = 1 To CellSel.Row
                             UsersView.Items(j).SubItems(CellSel.Col - 1).Text = Chr(168)
                             If CellSel.Col = 2 Then
-                                TodosPermisos(siexiste).perms(j).allow = False
+                                TodosPermisos(indiceUsuario).perms(j).allow = False
                             Else
-                                TodosPermisos(siexiste).perms(j).deny = False
+                                TodosPermisos(indiceUsuario).perms(j).deny = False
                             End If
                         Next
                     ElseIf CellSel.Row = 4 Then
@@ -435,17 +435,17 @@ Public Class SeguridadCarpeta
                         For j = 1 To 2
                             UsersView.Items(j).SubItems(CellSel.Col - 1).Text = Chr(168)
                             If CellSel.Col = 2 Then
-                                TodosPermisos(siexiste).perms(j).allow = False
+                                TodosPermisos(indiceUsuario).perms(j).allow = False
                             Else
-                                TodosPermisos(siexiste).perms(j).deny = False
+                                TodosPermisos(indiceUsuario).perms(j).deny = False
                             End If
                         Next
                     ElseIf CellSel.Row = 5 Then
                         UsersView.Items(1).SubItems(CellSel.Col - 1).Text = Chr(168)
                         If CellSel.Col = 2 Then
-                            TodosPermisos(siexiste).perms(1).allow = False
+                            TodosPermisos(indiceUsuario).perms(1).allow = False
                         Else
-                            TodosPermisos(siexiste).perms(1).deny = False
+                            TodosPermisos(indiceUsuario).perms(1).deny = False
                         End If
                     End If
                     bOWCheck(CellSel.Row) = False
@@ -456,42 +456,42 @@ Public Class SeguridadCarpeta
                     If CellSel.Col = 2 Then
                         If UsersView.Items(CellSel.Row).SubItems(2).ForeColor <> Color.DarkGray Then
                             UsersView.Items(CellSel.Row).SubItems(2).Text = Chr(168)
-                            TodosPermisos(siexiste).perms(CellSel.Row).deny = False
+                            TodosPermisos(indiceUsuario).perms(CellSel.Row).deny = False
                             UsersView.Items(0).SubItems(2).Text = Chr(168)
-                            TodosPermisos(siexiste).perms(0).deny = False
+                            TodosPermisos(indiceUsuario).perms(0).deny = False
                         End If
-                        TodosPermisos(siexiste).perms(CellSel.Row).allow = True
+                        TodosPermisos(indiceUsuario).perms(CellSel.Row).allow = True
                         ' Allow on row 0 sets rows 1 to 5 and clears their Deny. Row 1 sets rows 2
                         ' to 5, and row 2 sets rows 2 to 4. Locked cells are skipped.
                         If (CellSel.Row = 0) Then
                             For j = 1 To 5
                                 If UsersView.Items(j).SubItems(1).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(1).Text = Chr(254)
-                                    TodosPermisos(siexiste).perms(j).allow = True
+                                    TodosPermisos(indiceUsuario).perms(j).allow = True
                                 End If
 
                                 If UsersView.Items(j).SubItems(2).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(2).Text = Chr(168)
-                                    TodosPermisos(siexiste).perms(j).deny = False
+                                    TodosPermisos(indiceUsuario).perms(j).deny = False
                                 End If
                             Next
                         ElseIf (CellSel.Row = 1) Then
                             For j = 2 To 5
                                 If UsersView.Items(j).SubItems(1).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(1).Text = Chr(254)
-                                    TodosPermisos(siexiste).perms(j).allow = True
+                                    TodosPermisos(indiceUsuario).perms(j).allow = True
                                 End If
 
                                 If UsersView.Items(j).SubItems(2).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(2).Text = Chr(168)
-                                    TodosPermisos(siexiste).perms(j).deny = False
+                                    TodosPermisos(indiceUsuario).perms(j).deny = False
                                 End If
                             Next
                         ElseIf (CellSel.Row = 2) Then
                             For j = 2 To 4
                                 If UsersView.Items(j).SubItems(1).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(1).Text = Chr(254)
-                                    TodosPermisos(siexiste).perms(j).allow = True
+                                    TodosPermisos(indiceUsuario).perms(j).allow = True
                                 End If
                             Next
                             ' Allow on row 2 clears Deny on rows 0 to 4, and rows 3 and 4 do the
@@ -499,21 +499,21 @@ Public Class SeguridadCarpeta
                             For j = 0 To 4
                                 If UsersView.Items(j).SubItems(2).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(2).Text = Chr(168)
-                                    TodosPermisos(siexiste).perms(j).deny = False
+                                    TodosPermisos(indiceUsuario).perms(j).deny = False
                                 End If
                             Next
                         ElseIf CellSel.Row = 3 Or CellSel.Row = 4 Then
                             For j = 0 To 4
                                 If UsersView.Items(j).SubItems(2).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(2).Text = Chr(168)
-                                    TodosPermisos(siexiste).perms(j).deny = False
+                                    TodosPermisos(indiceUsuario).perms(j).deny = False
                                 End If
                             Next
                         ElseIf CellSel.Row = 5 Then
                             For j = 0 To 1
                                 If UsersView.Items(j).SubItems(2).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(2).Text = Chr(168)
-                                    TodosPermisos(siexiste).perms(j).deny = False
+                                    TodosPermisos(indiceUsuario).perms(j).deny = False
                                 End If
                             Next
                         End If
@@ -522,58 +522,58 @@ Public Class SeguridadCarpeta
                         ' The Deny branch mirrors the Allow branch with the two columns swapped.
                         If UsersView.Items(CellSel.Row).SubItems(1).ForeColor <> Color.DarkGray Then
                             UsersView.Items(CellSel.Row).SubItems(1).Text = Chr(168)
-                            TodosPermisos(siexiste).perms(CellSel.Row).allow = False
+                            TodosPermisos(indiceUsuario).perms(CellSel.Row).allow = False
                             UsersView.Items(0).SubItems(1).Text = Chr(168)
-                            TodosPermisos(siexiste).perms(0).allow = False
+                            TodosPermisos(indiceUsuario).perms(0).allow = False
                         End If
-                        TodosPermisos(siexiste).perms(CellSel.Row).deny = True
+                        TodosPermisos(indiceUsuario).perms(CellSel.Row).deny = True
                         If (CellSel.Row = 0) Then
                             For j = 1 To 5
                                 If UsersView.Items(j).SubItems(2).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(2).Text = Chr(254)
-                                    TodosPermisos(siexiste).perms(j).deny = True
+                                    TodosPermisos(indiceUsuario).perms(j).deny = True
                                 End If
                                 If UsersView.Items(j).SubItems(1).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(1).Text = Chr(168)
-                                    TodosPermisos(siexiste).perms(j).allow = False
+                                    TodosPermisos(indiceUsuario).perms(j).allow = False
                                 End If
                             Next
                         ElseIf (CellSel.Row = 1) Then
                             For j = 2 To 5
                                 If UsersView.Items(j).SubItems(2).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(2).Text = Chr(254)
-                                    TodosPermisos(siexiste).perms(j).deny = True
+                                    TodosPermisos(indiceUsuario).perms(j).deny = True
                                 End If
                                 If UsersView.Items(j).SubItems(1).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(1).Text = Chr(168)
-                                    TodosPermisos(siexiste).perms(j).allow = False
+                                    TodosPermisos(indiceUsuario).perms(j).allow = False
                                 End If
                             Next
                         ElseIf (CellSel.Row = 2) Then
                             For j = 2 To 4
                                 If UsersView.Items(j).SubItems(2).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(2).Text = Chr(254)
-                                    TodosPermisos(siexiste).perms(j).deny = True
+                                    TodosPermisos(indiceUsuario).perms(j).deny = True
                                 End If
                             Next
                             For j = 0 To 4
                                 If UsersView.Items(j).SubItems(1).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(1).Text = Chr(168)
-                                    TodosPermisos(siexiste).perms(j).allow = False
+                                    TodosPermisos(indiceUsuario).perms(j).allow = False
                                 End If
                             Next
                         ElseIf CellSel.Row = 3 Or CellSel.Row = 4 Then
                             For j = 0 To 4
                                 If UsersView.Items(j).SubItems(1).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(1).Text = Chr(168)
-                                    TodosPermisos(siexiste).perms(j).allow = False
+                                    TodosPermisos(indiceUsuario).perms(j).allow = False
                                 End If
                             Next
                         ElseIf CellSel.Row = 5 Then
                             For j = 0 To 1
                                 If UsersView.Items(j).SubItems(1).ForeColor <> Color.DarkGray Then
                                     UsersView.Items(j).SubItems(1).Text = Chr(168)
-                                    TodosPermisos(siexiste).perms(j).allow = False
+                                    TodosPermisos(indiceUsuario).perms(j).allow = False
                                 End If
                             Next
                         End If
@@ -583,16 +583,16 @@ Public Class SeguridadCarpeta
             End If
             ' modificado cannot be assigned through the list indexer, because the indexer returns
             ' a copy of the structure, so the entry is replaced instead. RemoveAt followed by Add
-            ' moves the entry to the end of the list, which is why siexiste is looked up by name
+            ' moves the entry to the end of the list, which is why indiceUsuario is looked up by name
             ' on every click.
-            If TodosPermisos(siexiste).modificado = False Then
+            If TodosPermisos(indiceUsuario).modificado = False Then
                 Dim add As Permissions
-                add.usuario = TodosPermisos(siexiste).usuario
+                add.usuario = TodosPermisos(indiceUsuario).usuario
                 add.modificado = True
                 ' This shares the same perms array, so the rights changed above are kept in the
                 ' new entry.
-                add.perms = TodosPermisos(siexiste).perms
-                TodosPermisos.RemoveAt(siexiste)
+                add.perms = TodosPermisos(indiceUsuario).perms
+                TodosPermisos.RemoveAt(indiceUsuario)
                 TodosPermisos.Add(add)
             End If
             AcceptButton.Enabled = True
@@ -610,13 +610,13 @@ Public Class SeguridadCarpeta
         Añadir.Solo("usergroup")
         Añadir.ShowDialog()
         If Objeto <> "" Then
-            Dim siesta As Boolean = True
+            Dim esNuevo As Boolean = True
             For i = 0 To UsersListView.Items.Count - 1
                 If (UsersListView.Items(i).Text = Objeto) Then
-                    siesta = False
+                    esNuevo = False
                 End If
             Next
-            If siesta Then
+            If esNuevo Then
                 Dim tot As Permissions
                 Dim lsvitem As New ListViewItem(Objeto)
                 UsersListView.Items.Add(lsvitem)

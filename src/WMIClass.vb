@@ -18,14 +18,12 @@ Public Class WMIClass
             Scope.Connect()
             Dim Query As New ObjectQuery("SELECT * FROM Win32_Share") 'Definimos la consulta de WMI (en este caso, las carpetas compartidas
             Dim Searcher As New ManagementObjectSearcher(Scope, Query) 'Ejecutamos la consulta
-            Dim Process As ManagementObject
-            Dim SharedElement As String
+            Dim share As ManagementObject
             ' The query has no filter, so every share WMI reports is listed, including hidden
             ' administrative shares whose names end in $.
-            For Each Process In Searcher.Get 'Para cada carpeta compartida, la añadimos en la lista
-                SharedElement = Process.GetPropertyValue("Name").ToString()
-                SharedElements.Add(SharedElement)
-            Next Process
+            For Each share In Searcher.Get 'Para cada carpeta compartida, la añadimos en la lista
+                SharedElements.Add(share.GetPropertyValue("Name").ToString())
+            Next share
             Return SharedElements 'Y devolvemos esta lista de strings
         Catch e As ManagementException 'En caso de haber errores:
             MessageBox.Show("An error occured while querying for WMI data: " & e.Message)
@@ -642,12 +640,12 @@ Public Class WMIClass
     ''' a caught error.
     ''' </summary>
     Public Shared Function GetPermission(ByVal carpeta As String, ByVal user As String, ByVal permis As String) As Boolean()
-        ' usuarios(3) declares four entries, indexes 0 to 3.
-        Dim usuarios(3) As Boolean
-        usuarios(0) = False
-        usuarios(1) = False
-        usuarios(2) = False
-        usuarios(3) = False
+        ' flags(3) declares four entries, indexes 0 to 3.
+        Dim flags(3) As Boolean
+        flags(0) = False
+        flags(1) = False
+        flags(2) = False
+        flags(3) = False
 
         Dim imp As New Impersonation
         imp.StartImpersonation([Settings].adminLogon.Split("\")(1), [Settings].userDNSDomain, [Settings].adminPassword)
@@ -681,42 +679,42 @@ Public Class WMIClass
                             ' rule does not satisfy "Modificar".
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.FullControl) = System.Security.AccessControl.FileSystemRights.FullControl Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
                         ElseIf permis = "Modificar" Then
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.Modify) = System.Security.AccessControl.FileSystemRights.Modify Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
                         ElseIf permis = "Lectura y ejecución" Then
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.ReadAndExecute) = System.Security.AccessControl.FileSystemRights.ReadAndExecute Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
@@ -725,42 +723,42 @@ Public Class WMIClass
                             ' tests only that single bit, not the whole ReadAndExecute set.
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.ReadData) = System.Security.AccessControl.FileSystemRights.ReadData Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
                         ElseIf permis = "Leer" Then
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.Read) = System.Security.AccessControl.FileSystemRights.Read Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
                         ElseIf permis = "Escribir" Then
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.Write) = System.Security.AccessControl.FileSystemRights.Write Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
@@ -789,7 +787,7 @@ Public Class WMIClass
             imp.EndImpersonation()
         End Try
 
-        Return usuarios
+        Return flags
     End Function
     ''' <summary>
     ''' Adds one Allow or Deny rule for user on the folder. The rule has ContainerInherit and
@@ -1049,11 +1047,11 @@ Public Class WMIClass
     ''' well; inheritance shows only in index 2.
     ''' </summary>
     Public Shared Function GetInHeritedPermission(ByVal carpeta As String, ByVal user As String, ByVal permis As String) As Boolean()
-        Dim usuarios(3) As Boolean
-        usuarios(0) = False
-        usuarios(1) = False
-        usuarios(2) = False
-        usuarios(3) = False
+        Dim flags(3) As Boolean
+        flags(0) = False
+        flags(1) = False
+        flags(2) = False
+        flags(3) = False
 
         Dim imp As New Impersonation
         imp.StartImpersonation([Settings].adminLogon.Split("\")(1), [Settings].userDNSDomain, [Settings].adminPassword)
@@ -1077,84 +1075,84 @@ Public Class WMIClass
                         If permis = "Control total" Then
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.FullControl) = System.Security.AccessControl.FileSystemRights.FullControl Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
                         ElseIf permis = "Modificar" Then
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.Modify) = System.Security.AccessControl.FileSystemRights.Modify Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
                         ElseIf permis = "Lectura y ejecución" Then
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.ReadAndExecute) = System.Security.AccessControl.FileSystemRights.ReadAndExecute Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
                         ElseIf permis = "Mostrar el contenido de la carpeta" Then
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.ReadData) = System.Security.AccessControl.FileSystemRights.ReadData Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
                         ElseIf permis = "Leer" Then
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.Read) = System.Security.AccessControl.FileSystemRights.Read Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
                         ElseIf permis = "Escribir" Then
                             If (fsarX.FileSystemRights And System.Security.AccessControl.FileSystemRights.Write) = System.Security.AccessControl.FileSystemRights.Write Then
                                 If fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Allow Then
-                                    usuarios(0) = True
+                                    flags(0) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 ElseIf fsarX.AccessControlType = System.Security.AccessControl.AccessControlType.Deny Then
-                                    usuarios(1) = True
+                                    flags(1) = True
                                     If fsarX.IsInherited = True Then
-                                        usuarios(2) = True
+                                        flags(2) = True
                                     End If
                                 End If
                             End If
@@ -1183,6 +1181,6 @@ Public Class WMIClass
             imp.EndImpersonation()
         End Try
 
-        Return usuarios
+        Return flags
     End Function
 End Class
