@@ -403,13 +403,13 @@ Partial Public Class PropiedadesEquipo
                 ' exact-name match below. Users already present are left to the modify block.
                 Dim equipousers As IList(Of String) = MailClass.GetDaclNamesNT(Equipo)
                 For j = 0 To UsersGroupsListView.Items.Count - 1
-                    Dim admiteste As Boolean = False
+                    Dim yaEnDacl As Boolean = False
                     For k = 0 To equipousers.Count - 1
                         If equipousers(k) = UsersGroupsListView.Items(j).Text Then
-                            admiteste = True
+                            yaEnDacl = True
                         End If
                     Next
-                    If admiteste = False Then
+                    If yaEnDacl = False Then
 
 
                         For x = 0 To TodosPermisos.Count - 1
@@ -473,7 +473,7 @@ Partial Public Class PropiedadesEquipo
                 'Permisos
                 msg = msg + vbNewLine + "Modificar permisos de:"
                 Dim equipousers As IList(Of String) = MailClass.GetDaclNamesNT(Equipo)
-                Dim admiteste As Boolean = False
+                Dim yaEnDacl As Boolean = False
                 ' After each call, element 0 tells whether the server already has an Allow ACE
                 ' for that permission and element 1 whether it has a Deny ACE. The array is
                 ' replaced on every call.
@@ -483,12 +483,12 @@ Partial Public Class PropiedadesEquipo
                     'Verificaqeu el usuario ya tenga alguna ACE en el servidor
                     For k = 0 To equipousers.Count - 1
                         If equipousers(k) = UsersGroupsListView.Items(j).Text Then
-                            admiteste = True
+                            yaEnDacl = True
                         End If
                     Next
 
                     'el equipo tiene ace en el servidor, por tanto acocede al if
-                    If admiteste = True Then
+                    If yaEnDacl = True Then
                         'Busca las tablas de permisos del usuario
                         For x = 0 To TodosPermisos.Count - 1
                             'Comprueba que el nombre del usuario no sea el administrador 
@@ -585,15 +585,15 @@ Partial Public Class PropiedadesEquipo
                 msg = msg + vbNewLine + "Quitar todos los permisos a:"
                 Dim ListPermisos As IList(Of String) = MailClass.GetDaclNamesNT(Equipo)
                 For j = 0 To UsersToRemove.Count - 1
-                    Dim admiteste As Boolean = False
+                    Dim yaEnDacl As Boolean = False
                     For k = 0 To ListPermisos.Count - 1
                         ' This is a substring match, unlike the exact comparisons in the
                         ' blocks above. A DACL entry "DOM\pc1" counts as present for "pc1".
                         If ListPermisos(k).Contains(UsersToRemove(j)) Then
-                            admiteste = True
+                            yaEnDacl = True
                         End If
                     Next
-                    If admiteste = True Then
+                    If yaEnDacl = True Then
                         Dim x As Integer
                         For x = 0 To TodosPermisos.Count - 1
                             If TodosPermisos(x).usuario = UsersToRemove(j) Then

@@ -231,23 +231,23 @@ Partial Public Class PropiedadesEquipo
                     ObjectPanel.Visible = False
                     SecurityPanel.Visible = False
                 End Try
-                Dim user As String
+                Dim grupo As String
                 Dim ListaUsuarios As New List(Of String)
                 Dim m As Integer
                 For m = 0 To GroupsListView.Items.Count - 1
                     ' The primary group is skipped here as well, because the computer already
                     ' belongs to it through primaryGroupID.
                     If Not GroupsListView.Items(m).Text = primaryGroupName Then
-                        user = GroupsListView.Items(m).SubItems(0).Text
+                        grupo = GroupsListView.Items(m).SubItems(0).Text
                         ListaUsuarios = New List(Of String)
-                        ListaUsuarios = groupClass.GetGroupMembers(user)
+                        ListaUsuarios = groupClass.GetGroupMembers(grupo)
                         Try
                             ' GetDN is called again on each pass, so after a rename above it
                             ' resolves the new name. The group's current member count is passed
                             ' along with the computer's DN.
-                            groupClass.SetGroupPropertyInsert(user, "member", GenericClass.GetDN(Equipo), ListaUsuarios.Count)
+                            groupClass.SetGroupPropertyInsert(grupo, "member", GenericClass.GetDN(Equipo), ListaUsuarios.Count)
                         Catch ex As System.AccessViolationException
-                            MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & user)
+                            MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & grupo)
                             consol += vbCrLf & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(m).SubItems(0).Text & ex.Message
                             errorAlguno = True
                             MemberOfPanel.Visible = True
@@ -258,7 +258,7 @@ Partial Public Class PropiedadesEquipo
                             ObjectPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As FieldAccessException
-                            MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & user)
+                            MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & grupo)
                             consol += vbCrLf & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(m).SubItems(0).Text & ex.Message
                             errorAlguno = True
                             MemberOfPanel.Visible = True
@@ -269,7 +269,7 @@ Partial Public Class PropiedadesEquipo
                             ObjectPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As MemberAccessException
-                            MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & user)
+                            MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & grupo)
                             consol += vbCrLf & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(m).SubItems(0).Text & ex.Message
                             errorAlguno = True
                             MemberOfPanel.Visible = True
@@ -280,7 +280,7 @@ Partial Public Class PropiedadesEquipo
                             ObjectPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As UnauthorizedAccessException
-                            MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & user)
+                            MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & grupo)
                             consol += vbCrLf & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(m).SubItems(0).Text & ex.Message
                             errorAlguno = True
                             MemberOfPanel.Visible = True
@@ -290,7 +290,7 @@ Partial Public Class PropiedadesEquipo
                             GeneralPanel.Visible = False
                             ObjectPanel.Visible = False
                             SecurityPanel.Visible = False
-                        Catch ex As Exception When user = ""
+                        Catch ex As Exception When grupo = ""
                             MsgBox("Error el Grupo al que se quiere añadir el equipo no pude ser vacío " & ex.Message)
                             consol += vbCrLf & "Error: el Grupo al que se quiere añadir el equipo no pude ser vacío " & ex.Message
                             errorAlguno = True
@@ -302,7 +302,7 @@ Partial Public Class PropiedadesEquipo
                             ObjectPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As Exception
-                            MsgBox("Error al añadir el equipo al grupo " & user)
+                            MsgBox("Error al añadir el equipo al grupo " & grupo)
                             consol += vbCrLf & "Error: al añadir el equipo al grupo " & GroupsListView.Items(m).SubItems(0).Text & ex.Message
                             errorAlguno = True
                             MemberOfPanel.Visible = True

@@ -43,7 +43,7 @@ Partial Public Class PropiedadesEquipo
                 ' Setting Sorting here sorts the items already added, so Items(0) below is the
                 ' alphabetically first name, not the first one GetDaclNamesNT returned.
                 UsersGroupsListView.Sorting = SortOrder.Ascending
-                Dim sans As New System.Drawing.Font("Wingdings", 12, Drawing.FontStyle.Regular)
+                Dim wingdings As New System.Drawing.Font("Wingdings", 12, Drawing.FontStyle.Regular)
                 'Aquí añadimos las columnas de la lista de permisos y sus casillas
                 PermisListView.Columns.Add("Permiso", 280, HorizontalAlignment.Left)
                 PermisListView.Columns.Add("Allow", 40, HorizontalAlignment.Center)
@@ -83,9 +83,9 @@ Partial Public Class PropiedadesEquipo
                         .Items(n).SubItems.Add(Chr(254))
                         .Items(n).SubItems.Add(Chr(168))
                         .Items(n).SubItems.Item(1).ForeColor = Color.Black
-                        .Items(n).SubItems.Item(1).Font = (sans)
+                        .Items(n).SubItems.Item(1).Font = (wingdings)
                         .Items(n).SubItems.Item(2).ForeColor = Color.Black
-                        .Items(n).SubItems.Item(2).Font = (sans)
+                        .Items(n).SubItems.Item(2).Font = (wingdings)
                         ' ReDim without Preserve clears the array each pass, so after the loop
                         ' bOWCheck has 20 elements (indices 0 to 19), all False.
                         ReDim bOWCheck(n)
@@ -255,11 +255,11 @@ Partial Public Class PropiedadesEquipo
                 ' Removes a trailing "/" plus the group name. For example,
                 ' "dom/Equipos/Ventas" with Objeto "Ventas" gives "dom/Equipos", which becomes the
                 ' second column.
-                Dim NURE As String = If(GrupoP.EndsWith("/" & Objeto, StringComparison.Ordinal), GrupoP.Substring(0, GrupoP.Length - Objeto.Length - 1), GrupoP)
+                Dim ruta As String = If(GrupoP.EndsWith("/" & Objeto, StringComparison.Ordinal), GrupoP.Substring(0, GrupoP.Length - Objeto.Length - 1), GrupoP)
 
                 Dim nuevoitem(1) As String
                 nuevoitem(0) = Objeto
-                nuevoitem(1) = NURE
+                nuevoitem(1) = ruta
                 Dim lstvItem As New ListViewItem(nuevoitem)
                 GroupsListView.Items.Add(lstvItem)
                 If primera = False Then

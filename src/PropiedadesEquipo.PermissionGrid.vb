@@ -386,14 +386,14 @@ Partial Public Class PropiedadesEquipo
         Añadir.Solo("vacio")
         Añadir.ShowDialog()
         If Objeto <> "" Then
-            Dim listaz As Boolean = True
+            Dim esNuevo As Boolean = True
             ' Duplicates are detected by display text only.
             For i As Integer = 0 To UsersGroupsListView.Items.Count - 1 Step 1
                 If UsersGroupsListView.Items.Item(i).Text = Objeto Then
-                    listaz = False
+                    esNuevo = False
                 End If
             Next
-            If listaz = True Then
+            If esNuevo = True Then
                 usersadd = True
                 Dim list As ListViewItem
                 list = New ListViewItem(Objeto)
