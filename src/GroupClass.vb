@@ -539,11 +539,11 @@ Public Class groupClass
     ''' <summary>
     ''' Metodo para obtener el valor de una propiedad tipo string de un grupo
     ''' </summary>
-    ''' <param name="UserName">Nombre del grupo que estamos buscando</param>
-    ''' <param name="UserProperty">Propiedad que queremos obtener</param>
+    ''' <param name="GroupName">Nombre del grupo que estamos buscando</param>
+    ''' <param name="GroupProperty">Propiedad que queremos obtener</param>
     ''' <returns>Devolvemos el valor de la propiedad</returns>
     ''' <remarks>Nos permite obtener el valor de una propiedad que sea de tipo String si queremos obtener un dato de un tipo diferente utilizaremos otras funciones como GetUserPropertyBool</remarks>
-    Public Shared Function GetGroupProperty(ByVal UserName As String, ByVal UserProperty As String) As String
+    Public Shared Function GetGroupProperty(ByVal GroupName As String, ByVal GroupProperty As String) As String
 
         ' Three outcomes: "" when the group is not found or the attribute is unset, the value's
         ' text otherwise, and Nothing after a caught exception. Only the first matching group is
@@ -555,7 +555,7 @@ Public Class groupClass
 
         Dim searcher As New DirectorySearcher(entry_d)
         GetGroupProperty = Nothing
-        searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(UserName) & "))"
+        searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GroupName) & "))"
         searcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection
         Dim SearchResults As SearchResult
@@ -570,47 +570,47 @@ Public Class groupClass
 
         Try
 
-            If SearchResults.GetDirectoryEntry.Properties(UserProperty).Value IsNot Nothing Then
+            If SearchResults.GetDirectoryEntry.Properties(GroupProperty).Value IsNot Nothing Then
                 ' A single-valued attribute gives its text; an integer such as groupType gives
                 ' signed decimal, e.g. "-2147483644" for &H80000004. A multi-valued attribute with
                 ' several values gives the array's type name ("System.Object[]") instead of the
                 ' values.
-                GetGroupProperty = SearchResults.GetDirectoryEntry.Properties(UserProperty).Value.ToString
+                GetGroupProperty = SearchResults.GetDirectoryEntry.Properties(GroupProperty).Value.ToString
             Else
                 GetGroupProperty = ""
             End If
 
         Catch Exp As System.FormatException
 
-            MsgBox("Error al acceder a un atributo del grupo, Error de formato del dato a obtener en  " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo, Error de formato del dato a obtener en  " & GroupProperty & Exp.Message)
 
         Catch Exp As System.AccessViolationException
 
-            MsgBox("Error al acceder a un atributo del grupo,No tienes permisos para acceder a este dato de " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,No tienes permisos para acceder a este dato de " & GroupProperty & Exp.Message)
 
         Catch Exp As System.ArgumentOutOfRangeException
 
-            MsgBox("Error al acceder a un atributo del grupo,Se ha intentado obtener un dato con un índice fuera de rango " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Se ha intentado obtener un dato con un índice fuera de rango " & GroupProperty & Exp.Message)
 
         Catch Exp As System.OperationCanceledException
 
-            MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación cancelada " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación cancelada " & GroupProperty & Exp.Message)
 
         Catch Exp As System.Data.OperationAbortedException
 
-            MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación abortada " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación abortada " & GroupProperty & Exp.Message)
 
         Catch Exp As System.OutOfMemoryException
 
-            MsgBox("Error al acceder a un atributo del grupo,La memoria está totalmente ocupada " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,La memoria está totalmente ocupada " & GroupProperty & Exp.Message)
 
         Catch Exp As System.FieldAccessException
 
-            MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato " & GroupProperty & Exp.Message)
 
         Catch Exp As System.MissingFieldException
 
-            MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato, no existe " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato, no existe " & GroupProperty & Exp.Message)
 
         End Try
 
@@ -620,15 +620,15 @@ Public Class groupClass
     ''' <summary>
     ''' Funcion que nos permite
     ''' </summary>
-    ''' <param name="UserName">Login en windows 2000 del grupo del que queremos obtener un dato</param>
-    ''' <param name="UserProperty">Nombre del atributo que queremos obtener </param>
+    ''' <param name="GroupName">Login en windows 2000 del grupo del que queremos obtener un dato</param>
+    ''' <param name="GroupProperty">Nombre del atributo que queremos obtener </param>
     ''' <returns>Devolvemos el valor del atributo del tipo String que hemos obtenido, si hemos obtenido algún otro tipo de dato utilizaremos las funciones GetUserPropertyBool o GetUserPropertyObject</returns>
     ''' <remarks>Se utilizará para obtener los atributos de la clase usuario que poseen un único valor, que es del tipo String.
     ''' El atributo recibido ha de ser el nombre interno que se le ha dado dentro del directorio, que puede ser el que se ve en la interfaz menos los espacio, mirar los alias, o el otro.
     ''' El atributo recibido ha de de ser un string, si fuese otro tipo de dato utilizar GetUserPropertyBool o UserPropertyObject
     ''' UserPropertyObject es la función que obtiene los datos que tengan más de un valor.
     ''' </remarks>
-    Public Shared Function GetGroupPropertyRefresh(ByVal UserName As String, ByVal UserProperty As String) As String
+    Public Shared Function GetGroupPropertyRefresh(ByVal GroupName As String, ByVal GroupProperty As String) As String
         ' Returns the same outcomes as GetGroupProperty. The difference is that it reads only the
         ' requested attribute straight from the server at call time, which also lets it return
         ' constructed attributes such as canonicalName.
@@ -639,7 +639,7 @@ Public Class groupClass
 
         Dim searcher As New DirectorySearcher(entry_d)
         GetGroupPropertyRefresh = Nothing
-        searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(UserName) & "))"
+        searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeFilterValue(GroupName) & "))"
         searcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection
         results = searcher.FindAll()
@@ -654,45 +654,45 @@ Public Class groupClass
 
         Try
 
-            dirEntry_d.RefreshCache(New String() {UserProperty})
+            dirEntry_d.RefreshCache(New String() {GroupProperty})
 
-            If dirEntry_d.Properties(UserProperty).Value IsNot Nothing Then
-                GetGroupPropertyRefresh = dirEntry_d.Properties(UserProperty).Value.ToString
+            If dirEntry_d.Properties(GroupProperty).Value IsNot Nothing Then
+                GetGroupPropertyRefresh = dirEntry_d.Properties(GroupProperty).Value.ToString
             Else
                 GetGroupPropertyRefresh = ""
             End If
 
         Catch Exp As System.FormatException
 
-            MsgBox("Error al acceder a un atributo del grupo,Error de formato del dato a obtener en  " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Error de formato del dato a obtener en  " & GroupProperty & Exp.Message)
 
         Catch Exp As System.AccessViolationException
 
-            MsgBox("Error al acceder a un atributo del grupo,No tienes permisos para acceder a este dato de " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,No tienes permisos para acceder a este dato de " & GroupProperty & Exp.Message)
 
         Catch Exp As System.ArgumentOutOfRangeException
 
-            MsgBox("Error al acceder a un atributo del grupo,Se ha intentado obtener un dato con un índice fuera de rango " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Se ha intentado obtener un dato con un índice fuera de rango " & GroupProperty & Exp.Message)
 
         Catch Exp As System.OperationCanceledException
 
-            MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación cancelada " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación cancelada " & GroupProperty & Exp.Message)
 
         Catch Exp As System.Data.OperationAbortedException
 
-            MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación abortada " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación abortada " & GroupProperty & Exp.Message)
 
         Catch Exp As System.OutOfMemoryException
 
-            MsgBox("Error al acceder a un atributo del grupo,La memoria está totalmente ocupada " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,La memoria está totalmente ocupada " & GroupProperty & Exp.Message)
 
         Catch Exp As System.FieldAccessException
 
-            MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato " & GroupProperty & Exp.Message)
 
         Catch Exp As System.MissingFieldException
 
-            MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato, no existe " & UserProperty & Exp.Message)
+            MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato, no existe " & GroupProperty & Exp.Message)
 
         End Try
 
@@ -782,10 +782,10 @@ Public Class groupClass
     ''' <summary>
     ''' Funcion que obtiene el atributo login del grupo a partir de su atributo distinguished name
     ''' </summary>
-    ''' <param name="UserDN">Atributo distinguished name del grupo que queremos averiguar su login</param>
+    ''' <param name="GroupDN">Atributo distinguished name del grupo que queremos averiguar su login</param>
     ''' <returns>Devolvemos un String con el Login del grupo que estabamos buscando</returns>
     ''' <remarks>Utilizaremos el DN del grupo para obtener su LOGIN y viceversa, oseà que a partir de este LOGIN obtendremos el DN del grupo.</remarks>
-    Public Shared Function GetGrouplogonN(ByVal UserDN As String) As String
+    Public Shared Function GetGrouplogonN(ByVal GroupDN As String) As String
         ' Looks a group up by its exact distinguishedName. It returns "No hay Datos" when there is
         ' no match or no sAMAccountName, and Nothing after a caught exception.
         Dim entry_d As New DirectoryEntry
@@ -797,7 +797,7 @@ Public Class groupClass
         GetGrouplogonN = Nothing
         ' The DN is escaped, so parentheses in an RDN such as "CN=Ventas (EU)" become \28 and \29
         ' and do not break the filter.
-        searcher.Filter = "(&(objectClass=group) (distinguishedName=" & EscapeFilterValue(UserDN) & "))"
+        searcher.Filter = "(&(objectClass=group) (distinguishedName=" & EscapeFilterValue(GroupDN) & "))"
         searcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection
         Dim SearchResults As SearchResult
@@ -818,35 +818,35 @@ Public Class groupClass
 
         Catch Exp As System.FormatException
 
-            MsgBox("Error al acceder al nombre de login del grupo, Error de formato del nombre de login a obtener en  " & UserDN & Exp.Message)
+            MsgBox("Error al acceder al nombre de login del grupo, Error de formato del nombre de login a obtener en  " & GroupDN & Exp.Message)
 
         Catch Exp As System.AccessViolationException
 
-            MsgBox("Error al acceder al nombre de login del grupo, No tienes permisos para acceder al nombre de login de " & UserDN & Exp.Message)
+            MsgBox("Error al acceder al nombre de login del grupo, No tienes permisos para acceder al nombre de login de " & GroupDN & Exp.Message)
 
         Catch Exp As System.ArgumentOutOfRangeException
 
-            MsgBox("Error al acceder al nombre de login del grupo, Se ha intentado obtener un dato con un índice fuera de rango " & UserDN & Exp.Message)
+            MsgBox("Error al acceder al nombre de login del grupo, Se ha intentado obtener un dato con un índice fuera de rango " & GroupDN & Exp.Message)
 
         Catch Exp As System.OperationCanceledException
 
-            MsgBox("Error al acceder al nombre de login del grupo, Se está intentando obtener un dato involucrado en una operación cancelada " & UserDN & Exp.Message)
+            MsgBox("Error al acceder al nombre de login del grupo, Se está intentando obtener un dato involucrado en una operación cancelada " & GroupDN & Exp.Message)
 
         Catch Exp As System.Data.OperationAbortedException
 
-            MsgBox("Error al acceder al nombre de login del grupo, Se está intentando obtener un dato involucrado en una operación abortada " & UserDN & Exp.Message)
+            MsgBox("Error al acceder al nombre de login del grupo, Se está intentando obtener un dato involucrado en una operación abortada " & GroupDN & Exp.Message)
 
         Catch Exp As System.OutOfMemoryException
 
-            MsgBox("Error al acceder al nombre de login del grupo, La memoria está totalmente ocupada " & UserDN & Exp.Message)
+            MsgBox("Error al acceder al nombre de login del grupo, La memoria está totalmente ocupada " & GroupDN & Exp.Message)
 
         Catch Exp As System.FieldAccessException
 
-            MsgBox("Error al acceder al nombre de login del grupo, Error al acceder a al ubicación física del dato " & UserDN & Exp.Message)
+            MsgBox("Error al acceder al nombre de login del grupo, Error al acceder a al ubicación física del dato " & GroupDN & Exp.Message)
 
         Catch Exp As System.MissingFieldException
 
-            MsgBox("Error al acceder al nombre de login del grupo, Error al acceder a al ubicación física del dato, no existe " & UserDN & Exp.Message)
+            MsgBox("Error al acceder al nombre de login del grupo, Error al acceder a al ubicación física del dato, no existe " & GroupDN & Exp.Message)
 
         End Try
 
@@ -1305,8 +1305,8 @@ Public Class groupClass
 
         Dim highPart As Int32
         Dim lowPart As Int32
-        Dim valRacu As Int64
-        Dim highLarg As ActiveDs.IADsLargeInteger
+        Dim int64Value As Int64
+        Dim largeInteger As ActiveDs.IADsLargeInteger
 
         ' Get the bytes from the high and low parts of the IADsLargeInteger
         Dim largeIntBytes(7) As Byte
@@ -1314,9 +1314,9 @@ Public Class groupClass
         ' This cast and the reads that follow run before the Try. A value that is not an
         ' IADsLargeInteger raises InvalidCastException to the caller instead of showing a message
         ' box.
-        highLarg = CType(resultados.Properties(GProperty).Value, ActiveDs.IADsLargeInteger)
-        lowPart = highLarg.LowPart
-        highPart = highLarg.HighPart
+        largeInteger = CType(resultados.Properties(GProperty).Value, ActiveDs.IADsLargeInteger)
+        lowPart = largeInteger.LowPart
+        highPart = largeInteger.HighPart
         ' The low half fills bytes 0-3 and the high half fills bytes 4-7. On a little-endian
         ' machine, ToInt64 then yields HighPart * 2^32 + LowPart, with LowPart read as unsigned,
         ' which plain Int32 arithmetic would not give. Example: HighPart 1 and LowPart -1 (all
@@ -1325,11 +1325,11 @@ Public Class groupClass
         BitConverter.GetBytes(highPart).CopyTo(largeIntBytes, 4)
 
         ' Get the LargeInt value as Int64
-        valRacu = BitConverter.ToInt64(largeIntBytes, 0)
+        int64Value = BitConverter.ToInt64(largeIntBytes, 0)
         Try
 
             If resultados.Properties(GProperty).Value IsNot Nothing Then
-                GetGroupPropertyLargeInterval = valRacu.ToString
+                GetGroupPropertyLargeInterval = int64Value.ToString
             Else
                 GetGroupPropertyLargeInterval = ""
             End If
@@ -1373,9 +1373,9 @@ Public Class groupClass
     ''' <summary>
     ''' Funcion que obtiene el atributo login del directorio activo a partir de su atributo CN, para las clases que acepten este atributo como identificador
     ''' </summary>
-    ''' <param name="UserDN">Atributo CN La clase de la que queremos obtener el atributo login en windows 2000</param>
+    ''' <param name="GroupCN">Atributo CN La clase de la que queremos obtener el atributo login en windows 2000</param>
     ''' <returns>Nos devolverà un string con el login</returns>
-    Public Shared Function GetGrouplogonNCN(ByVal UserDN As String) As String
+    Public Shared Function GetGrouplogonNCN(ByVal GroupCN As String) As String
         ' Matches on cn, so when groups in different OUs share a cn, the first result wins. It
         ' returns "No hay Datos" when nothing is found.
         Dim entry_d As New DirectoryEntry
@@ -1384,7 +1384,7 @@ Public Class groupClass
         entry_d.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim searcher As New DirectorySearcher(entry_d)
-        searcher.Filter = "(&(objectClass=group) (cn=" & EscapeFilterValue(UserDN) & "))"
+        searcher.Filter = "(&(objectClass=group) (cn=" & EscapeFilterValue(GroupCN) & "))"
         searcher.SearchScope = SearchScope.Subtree
 
         Dim results As SearchResultCollection
@@ -1470,7 +1470,7 @@ Public Class groupClass
         Dim oResults1 As SearchResultCollection
         Dim oResult1 As SearchResult
 
-        Dim CDCs As New List(Of String)
+        Dim adminGroups As New List(Of String)
 
         oResults = oSearcher.FindAll
 
@@ -1489,7 +1489,7 @@ Public Class groupClass
                 Try
                     ' The organization cn is repeated for each of its administrative groups; an
                     ' organization with no administrative groups adds nothing.
-                    CDCs.Add(oResult.GetDirectoryEntry.Properties("cn").Value.ToString + "/" + oResult1.GetDirectoryEntry.Properties("cn").Value.ToString)
+                    adminGroups.Add(oResult.GetDirectoryEntry.Properties("cn").Value.ToString + "/" + oResult1.GetDirectoryEntry.Properties("cn").Value.ToString)
 
                 Catch Exp As System.FormatException
 
@@ -1527,7 +1527,7 @@ Public Class groupClass
 
             Next
         Next
-        Return CDCs
+        Return adminGroups
     End Function
 
     ''' <summary>

@@ -359,7 +359,7 @@ Public Class NuevoGrupo
         Else
             ' The list is cleared on uncheck and reloaded on check, so checking again does not
             ' duplicate items.
-            CargarServidores()
+            CargarGruposAdministrativos()
             AliasTextBox.Enabled = True
             AdminGroupComboBox.Enabled = True
         End If
@@ -371,7 +371,7 @@ Public Class NuevoGrupo
     End Sub
 
     'Cargamos los grupos administrativos
-    Private Sub CargarServidores()
+    Private Sub CargarGruposAdministrativos()
 
         Cursor = Cursors.WaitCursor
 

@@ -277,8 +277,8 @@ Partial Public Class PropiedadesGrupo
                 ' prim is the primary group's name, derived from primaryGroupID, and is the one
                 ' group left out of the removal. These lookups sit outside any Try, so a failure
                 ' here goes to the outer Catch.
-                Dim dnbu As String = groupClass.GetGroupPropertyRefresh(Grupo, "primaryGroupID")
-                Dim prim As String = If(dnbu = "", "", UserClass.GetPrimaryGroup(dnbu, Grupo))
+                Dim primaryGroupID As String = groupClass.GetGroupPropertyRefresh(Grupo, "primaryGroupID")
+                Dim prim As String = If(primaryGroupID = "", "", UserClass.GetPrimaryGroup(primaryGroupID, Grupo))
 
                 Dim Groups As List(Of String) = groupClass.GetGroupGroups(Grupo)
                 ' All removals share one Try. The first failure stops the remaining removals,

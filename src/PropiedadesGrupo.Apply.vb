@@ -943,13 +943,13 @@ Partial Public Class PropiedadesGrupo
                         End If
                         ' ChangeOrigAuthGroup is called at most once. It runs only when at least
                         ' one listed user is already found in unauthOrig, the opposite list.
-                        Dim Change_Could_PerimisionAuthentified As Boolean = False
+                        Dim boolExists As Boolean = False
                         For i = 0 To UsersListView.Items.Count - 1
                             If MailClass.IsInOrigUnauthGroup(Me.Grupo, UsersListView.Items.Item(i).Text) Then
-                                Change_Could_PerimisionAuthentified = True
+                                boolExists = True
                             End If
                         Next
-                        If Change_Could_PerimisionAuthentified Then
+                        If boolExists Then
                             MailClass.ChangeOrigAuthGroup(Me.Grupo)
                         End If
                         For i = 0 To UsersListView.Items.Count - 1
@@ -1001,13 +1001,13 @@ Partial Public Class PropiedadesGrupo
                         ' This mirrors the "only from" case. A listed user already found in
                         ' authOrig triggers a single ChangeOrigAuthGroup call before the entries
                         ' are added to unauthOrig.
-                        Dim Change_Could_PerimisionAuthentified As Boolean = False
+                        Dim boolExists As Boolean = False
                         For i = 0 To UsersListView.Items.Count - 1
                             If MailClass.IsInOrigAuthGroup(Me.Grupo, UsersListView.Items.Item(i).Text) Then
-                                Change_Could_PerimisionAuthentified = True
+                                boolExists = True
                             End If
                         Next
-                        If Change_Could_PerimisionAuthentified Then
+                        If boolExists Then
                             MailClass.ChangeOrigAuthGroup(Me.Grupo)
                         End If
                         For i = 0 To UsersListView.Items.Count - 1
@@ -1672,7 +1672,7 @@ Partial Public Class PropiedadesGrupo
                 ' and the modify pass skips that user. That way the ACEs just written are not
                 ' compared and written a second time in the same call. When several new users are
                 ' added in one apply, only the last of them is skipped.
-                Dim User_ToRemove_Permisions As String = ""
+                Dim usermodif As String = ""
 
                 If usersadd Then 'Si añadimos grupos o usuarios a la hora de actualizar le damos permisos
                     log = log + vbNewLine + "Dar permisos respecto al grupo a:"
@@ -1734,7 +1734,7 @@ Partial Public Class PropiedadesGrupo
                                     Next
                                     ' The name is remembered so the modify pass below can skip
                                     ' this user.
-                                    User_ToRemove_Permisions = TodosPermisos(j).usuario
+                                    usermodif = TodosPermisos(j).usuario
                                 End If
                             Next
                         End If
@@ -1744,7 +1744,7 @@ Partial Public Class PropiedadesGrupo
                 If permisChange Then
                     log = log + vbNewLine + "Modificar permisos respecto al grupo a:"
                     ' The DACL names are read again here, so users that the add pass just granted
-                    ' ACEs to are now found in the DACL. User_ToRemove_Permisions keeps the last
+                    ' ACEs to are now found in the DACL. usermodif keeps the last
                     ' of them out of this pass.
                     Dim byname_list As IList(Of String) = MailClass.GetDaclNamesNT(Me.Grupo)
                     Dim exists As Boolean = False
@@ -1759,7 +1759,7 @@ Partial Public Class PropiedadesGrupo
                         Next
                         If exists Then
                             For j = 0 To TodosPermisos.Count - 1
-                                If User_ToRemove_Permisions <> UsersGroupsListView.Items(i).Text Then 'No actualizamos permisos al borrado todo.
+                                If usermodif <> UsersGroupsListView.Items(i).Text Then 'No actualizamos permisos al borrado todo.
                                     If TodosPermisos(j).usuario = UsersGroupsListView.Items(i).Text And TodosPermisos(j).modificado = True Then
                                         ' Only entries flagged modificado are compared against the
                                         ' DACL. Each one costs ten GetAcePermissionNT calls and up

@@ -10,11 +10,11 @@ Partial Public Class PropiedadesGrupo
 
     Private Sub PropiedadesGrupo_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim LogCadena As String
-        Dim Grupo1 As String
+        Dim grupoDN As String
         Dim adsisusers As IList(Of String)
         ' The DN is used only for the permission lookup. Every property read uses the plain group
         ' name in Grupo.
-        Grupo1 = GetDN(Grupo)
+        grupoDN = GetDN(Grupo)
         GeneralPanel.Visible = True
         GeneralPanel.Dock = DockStyle.Fill
         MembersPanel.Visible = False
@@ -90,7 +90,7 @@ Partial Public Class PropiedadesGrupo
             ' A non-numeric or empty value throws and lands in the catch below. Or evaluates every
             ' comparison. Any value other than these three is shown as distribution. The other
             ' radio button is disabled, so the type cannot be switched here.
-            If groupType = -2147483644 Or groupType = -2147483646 Or groupType = -2147483640 Then
+            If groupType = SecurityLocalgroup Or groupType = SecurityGlobalgroup Or groupType = SecurityUniversalgroup Then
                 SecurityRadioButton.Checked = True
                 DistributionRadioButton.Enabled = False
             Else
@@ -100,11 +100,11 @@ Partial Public Class PropiedadesGrupo
             ' Only -2147483644 and 4 count as domain local, and only -2147483646 and 2 as global.
             ' Every other value, including unlisted combinations, falls to universal. The two
             ' unchecked scope buttons are disabled.
-            If groupType = -2147483644 Or groupType = 4 Then
+            If groupType = SecurityLocalgroup Or groupType = Domainlocalgroup Then
                 DomLocalRadioButton.Checked = True
                 DomGlobalRadioButton.Enabled = False
                 DomUniversalRadioButton.Enabled = False
-            ElseIf groupType = -2147483646 Or groupType = 2 Then
+            ElseIf groupType = SecurityGlobalgroup Or groupType = Globalgroup Then
                 DomLocalRadioButton.Enabled = False
                 DomGlobalRadioButton.Checked = True
                 DomUniversalRadioButton.Enabled = False
@@ -139,9 +139,9 @@ Partial Public Class PropiedadesGrupo
                 ' GetGroupPropertyObject returns a String when the attribute holds one value and
                 ' an Object array when it holds several. Each shape has its own branch.
                 If GetGroupPropertyObject(Grupo, "member").GetType IsNot GetType(String) Then
-                    Dim prueba As Object() = GetGroupPropertyObject(Grupo, "member")
-                    For i = 0 To prueba.Count - 1
-                        Dim c As String = prueba(i).ToString
+                    Dim miembrosGrupo As Object() = GetGroupPropertyObject(Grupo, "member")
+                    For i = 0 To miembrosGrupo.Count - 1
+                        Dim c As String = miembrosGrupo(i).ToString
                         Dim strArray As String() = c.Split(",")
                         ' This takes the first comma-separated part and drops its first three
                         ' characters, so "CN=Ventas,OU=Grupos,DC=example,DC=com" gives "Ventas".
@@ -155,7 +155,7 @@ Partial Public Class PropiedadesGrupo
                             ' computer. "No hay Datos" is the value that moves the lookup on to
                             ' the next kind. The computer branch adds the row whatever name it
                             ' gets back.
-                            UserGroupName = UserClass.GetUserlogonN(prueba(i).ToString)
+                            UserGroupName = UserClass.GetUserlogonN(miembrosGrupo(i).ToString)
                             If UserGroupName <> "No hay Datos" Then
                                 ' The array has four slots, but only the name and the canonical
                                 ' name are filled, matching the two columns of MembersListView.
@@ -181,7 +181,7 @@ Partial Public Class PropiedadesGrupo
                                     SecurityPanel.Visible = False
                                 End Try
                             Else
-                                UserGroupName = groupClass.GetGrouplogonN(prueba(i).ToString)
+                                UserGroupName = groupClass.GetGrouplogonN(miembrosGrupo(i).ToString)
                                 If UserGroupName <> "No hay Datos" Then
                                     Dim x As String() = New String(3) {}
                                     x(0) = UserGroupName
@@ -205,7 +205,7 @@ Partial Public Class PropiedadesGrupo
                                         SecurityPanel.Visible = False
                                     End Try
                                 Else
-                                    UserGroupName = GetComputerlogonN(prueba(i).ToString)
+                                    UserGroupName = GetComputerlogonN(miembrosGrupo(i).ToString)
                                     Dim x As String() = New String(3) {}
                                     x(0) = UserGroupName
                                     Try
@@ -247,8 +247,8 @@ Partial Public Class PropiedadesGrupo
                         End Try
                     Next
                 Else
-                    Dim prueba As String = GetGroupPropertyObject(Grupo, "member").ToString
-                    Dim strArray As String() = prueba.Split(",")
+                    Dim miembroGrupo As String = GetGroupPropertyObject(Grupo, "member").ToString
+                    Dim strArray As String() = miembroGrupo.Split(",")
                     Dim commonname As String = strArray(0).Substring(3)
                     Dim UserGroupName As String
                     UserGroupName = UserClass.GetUserlogonN(GetGroupPropertyObject(Grupo, "member").ToString)
@@ -1019,7 +1019,7 @@ Partial Public Class PropiedadesGrupo
                 ' The row's display text from Permisos is passed as the permission argument.
                 ' Renaming or reordering an entry in Permisos changes what is requested for that
                 ' row. temp(0) to temp(3) are read as allow, deny, fijoA and fijoD.
-                temp = MailClass.GetAcePermissionNT(UsersGroupsListView.Items(J).Text, Grupo1, PermisListView.Items(I).SubItems(0).Text)
+                temp = MailClass.GetAcePermissionNT(UsersGroupsListView.Items(J).Text, grupoDN, PermisListView.Items(I).SubItems(0).Text)
                 DACE(I).fijoA = temp(2)
                 DACE(I).fijoD = temp(3)
                 If temp(0) Then
@@ -1034,8 +1034,8 @@ Partial Public Class PropiedadesGrupo
                 End If
             Catch ex As Exception
                 fallo = True
-                MsgBox("Error al obtener el permiso " + PermisListView.Items(I).SubItems(0).Text + "sobre el grupo" + Grupo1 + "concedido a " + UsersGroupsListView.Items(J).Text + ex.Message)
-                LogCadena = LogCadena + vbCrLf + "Error al obtener el permiso " + PermisListView.Items(I).SubItems(0).Text + "sobre el grupo" + Grupo1 + "concedido a " + UsersGroupsListView.Items(J).Text + ex.Message
+                MsgBox("Error al obtener el permiso " + PermisListView.Items(I).SubItems(0).Text + "sobre el grupo" + grupoDN + "concedido a " + UsersGroupsListView.Items(J).Text + ex.Message)
+                LogCadena = LogCadena + vbCrLf + "Error al obtener el permiso " + PermisListView.Items(I).SubItems(0).Text + "sobre el grupo" + grupoDN + "concedido a " + UsersGroupsListView.Items(J).Text + ex.Message
                 err = True
                 GeneralPanel.Visible = False
                 SecurityPanel.Dock = DockStyle.Fill

@@ -62,7 +62,7 @@ Partial Public Class PropiedadesGrupo
                         ' -2147483646 is 2 with the sign bit set (-2147483648 + 2), so both tests
                         ' cover the same base type. For that type, a user whose canonical name
                         ' starts with a different domain segment is refused.
-                        If (CDbl(tipoGrupo) = -2147483646 Or CDbl(tipoGrupo) = 2) AndAlso rutaGrupo(0) <> rutaObjeto(0) Then
+                        If (CDbl(tipoGrupo) = SecurityGlobalgroup Or CDbl(tipoGrupo) = Globalgroup) AndAlso rutaGrupo(0) <> rutaObjeto(0) Then
                             MsgBox(Objeto & "no puede ser miembro de" & Grupo)
                             conf = False
                         End If
@@ -95,24 +95,24 @@ Partial Public Class PropiedadesGrupo
                             ' types with the sign bit set. A type-8 container refuses type-4
                             ' members, and a type-4 container refuses type-4 members. A container
                             ' of -2147483646 refuses every group.
-                            If CDbl(tipoGrupo) = -2147483640 Or CDbl(tipoGrupo) = 8 Then
-                                If CDbl(tipoObjeto) = -2147483644 Or CDbl(tipoObjeto) = 4 Then
+                            If CDbl(tipoGrupo) = SecurityUniversalgroup Or CDbl(tipoGrupo) = Universalgroup Then
+                                If CDbl(tipoObjeto) = SecurityLocalgroup Or CDbl(tipoObjeto) = Domainlocalgroup Then
                                     conf = False
                                     MsgBox(Objeto & "no puede ser miembro de" & Grupo)
                                 End If
-                            ElseIf CDbl(tipoGrupo) = 2 Then
+                            ElseIf CDbl(tipoGrupo) = Globalgroup Then
                                 ' A type-2 container accepts only type-2 groups, with or without
                                 ' the sign bit. Anything else is refused with a message.
-                                If CDbl(tipoObjeto) = 2 Or CDbl(tipoObjeto) = -2147483646 Then
+                                If CDbl(tipoObjeto) = Globalgroup Or CDbl(tipoObjeto) = SecurityGlobalgroup Then
                                     conf = True
                                 Else
                                     conf = False
                                     MsgBox(Objeto & " no puede ser miembro de " & Grupo)
                                 End If
-                            ElseIf CDbl(tipoGrupo) = -2147483646 Then
+                            ElseIf CDbl(tipoGrupo) = SecurityGlobalgroup Then
                                 conf = False
                                 MsgBox(Objeto & " no puede ser miembro de " & Grupo)
-                            ElseIf CDbl(tipoGrupo) = -2147483644 AndAlso (CDbl(tipoObjeto) = -2147483644 Or CDbl(tipoObjeto) = 4) Then
+                            ElseIf CDbl(tipoGrupo) = SecurityLocalgroup AndAlso (CDbl(tipoObjeto) = SecurityLocalgroup Or CDbl(tipoObjeto) = Domainlocalgroup) Then
                                 conf = False
                                 MsgBox(Objeto & " no puede ser miembro de " & Grupo)
                             End If
@@ -183,24 +183,24 @@ Partial Public Class PropiedadesGrupo
                 ' The rules here are for the current group as the child. A type-8 group may join
                 ' only parents of type 4, 8 or -2147483644. Type 2 and -2147483646 refuse a
                 ' -2147483646 parent. Type 4 needs a type-4 parent.
-                If CDbl(tipoGrupo) = -2147483640 Or CDbl(tipoGrupo) = 8 Then
-                    If CDbl(tipoObjeto) = -2147483644 Or CDbl(tipoObjeto) = 8 Or CDbl(tipoObjeto) = 4 Then
+                If CDbl(tipoGrupo) = SecurityUniversalgroup Or CDbl(tipoGrupo) = Universalgroup Then
+                    If CDbl(tipoObjeto) = SecurityLocalgroup Or CDbl(tipoObjeto) = Universalgroup Or CDbl(tipoObjeto) = Domainlocalgroup Then
                         conf = True
                     Else
                         conf = False
                         MsgBox(Objeto & "no puede ser miembro de" & Grupo)
                     End If
-                ElseIf CDbl(tipoGrupo) = 2 Then
-                    If CDbl(tipoObjeto) = -2147483646 Then
+                ElseIf CDbl(tipoGrupo) = Globalgroup Then
+                    If CDbl(tipoObjeto) = SecurityGlobalgroup Then
                         conf = False
                         MsgBox(Objeto & " no puede ser miembro de " & Grupo)
                     End If
-                ElseIf CDbl(tipoGrupo) = -2147483646 Then
-                    If CDbl(tipoObjeto) = -2147483646 Then
+                ElseIf CDbl(tipoGrupo) = SecurityGlobalgroup Then
+                    If CDbl(tipoObjeto) = SecurityGlobalgroup Then
                         conf = False
                         MsgBox(Objeto & " no puede ser miembro de " & Grupo)
                     End If
-                ElseIf (CDbl(tipoGrupo) = 4 Or CDbl(tipoGrupo) = -2147483644) AndAlso CDbl(tipoObjeto) <> 4 Then
+                ElseIf (CDbl(tipoGrupo) = Domainlocalgroup Or CDbl(tipoGrupo) = SecurityLocalgroup) AndAlso CDbl(tipoObjeto) <> Domainlocalgroup Then
                     conf = False
                     MsgBox(Objeto & " no puede ser miembro de " & Grupo)
                 End If
@@ -435,8 +435,8 @@ Partial Public Class PropiedadesGrupo
             MsgBox("faltan datos")
         Else
             If MailClass.EmailAddressCheck(Nmail) = True Then
-                Dim emailArray As String = groupClass.GetGroupProperty(Grupo, "proxyAddresses")
-                If emailArray.Contains(NType & Nmail) = True Then
+                Dim proxyAddresses As String = groupClass.GetGroupProperty(Grupo, "proxyAddresses")
+                If proxyAddresses.Contains(NType & Nmail) = True Then
                     MsgBox("El email ya pertenece al usuario")
                 Else
                     Dim selecc As System.Windows.Forms.ListView.SelectedListViewItemCollection = emailListView.SelectedItems

@@ -7,12 +7,12 @@ Partial Public Class PropiedadesGrupo
     Private Sub PermisListView_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PermisListView.MouseUp
         Dim i As Integer = 0
         Dim GotTheCell As MyCell
-        Dim userOFF As Integer
-        ' userOFF ends up as the last entry whose usuario matches the label, or 0 if none matches.
+        Dim indiceUsuario As Integer
+        ' indiceUsuario ends up as the last entry whose usuario matches the label, or 0 if none matches.
         ' The search is by name because entries change position when they are re-added below.
         For i = 0 To TodosPermisos.Count - 1
             If TodosPermisos.Item(i).usuario = UGNameLabel.Text Then
-                userOFF = i
+                indiceUsuario = i
             End If
         Next
         GotTheCell = WhichCell(PermisListView, e.X, e.Y)
@@ -35,12 +35,12 @@ Partial Public Class PropiedadesGrupo
                     ' Clearing any row also clears row 0 in the same column, because setting row 0
                     ' sets rows 1 to 9.
                     PermisListView.Items(0).SubItems(1).Text = Chr(168)
-                    TodosPermisos(userOFF).perms(0).allow = False
-                    TodosPermisos(userOFF).perms(GotTheCell.Row).allow = False
+                    TodosPermisos(indiceUsuario).perms(0).allow = False
+                    TodosPermisos(indiceUsuario).perms(GotTheCell.Row).allow = False
                 Else
                     PermisListView.Items(0).SubItems(2).Text = Chr(168)
-                    TodosPermisos(userOFF).perms(0).deny = False
-                    TodosPermisos(userOFF).perms(GotTheCell.Row).deny = False
+                    TodosPermisos(indiceUsuario).perms(0).deny = False
+                    TodosPermisos(indiceUsuario).perms(GotTheCell.Row).deny = False
                 End If
                 bOWCheck(GotTheCell.Row) = False
             Else
@@ -66,35 +66,35 @@ Partial Public Class PropiedadesGrupo
                                 'nada
                             Else
                                 PermisListView.Items(0).SubItems(2).Text = Chr(168)
-                                TodosPermisos(userOFF).perms(0).deny = False
+                                TodosPermisos(indiceUsuario).perms(0).deny = False
                                 If PermisListView.Items(k).SubItems(2).ForeColor = Color.DarkGray Then
                                     'nada
                                 Else
                                     PermisListView.Items(k).SubItems(2).Text = Chr(168)
-                                    TodosPermisos(userOFF).perms(k).deny = False
+                                    TodosPermisos(indiceUsuario).perms(k).deny = False
                                 End If
 
                             End If
 
-                            TodosPermisos(userOFF).perms(k).allow = 1
+                            TodosPermisos(indiceUsuario).perms(k).allow = 1
                         Else
 
                             If PermisListView.Items(0).SubItems(1).ForeColor = Color.DarkGray Then
                                 'nada
                             Else
                                 PermisListView.Items(0).SubItems(1).Text = Chr(168)
-                                TodosPermisos(userOFF).perms(0).allow = False
+                                TodosPermisos(indiceUsuario).perms(0).allow = False
                                 If PermisListView.Items(k).SubItems(1).ForeColor = Color.DarkGray Then
                                     'nada
                                 Else
                                     PermisListView.Items(k).SubItems(1).Text = Chr(168)
-                                    TodosPermisos(userOFF).perms(k).allow = False
+                                    TodosPermisos(indiceUsuario).perms(k).allow = False
                                 End If
 
                             End If
 
 
-                            TodosPermisos(userOFF).perms(k).deny = 1
+                            TodosPermisos(indiceUsuario).perms(k).deny = 1
                         End If
                     Next
 
@@ -109,33 +109,33 @@ Partial Public Class PropiedadesGrupo
                             'nada
                         Else
                             PermisListView.Items(0).SubItems(2).Text = Chr(168)
-                            TodosPermisos(userOFF).perms(0).deny = False
+                            TodosPermisos(indiceUsuario).perms(0).deny = False
                             If PermisListView.Items(8).SubItems(2).ForeColor = Color.DarkGray Then
                                 'nada
                             Else : PermisListView.Items(8).SubItems(2).Text = Chr(168)
-                                TodosPermisos(userOFF).perms(8).deny = False
+                                TodosPermisos(indiceUsuario).perms(8).deny = False
                             End If
 
                         End If
 
-                        TodosPermisos(userOFF).perms(8).allow = 1
+                        TodosPermisos(indiceUsuario).perms(8).allow = 1
                     Else
 
                         If PermisListView.Items(0).SubItems(1).ForeColor = Color.DarkGray Then
                             'nada
                         Else
                             PermisListView.Items(0).SubItems(1).Text = Chr(168)
-                            TodosPermisos(userOFF).perms(0).allow = False
+                            TodosPermisos(indiceUsuario).perms(0).allow = False
                             If PermisListView.Items(8).SubItems(1).ForeColor = Color.DarkGray Then
                                 'nada
                             Else
                                 PermisListView.Items(8).SubItems(1).Text = Chr(168)
-                                TodosPermisos(userOFF).perms(8).allow = False
+                                TodosPermisos(indiceUsuario).perms(8).allow = False
                             End If
 
                         End If
 
-                        TodosPermisos(userOFF).perms(8).deny = 1
+                        TodosPermisos(indiceUsuario).perms(8).deny = 1
                     End If
 
                 ElseIf GotTheCell.Row = 2 Then
@@ -151,34 +151,34 @@ Partial Public Class PropiedadesGrupo
                             'nada
                         Else
                             PermisListView.Items(0).SubItems(2).Text = Chr(168)
-                            TodosPermisos(userOFF).perms(0).deny = False
+                            TodosPermisos(indiceUsuario).perms(0).deny = False
                             If PermisListView.Items(9).SubItems(2).ForeColor = Color.DarkGray Then
                                 'nada
                             Else
                                 PermisListView.Items(9).SubItems(2).Text = Chr(168)
-                                TodosPermisos(userOFF).perms(9).deny = False
+                                TodosPermisos(indiceUsuario).perms(9).deny = False
                             End If
 
                         End If
 
-                        TodosPermisos(userOFF).perms(9).allow = 1
+                        TodosPermisos(indiceUsuario).perms(9).allow = 1
                     Else
 
                         If PermisListView.Items(0).SubItems(1).ForeColor = Color.DarkGray Then
                             'nada
                         Else
                             PermisListView.Items(0).SubItems(1).Text = Chr(168)
-                            TodosPermisos(userOFF).perms(0).allow = False
+                            TodosPermisos(indiceUsuario).perms(0).allow = False
                             If PermisListView.Items(9).SubItems(1).ForeColor = Color.DarkGray Then
                                 'nada
                             Else
                                 PermisListView.Items(9).SubItems(1).Text = Chr(168)
-                                TodosPermisos(userOFF).perms(9).allow = False
+                                TodosPermisos(indiceUsuario).perms(9).allow = False
                             End If
 
                         End If
 
-                        TodosPermisos(userOFF).perms(9).deny = 1
+                        TodosPermisos(indiceUsuario).perms(9).deny = 1
                     End If
                     PermisListView.Items(5).SubItems(GotTheCell.Col - 1).Text = Chr(254)
 
@@ -188,34 +188,34 @@ Partial Public Class PropiedadesGrupo
                             'nada
                         Else
                             PermisListView.Items(0).SubItems(2).Text = Chr(168)
-                            TodosPermisos(userOFF).perms(0).deny = False
+                            TodosPermisos(indiceUsuario).perms(0).deny = False
                             If PermisListView.Items(5).SubItems(2).ForeColor = Color.DarkGray Then
                                 'nada
                             Else
                                 PermisListView.Items(5).SubItems(2).Text = Chr(168)
-                                TodosPermisos(userOFF).perms(5).deny = False
+                                TodosPermisos(indiceUsuario).perms(5).deny = False
                             End If
 
                         End If
 
-                        TodosPermisos(userOFF).perms(5).allow = 1
+                        TodosPermisos(indiceUsuario).perms(5).allow = 1
                     Else
 
                         If PermisListView.Items(0).SubItems(1).ForeColor = Color.DarkGray Then
                             'nada
                         Else
                             PermisListView.Items(0).SubItems(1).Text = Chr(168)
-                            TodosPermisos(userOFF).perms(0).allow = False
+                            TodosPermisos(indiceUsuario).perms(0).allow = False
                             If PermisListView.Items(5).SubItems(1).ForeColor = Color.DarkGray Then
                                 'nada
                             Else
                                 PermisListView.Items(5).SubItems(1).Text = Chr(168)
-                                TodosPermisos(userOFF).perms(5).allow = False
+                                TodosPermisos(indiceUsuario).perms(5).allow = False
                             End If
 
                         End If
 
-                        TodosPermisos(userOFF).perms(5).deny = 1
+                        TodosPermisos(indiceUsuario).perms(5).deny = 1
                     End If
 
                 End If
@@ -227,17 +227,17 @@ Partial Public Class PropiedadesGrupo
                         'nada
                     Else
                         PermisListView.Items(0).SubItems(2).Text = Chr(168)
-                        TodosPermisos(userOFF).perms(0).deny = False
+                        TodosPermisos(indiceUsuario).perms(0).deny = False
                         If PermisListView.Items(GotTheCell.Row).SubItems(2).ForeColor = Color.DarkGray Then
                             'nada
                         Else
                             PermisListView.Items(GotTheCell.Row).SubItems(2).Text = Chr(168)
-                            TodosPermisos(userOFF).perms(GotTheCell.Row).deny = False
+                            TodosPermisos(indiceUsuario).perms(GotTheCell.Row).deny = False
                         End If
 
                     End If
 
-                    TodosPermisos(userOFF).perms(GotTheCell.Row).allow = 1
+                    TodosPermisos(indiceUsuario).perms(GotTheCell.Row).allow = 1
                 Else
 
 
@@ -245,30 +245,30 @@ Partial Public Class PropiedadesGrupo
                         'nada
                     Else
                         PermisListView.Items(0).SubItems(1).Text = Chr(168)
-                        TodosPermisos(userOFF).perms(0).allow = False
+                        TodosPermisos(indiceUsuario).perms(0).allow = False
                         If PermisListView.Items(GotTheCell.Row).SubItems(1).ForeColor = Color.DarkGray Then
                             'nada
                         Else
                             PermisListView.Items(GotTheCell.Row).SubItems(1).Text = Chr(168)
-                            TodosPermisos(userOFF).perms(GotTheCell.Row).allow = False
+                            TodosPermisos(indiceUsuario).perms(GotTheCell.Row).allow = False
                         End If
 
                     End If
 
-                    TodosPermisos(userOFF).perms(GotTheCell.Row).deny = 1
+                    TodosPermisos(indiceUsuario).perms(GotTheCell.Row).deny = 1
                 End If
 
                 ' Records that this row was last set.
                 bOWCheck(GotTheCell.Row) = True
             End If
         End If
-        Dim userbojd As Permissions
-        If Not TodosPermisos(userOFF).modificado Then
-            userbojd.usuario = TodosPermisos.Item(userOFF).usuario
-            userbojd.modificado = True
-            userbojd.perms = TodosPermisos.Item(userOFF).perms
-            TodosPermisos.RemoveAt(userOFF)
-            TodosPermisos.Add(userbojd)
+        Dim permisoModificado As Permissions
+        If Not TodosPermisos(indiceUsuario).modificado Then
+            permisoModificado.usuario = TodosPermisos.Item(indiceUsuario).usuario
+            permisoModificado.modificado = True
+            permisoModificado.perms = TodosPermisos.Item(indiceUsuario).perms
+            TodosPermisos.RemoveAt(indiceUsuario)
+            TodosPermisos.Add(permisoModificado)
         End If
         ' Any handled click enables Accept, Cancel and Apply, even if nothing was toggled.
         permisChange = True
@@ -320,7 +320,7 @@ Partial Public Class PropiedadesGrupo
             UGNameLabel.Text = li.Text
 
             Dim contain As Boolean = False
-            Dim userOFF As Integer = 0
+            Dim indiceUsuario As Integer = 0
 
             For user = 0 To TodosPermisos.Count - 1
                 If TodosPermisos.Item(user).usuario = li.Text Then
@@ -329,7 +329,7 @@ Partial Public Class PropiedadesGrupo
                         Exit For
                     End If
                     contain = True
-                    userOFF = user
+                    indiceUsuario = user
                     Exit For
                 End If
             Next
@@ -391,15 +391,15 @@ Partial Public Class PropiedadesGrupo
                 user.usuario = UsersGroupsListView.Items(userOnList).Text
                 TodosPermisos.Add(user)
                 ' The new entry was added last, so its index is Count - 1.
-                userOFF = TodosPermisos.Count - 1
-                UGNameLabel.Text = TodosPermisos.Item(userOFF).usuario
+                indiceUsuario = TodosPermisos.Count - 1
+                UGNameLabel.Text = TodosPermisos.Item(indiceUsuario).usuario
 
                 ' Redraws all 10 rows from the cached entry. A cleared cell is always drawn black,
                 ' even when its fijo flag is set.
                 For i = 0 To 9
-                    If TodosPermisos.Item(userOFF).perms(i).allow Then
+                    If TodosPermisos.Item(indiceUsuario).perms(i).allow Then
                         PermisListView.Items(i).SubItems(1).Text = Chr(254)
-                        If TodosPermisos.Item(userOFF).perms(i).fijoA Then
+                        If TodosPermisos.Item(indiceUsuario).perms(i).fijoA Then
                             PermisListView.Items(i).SubItems(1).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(i).SubItems(1).ForeColor = Color.Black
@@ -409,9 +409,9 @@ Partial Public Class PropiedadesGrupo
                         PermisListView.Items(i).SubItems(1).Text = Chr(168)
                         PermisListView.Items(i).SubItems(1).ForeColor = Color.Black
                     End If
-                    If TodosPermisos.Item(userOFF).perms(i).deny Then
+                    If TodosPermisos.Item(indiceUsuario).perms(i).deny Then
                         PermisListView.Items(i).SubItems(2).Text = Chr(254)
-                        If TodosPermisos.Item(userOFF).perms(i).fijoD Then
+                        If TodosPermisos.Item(indiceUsuario).perms(i).fijoD Then
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
@@ -426,9 +426,9 @@ Partial Public Class PropiedadesGrupo
             Else
                 'No se vuelve a preguntar ya estan cargados los permisos
                 For i = 0 To 9
-                    If TodosPermisos.Item(userOFF).perms(i).allow Then
+                    If TodosPermisos.Item(indiceUsuario).perms(i).allow Then
                         PermisListView.Items(i).SubItems(1).Text = Chr(254)
-                        If TodosPermisos.Item(userOFF).perms(i).fijoA Then
+                        If TodosPermisos.Item(indiceUsuario).perms(i).fijoA Then
                             PermisListView.Items(i).SubItems(1).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(i).SubItems(1).ForeColor = Color.Black
@@ -438,9 +438,9 @@ Partial Public Class PropiedadesGrupo
                         PermisListView.Items(i).SubItems(1).Text = Chr(168)
                         PermisListView.Items(i).SubItems(1).ForeColor = Color.Black
                     End If
-                    If TodosPermisos.Item(userOFF).perms(i).deny Then
+                    If TodosPermisos.Item(indiceUsuario).perms(i).deny Then
                         PermisListView.Items(i).SubItems(2).Text = Chr(254)
-                        If TodosPermisos.Item(userOFF).perms(i).fijoD Then
+                        If TodosPermisos.Item(indiceUsuario).perms(i).fijoD Then
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.Black

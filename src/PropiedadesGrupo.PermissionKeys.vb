@@ -52,11 +52,11 @@ Partial Public Class PropiedadesGrupo
     ''' </summary>
     Private Sub UsersGroupsListView_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles UsersGroupsListView.KeyDown
         Me.Cursor = Cursors.WaitCursor
-        Dim main As String
+        Dim grupoDN As String
         Dim lvrSelectedItem As ListViewItem
         Dim seleccionadoslv As System.Windows.Forms.ListView.SelectedListViewItemCollection = UsersGroupsListView.SelectedItems
         ' Resolved once per event and reused for every selected item and all ten permissions.
-        main = GenericClass.GetDN(Grupo)
+        grupoDN = GenericClass.GetDN(Grupo)
         For Each lvrSelectedItem In seleccionadoslv
             seleccionado = lvrSelectedItem.Index
             UGNameLabel.Text = lvrSelectedItem.Text
@@ -87,7 +87,7 @@ Partial Public Class PropiedadesGrupo
                     Try
                         ' The result must have at least four elements. A shorter array throws
                         ' IndexOutOfRangeException here, and the Catch below handles it.
-                        Dim arraypermisos As Boolean() = MailClass.GetAcePermissionNT(UsersGroupsListView.Items.Item(pos).Text, main, PermisListView.Items.Item(i).SubItems(0).Text)
+                        Dim arraypermisos As Boolean() = MailClass.GetAcePermissionNT(UsersGroupsListView.Items.Item(pos).Text, grupoDN, PermisListView.Items.Item(i).SubItems(0).Text)
 
                         perm(i).fijoA = arraypermisos(2)
                         perm(i).fijoD = arraypermisos(3)
@@ -110,7 +110,7 @@ Partial Public Class PropiedadesGrupo
                         ' principal. The failed perm(i) keeps its default of all False and the
                         ' entry is cached below as failed, so it shows as unset and is queried
                         ' again the next time this principal is selected, unless it was edited.
-                        MsgBox("Error al obtener el permiso " & PermisListView.Items.Item(i).SubItems(0).Text & "sobre el grupo" & main & "concedido a " & UsersGroupsListView.Items.Item(pos).Text & ex.Message)
+                        MsgBox("Error al obtener el permiso " & PermisListView.Items.Item(i).SubItems(0).Text & "sobre el grupo" & grupoDN & "concedido a " & UsersGroupsListView.Items.Item(pos).Text & ex.Message)
                         ' Keeps the security panel as the only visible panel, filling the form,
                         ' after an error.
                         GeneralPanel.Visible = False
@@ -204,10 +204,10 @@ Partial Public Class PropiedadesGrupo
     ''' </summary>
     Private Sub UsersGroupsListView_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles UsersGroupsListView.KeyUp
         Me.Cursor = Cursors.WaitCursor
-        Dim main As String
+        Dim grupoDN As String
         Dim lvrSelectedItem As ListViewItem
         Dim seleccionadoslv As System.Windows.Forms.ListView.SelectedListViewItemCollection = UsersGroupsListView.SelectedItems
-        main = GenericClass.GetDN(Grupo)
+        grupoDN = GenericClass.GetDN(Grupo)
         For Each lvrSelectedItem In seleccionadoslv
             seleccionado = lvrSelectedItem.Index
             UGNameLabel.Text = lvrSelectedItem.Text
@@ -234,7 +234,7 @@ Partial Public Class PropiedadesGrupo
                 For i As Integer = 0 To 9
 
                     Try
-                        Dim arraypermisos As Boolean() = MailClass.GetAcePermissionNT(UsersGroupsListView.Items.Item(pos).Text, main, PermisListView.Items.Item(i).SubItems(0).Text)
+                        Dim arraypermisos As Boolean() = MailClass.GetAcePermissionNT(UsersGroupsListView.Items.Item(pos).Text, grupoDN, PermisListView.Items.Item(i).SubItems(0).Text)
 
                         perm(i).fijoA = arraypermisos(2)
                         perm(i).fijoD = arraypermisos(3)
@@ -255,7 +255,7 @@ Partial Public Class PropiedadesGrupo
                     Catch ex As Exception
                         fallo = True
 
-                        MsgBox("Error al obtener el permiso " & PermisListView.Items.Item(i).SubItems(0).Text & "sobre el grupo" & main & "concedido a " & UsersGroupsListView.Items.Item(pos).Text & ex.Message)
+                        MsgBox("Error al obtener el permiso " & PermisListView.Items.Item(i).SubItems(0).Text & "sobre el grupo" & grupoDN & "concedido a " & UsersGroupsListView.Items.Item(pos).Text & ex.Message)
 
                         GeneralPanel.Visible = False
                         SecurityPanel.Dock = DockStyle.Fill

@@ -566,7 +566,7 @@ Public Class TareasExch
     Private Sub CargarMailPanel()
         Cursor = Cursors.WaitCursor
         LimpiarComboBox()
-        CargarServidores()
+        CargarGruposAdministrativos()
         Cursor = Cursors.Default
     End Sub
 
@@ -577,7 +577,7 @@ Public Class TareasExch
         AdminGroupComboBox.Text = ""
     End Sub
 
-    Private Sub CargarServidores()
+    Private Sub CargarGruposAdministrativos()
         Dim GroupsList As New List(Of String)
         GroupsList = CargarGruposAdmin()
         For i = 0 To (GroupsList.Count - 1)

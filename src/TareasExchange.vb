@@ -824,7 +824,7 @@ Public Class TareasExchange
             LimpiarComboBox()
 
             'Cargamos los grupos administrativos
-            CargarServidores()
+            CargarGruposAdministrativos()
 
             Me.Cursor = Cursors.Default
         End If
@@ -839,7 +839,7 @@ Public Class TareasExchange
 
     End Sub
 
-    Private Sub CargarServidores()
+    Private Sub CargarGruposAdministrativos()
 
 
         'CARGAR GRUPOS ADMINISTRATIVOS
