@@ -288,21 +288,21 @@ Public Class PermisosBuzon
     'Devuelve qué celda ha sido clickada cuando se hace click en la lista inferior--------------------------------------
     Private Function WhichCell(ByVal lvw As ListView, ByVal X As Integer, ByVal Y As Integer) As MyCell
         ' Maps a click on UsersView to a cell by adding column widths from the left.
-        Dim acum As Integer = 0
-        Dim prevacum As Integer = 0
+        Dim ColStart As Integer = 0
+        Dim ColEnd As Integer = 0
         With UsersView
             Dim myCell As MyCell
             For i = 0 To .Columns.Count - 1
                 ' Col is 1-based. With widths 208, 50 and 50, X = 100 gives 1 (name), X = 230
                 ' gives 2 (Allow) and X = 270 gives 3 (Deny). A boundary such as X = 208 falls in
                 ' the left column because the first match wins.
-                prevacum = (prevacum + .Columns.Item(i).Width)
-                If (acum <= X And X <= prevacum) Then
+                ColEnd = (ColEnd + .Columns.Item(i).Width)
+                If (ColStart <= X And X <= ColEnd) Then
 
                     myCell.Col = i + 1
                     Exit For
                 End If
-                acum = (acum + .Columns.Item(i).Width)
+                ColStart = (ColStart + .Columns.Item(i).Width)
             Next
             ' The row comes from the focused item rather than from the click position, so the
             ' clicked row must already have focus when MouseUp fires. FullRowSelect lets a click

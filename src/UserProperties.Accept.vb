@@ -768,15 +768,13 @@ Partial Public Class UserProperties
                 ' Item 1 is "cannot change password", item 2 is "password never expires" and
                 ' item 3 is "account disabled". The four sections below depend on that order.
                 If Me.OptionsCheckedListBox.GetItemChecked(0) = True Then
-                    Dim intValue As Long = 0
-
                     Logstring &= Chr(13) & Chr(10) & "El usuario tiene que cambiar el password en el siguiente acceso"
 
                     Try
 
                         ' Writing 0 to pwdLastSet makes the directory require a new password
                         ' at the next logon.
-                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", intValue)
+                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", 0)
                     Catch ex As Exception
                         error_b = True
 
@@ -798,14 +796,12 @@ Partial Public Class UserProperties
 
                     chpassnextlog = True
                 Else
-                    Dim i64Value As Long = -1
-
                     Logstring &= Chr(13) & Chr(10) & "El usuario no tiene que cambiar el password en el siguiente acceso"
 
                     Try
                         ' Writing -1 to pwdLastSet sets it to the current time, which lifts
                         ' the must-change requirement without changing the password.
-                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", i64Value)
+                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", -1)
 
                     Catch ex As Exception
                         error_b = True

@@ -12,7 +12,7 @@ Partial Public Class UserProperties
     ''' Writes every changed setting on the form to the account named by Usuario, in a fixed order:
     ''' general fields, account options, profile and home paths, Exchange settings, groups, then
     ''' permissions. Each step runs only when its cached value differs or its dirty flag is set. A
-    ''' failure is reported, logged and marked in newsame, and the later steps still run. The log
+    ''' failure is reported, logged and marked in huboError, and the later steps still run. The log
     ''' text is collected along the way and written once at the end. Order matters here: a
     ''' logon-name change updates Usuario before any later step uses it, and a full-name change
     ''' refreshes DN before the permission steps use it.
@@ -21,7 +21,7 @@ Partial Public Class UserProperties
         Try
 
             Me.Cursor = Cursors.WaitCursor
-            Dim newsame As Boolean
+            Dim huboError As Boolean
             Dim logText As String
             Dim DN As String
             logText = "-------Cambios en las propiedades de usuario-------" & vbNewLine & "Datos cambiados al darle al botón aplicar"
@@ -37,7 +37,7 @@ Partial Public Class UserProperties
                 Try
                     UserClass.SetUserProperty(Usuario, "givenName", FirstNameTextBox.Text)
                 Catch ex As Exception When FirstNameTextBox.Text = ""
-                    newsame = True
+                    huboError = True
                     MsgBox("El nombre debe tener algún valor " & ex.Message)
                     logText = logText & vbNewLine & "Error: El nombre debe tener algún valor " & ex.Message
                     ' On failure, the panel holding the failing field is docked to fill and shown,
@@ -57,7 +57,7 @@ Partial Public Class UserProperties
                     SecurityPanel.Visible = False
 
                 Catch ex As Exception
-                    newsame = True
+                    huboError = True
                     MsgBox("Error al intentar asignar el nombre al usuario " & ex.Message)
                     logText = logText & vbNewLine & "Error: al intentar asignar el nombre al usuario " & ex.Message
                     GeneralPanel.Visible = True
@@ -83,7 +83,7 @@ Partial Public Class UserProperties
                 Try
                     UserClass.SetUserProperty(Usuario, "sn", LastNameTextBox.Text)
                 Catch ex As Exception When LastNameTextBox.Text = ""
-                    newsame = True
+                    huboError = True
                     MsgBox("Los apellidos deben tener algún valor " & ex.Message)
                     logText = logText & vbNewLine & "Error: Los apellidos deben tener algún valor " & ex.Message
                     GeneralPanel.Visible = True
@@ -98,7 +98,7 @@ Partial Public Class UserProperties
                     MemberOfPanel.Visible = False
                     SecurityPanel.Visible = False
                 Catch ex As Exception
-                    newsame = True
+                    huboError = True
                     MsgBox("Error al intentar asignar los apellidos al usuario " & ex.Message)
                     logText = logText & vbNewLine & "Error: al intentar asignar los apellidos al usuario " & ex.Message
                     GeneralPanel.Visible = True
@@ -123,7 +123,7 @@ Partial Public Class UserProperties
                     GenericClass.Rename(Usuario, FullNameTextBox.Text, "User")
                     NameLabel.Text = UserClass.GetUserProperty(Usuario, "cn")
                 Catch ex As Exception When FullNameTextBox.Text = ""
-                    newsame = True
+                    huboError = True
                     MsgBox("El nuevo nombre completo debe tener algún valor " & ex.Message)
                     logText = logText & vbNewLine & "Error: El nuevo nombre completo debe tener algún valor " & ex.Message
                     GeneralPanel.Visible = True
@@ -138,7 +138,7 @@ Partial Public Class UserProperties
                     MemberOfPanel.Visible = False
                     SecurityPanel.Visible = False
                 Catch ex As Exception
-                    newsame = True
+                    huboError = True
                     MsgBox("Error al renombrar al usuario " & ex.Message)
                     logText = logText & vbNewLine & "Error: al renombrar al usuario " & ex.Message
                     GeneralPanel.Visible = True
@@ -165,7 +165,7 @@ Partial Public Class UserProperties
                 Try
                     UserClass.SetUserProperty(Usuario, "DisplayName", DisplayNameTextBox.Text)
                 Catch ex As Exception When DisplayNameTextBox.Text = ""
-                    newsame = True
+                    huboError = True
                     MsgBox("El nombre de display debe tener algún valor " & ex.Message)
                     logText = logText & vbNewLine & "Error: El nombre de display debe tener algún valor " & ex.Message
                     GeneralPanel.Visible = True
@@ -180,7 +180,7 @@ Partial Public Class UserProperties
                     MemberOfPanel.Visible = False
                     SecurityPanel.Visible = False
                 Catch ex As Exception
-                    newsame = True
+                    huboError = True
                     MsgBox("Error al intentar asignar el nombre de display al usuario " & ex.Message)
                     logText = logText & vbNewLine & "Error: al intentar asignar el nombre de display al usuario " & ex.Message
                     GeneralPanel.Visible = True
@@ -207,7 +207,7 @@ Partial Public Class UserProperties
                     ' succeeds.
                     emailG = emailTextBox.Text
                 Catch ex As Exception When emailTextBox.Text = ""
-                    newsame = True
+                    huboError = True
                     MsgBox("El campo email debe tener algún valor " & ex.Message)
                     logText = logText & vbNewLine & "Error: El campo email debe tener algún valor " & ex.Message
                     GeneralPanel.Visible = True
@@ -222,7 +222,7 @@ Partial Public Class UserProperties
                     MemberOfPanel.Visible = False
                     SecurityPanel.Visible = False
                 Catch ex As Exception
-                    newsame = True
+                    huboError = True
                     MsgBox("Error al intentar asignar el email al usuario " & ex.Message)
                     logText = logText & vbNewLine & "Error: al intentar asignar el email al usuario " & ex.Message
                     GeneralPanel.Visible = True
@@ -253,7 +253,7 @@ Partial Public Class UserProperties
                     ' L@D.
                     UserClass.SetUserProperty(Usuario, "userPrincipalName", LogonNameTextBox.Text & "@" & Settings.userDNSDomain)
                 Catch ex As Exception When LogonNameTextBox.Text = ""
-                    newsame = True
+                    huboError = True
                     MsgBox("El nombre de login debe tener algún valor " & ex.Message)
                     logText = logText & vbNewLine & "Error: El nombre de login debe tener algún valor " & ex.Message
                     GeneralPanel.Visible = True
@@ -268,7 +268,7 @@ Partial Public Class UserProperties
                     MemberOfPanel.Visible = False
                     SecurityPanel.Visible = False
                 Catch ex As Exception
-                    newsame = True
+                    huboError = True
                     MsgBox("Error al intentar asignar el nombre de Login al usuario " & ex.Message)
                     logText = logText & vbNewLine & "Error: al intentar asignar el nombre de Login al usuario " & ex.Message
                     GeneralPanel.Visible = True
@@ -294,7 +294,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "physicalDeliveryOfficeName", OfficeTextBox.Text)
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al intentar asignar el nombre de oficina al usuario " & ex.Message)
                         logText = logText & vbNewLine & "Error: al intentar asignar el nombre de oficina al usuario " & ex.Message
                         GeneralPanel.Visible = True
@@ -323,7 +323,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "description", DescriptionTextBox.Text)
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al intentar asignar la descripción al usuario " & ex.Message)
                         logText = logText & vbNewLine & "Error: al intentar asignar la descripción al usuario " & ex.Message
                         GeneralPanel.Visible = True
@@ -352,7 +352,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "telephoneNumber", TelephoneTextBox.Text)
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al intentar asignar el teléfono al usuario " & ex.Message)
                         logText = logText & vbNewLine & "Error: al intentar asignar el teléfono al usuario " & ex.Message
                         GeneralPanel.Visible = True
@@ -380,7 +380,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "wWWHomePage", WebTextBox.Text)
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al intentar asignar la web al usuario " & ex.Message)
                         logText = logText & vbNewLine & "Error: al intentar asignar la web al usuario " & ex.Message
                         GeneralPanel.Visible = True
@@ -419,7 +419,7 @@ Partial Public Class UserProperties
                             MsgBox("La fecha en la que la cuenta puede expirar debe ser por lo menos mañana")
                         End If
                     Catch ex As Exception When Date.Compare(ExDateTimePicker.Value, Date.Today) < 0
-                        newsame = True
+                        huboError = True
                         MsgBox("La fecha debe ser posterior a la fecha de hoy " & ex.Message)
                         logText = logText & vbNewLine & "Error: La fecha debe ser posterior a la fecha de hoy " & ex.Message
                         GeneralPanel.Visible = False
@@ -434,7 +434,7 @@ Partial Public Class UserProperties
                         MemberOfPanel.Visible = False
                         SecurityPanel.Visible = False
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al establecer la fecha de expiración de la cuenta del usuario " & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer la fecha de expiración de la cuenta del usuario " & ex.Message
                         GeneralPanel.Visible = False
@@ -456,7 +456,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.RemoveExpirationTime(Usuario)
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al eliminar la fecha en la que expira la cuenta " & ex.Message)
                         logText = logText & vbNewLine & "Error: al eliminar la fecha en la que expira la cuenta " & ex.Message
                         GeneralPanel.Visible = False
@@ -484,7 +484,7 @@ Partial Public Class UserProperties
                     Try
                         GenericClass.DisableAccount(Usuario)
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al deshabilitar el usuario " & ex.Message)
                         logText = logText & vbNewLine & "Error: al deshabilitar el usuario " & ex.Message
                         GeneralPanel.Visible = False
@@ -505,7 +505,7 @@ Partial Public Class UserProperties
                     Try
                         GenericClass.EnableAccount(Usuario)
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al habilitar el usuario " & ex.Message)
                         logText = logText & vbNewLine & "Error: al habilitar el usuario " & ex.Message
                         GeneralPanel.Visible = False
@@ -531,7 +531,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.DontExpirePassword(UserClass.getUserDirectoryEntry(Usuario))
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al establecer que el password de la cuenta no expire " & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer que el password de la cuenta no expire " & ex.Message
                         GeneralPanel.Visible = False
@@ -552,7 +552,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.PasswordExpires(UserClass.getUserDirectoryEntry(Usuario))
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al establecer que el password de la cuente expire " & ex.Message)
                         logText = logText & vbNewLine & "Error al establecer que el password de la cuente expire " & ex.Message
                         GeneralPanel.Visible = False
@@ -576,7 +576,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.DenyChangePassword(UserClass.getUserDirectoryEntry(Usuario))
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Se ha producido un error al denegar el cambio de password al usuario " & ex.Message)
                         logText = logText & vbNewLine & "Error: Se ha producido un error al denegar el cambio de password al usuario " & ex.Message
                         GeneralPanel.Visible = False
@@ -598,7 +598,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.AllowPasswordDenied(UserClass.getUserDirectoryEntry(Usuario))
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Se ha producido un error al permitir el cambio de password al usuario " & ex.Message)
                         logText = logText & vbNewLine & "Error: Se ha producido un error al permitir el cambio de password al usuario " & ex.Message
                         GeneralPanel.Visible = False
@@ -619,15 +619,13 @@ Partial Public Class UserProperties
             End If
             If chpassnextlog <> OptionsCheckedListBox.GetItemChecked(0) Then
                 If OptionsCheckedListBox.GetItemChecked(0) = True Then
-                    Dim d As Long
                     ' Writing 0 to pwdLastSet makes the directory require a password change at the
                     ' next logon.
-                    d = 0
                     logText = logText & vbNewLine & "El usuario tiene que cambiar el password en el siguiente acceso"
                     Try
-                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", d)
+                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", 0)
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al establecer que el usuario tenga que cambiar el password en el siguiente acceso " & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer que el usuario tenga que cambiar el password en el siguiente acceso " & ex.Message
                         GeneralPanel.Visible = False
@@ -644,16 +642,14 @@ Partial Public Class UserProperties
                     End Try
                     chpassnextlog = True
                 Else
-                    Dim dh As Long
                     ' Writing -1 to pwdLastSet makes the directory set it to the current time.
                     ' This lifts the change-at-next-logon requirement without touching the
                     ' password.
-                    dh = -1
                     logText = logText & vbNewLine & "El usuario no tiene que cambiar el password en el siguiente acceso"
                     Try
-                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", dh)
+                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", -1)
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al eliminar que el usuario tenga que cambiar el password en el siguiente acceso " & ex.Message)
                         logText = logText & vbNewLine & "Error: al eliminar que el usuario tenga que cambiar el password en el siguiente acceso " & ex.Message
                         GeneralPanel.Visible = False
@@ -679,7 +675,7 @@ Partial Public Class UserProperties
                 Try
                     UserClass.UnlockUser(Usuario)
                 Catch ex As Exception
-                    newsame = True
+                    huboError = True
                     MsgBox("Error al desbloquear el usuario " & ex.Message)
                     logText = logText & vbNewLine & "Error: al desbloquear el usuario " & ex.Message
                     GeneralPanel.Visible = False
@@ -707,7 +703,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserProperty(Usuario, "profilePath", DirpefilTextBox.Text)
                         Catch ex As Exception When DirpefilTextBox.Text = ""
-                            newsame = True
+                            huboError = True
                             MsgBox("La dirección del perfíl no puede ser un campo vacío " & ex.Message)
                             logText = logText & vbNewLine & "Error: La dirección del perfíl no puede ser un campo vacío " & ex.Message
                             GeneralPanel.Visible = False
@@ -722,7 +718,7 @@ Partial Public Class UserProperties
                             MemberOfPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As Exception
-                            newsame = True
+                            huboError = True
                             MsgBox("Error al asignar la dirección del perfíl " & ex.Message)
                             logText = logText & vbNewLine & "Error: al asignar la dirección del perfíl " & ex.Message
                             GeneralPanel.Visible = False
@@ -760,7 +756,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserProperty(Usuario, "scriptPath", scriptdirTextBox.Text)
                         Catch ex As Exception When scriptdirTextBox.Text = ""
-                            newsame = True
+                            huboError = True
                             MsgBox("La dirección del script no puede ser un campo vacío " & ex.Message)
                             logText = logText & vbNewLine & "Error: La dirección del script no puede ser un campo vacío " & ex.Message
                             GeneralPanel.Visible = False
@@ -775,7 +771,7 @@ Partial Public Class UserProperties
                             MemberOfPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As Exception
-                            newsame = True
+                            huboError = True
                             MsgBox("Error al asignar la dirección del perfíl " & ex.Message)
                             logText = logText & vbNewLine & "Error al asignar la dirección del perfíl " & ex.Message
                             GeneralPanel.Visible = False
@@ -817,7 +813,7 @@ Partial Public Class UserProperties
                             UserClass.SetUserProperty(Usuario, "homeDirectory", HlocPathTextBox.Text)
                             UserClass.ClearUserProperty(Usuario, "homeDrive")
                         Catch ex As Exception When HlocPathTextBox.Text = ""
-                            newsame = True
+                            huboError = True
                             MsgBox("La dirección del script no puede ser un campo vacío " & ex.Message)
                             logText = logText & vbNewLine & "Error: La dirección del script no puede ser un campo vacío " & ex.Message
                             GeneralPanel.Visible = False
@@ -832,7 +828,7 @@ Partial Public Class UserProperties
                             MemberOfPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As Exception
-                            newsame = True
+                            huboError = True
                             MsgBox("Error al asignar la dirección del perfíl " & ex.Message)
                             logText = logText & vbNewLine & "Error: al asignar la dirección del perfíl " & ex.Message
                             GeneralPanel.Visible = False
@@ -868,7 +864,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserProperty(Usuario, "homeDirectory", TextBox3.Text)
                         Catch ex As Exception When TextBox3.Text = ""
-                            newsame = True
+                            huboError = True
                             MsgBox("La dirección de la home no puede ser un campo vacío " & ex.Message)
                             logText = logText & vbNewLine & "Error: La dirección de la home no puede ser un campo vacío " & ex.Message
                             GeneralPanel.Visible = False
@@ -885,7 +881,7 @@ Partial Public Class UserProperties
                         Catch ex As Exception
                             MsgBox("Error al asignar la dirección de la home " & ex.Message)
                             logText = logText & vbNewLine & "Error: al asignar la dirección de la home " & ex.Message
-                            newsame = True
+                            huboError = True
                             GeneralPanel.Visible = False
                             ProfilePanel.Dock = DockStyle.Fill
                             AccountPanel.Visible = False
@@ -903,7 +899,7 @@ Partial Public Class UserProperties
                             ' has already been written above.
                             If HConnComboBox1.Text = "" Then
                                 MsgBox("Elija la unidad que conectar")
-                                newsame = True
+                                huboError = True
                             Else
                                 UserClass.SetUserProperty(Usuario, "homeDrive", HConnComboBox1.SelectedItem.ToString)
                                 ' A missing folder produces only a warning. The account keeps the
@@ -916,7 +912,7 @@ Partial Public Class UserProperties
                             End If
 
                         Catch ex As Exception When HConnComboBox1.SelectedItem.ToString = ""
-                            newsame = True
+                            huboError = True
                             MsgBox("La unidad de la home no puede ser un campo vacío " & ex.Message)
                             logText = logText & vbNewLine & "Error: La unidad de la home no puede ser un campo vacío " & ex.Message
                             GeneralPanel.Visible = False
@@ -932,7 +928,7 @@ Partial Public Class UserProperties
                             SecurityPanel.Visible = False
                             Exit Try
                         Catch ex As Exception
-                            newsame = True
+                            huboError = True
                             MsgBox("Error al asignar la unidad de la home " & ex.Message)
                             logText = logText & vbNewLine & "Error: al asignar la unidad de la home " & ex.Message
                             GeneralPanel.Visible = False
@@ -971,7 +967,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al asignar la dirección de la home " & ex.Message)
                         logText = logText & vbNewLine & "Error: al asignar la dirección de la home " & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         ProfilePanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -996,7 +992,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "mailNickName", AliasTextBox.Text)
                     Catch ex As Exception When AliasTextBox.Text = ""
-                        newsame = True
+                        huboError = True
                         MsgBox("El nick del mail no puede ser un campo vacío " & ex.Message)
                         logText = logText & vbNewLine & "Error: El nick del mail no puede ser un campo vacío " & ex.Message
                         GeneralPanel.Visible = False
@@ -1011,7 +1007,7 @@ Partial Public Class UserProperties
                         MemberOfPanel.Visible = False
                         SecurityPanel.Visible = False
                     Catch ex As Exception
-                        newsame = True
+                        huboError = True
                         MsgBox("Error al asignar el nick del mail " & ex.Message)
                         logText = logText & vbNewLine & "Error: al asignar el nick del mail " & ex.Message
                         GeneralPanel.Visible = False
@@ -1046,7 +1042,7 @@ Partial Public Class UserProperties
                 Try
                     UserClass.ClearUserProperty(Usuario, "proxyAddresses")
                 Catch EX As Exception
-                    newsame = True
+                    huboError = True
                     MsgBox("Error al eliminar las cuentas de correo del usuario para agregar las nuevas " & EX.Message)
                     logText = logText & vbNewLine & "Error: al eliminar las cuentas de correo del usuario para agregar las nuevas " & EX.Message
                     GeneralPanel.Visible = False
@@ -1076,7 +1072,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", array(iother), i)
                         Catch ex As Exception When array(iother) = ""
-                            newsame = True
+                            huboError = True
                             MsgBox("Error, El mail no smtp de la posición " & CStr(iother) & "es un string vacio" & ex.Message)
                             logText = logText & vbNewLine & "Error: El mail no smtp de la posición " & CStr(iother) & "es un string vacio" & ex.Message
                             GeneralPanel.Visible = False
@@ -1091,7 +1087,7 @@ Partial Public Class UserProperties
                             MemberOfPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch EX As Exception
-                            newsame = True
+                            huboError = True
                             MsgBox("Error al insertar el mail no smtp de la posición " & CStr(iother) & EX.Message)
                             logText = logText & vbNewLine & "Error: al insertar el mail no smtp de la posición " & CStr(iother) & EX.Message
                             GeneralPanel.Visible = False
@@ -1121,7 +1117,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "SMTP:" & emailListView.Items.Item(ic).Text, i)
                         Catch ex As Exception When emailListView.Items.Item(ic).Text = ""
-                            newsame = True
+                            huboError = True
                             MsgBox("Error, El mail smtp primario de la posición " & CStr(ic) & "es un string vacio" & ex.Message)
                             logText = logText & vbNewLine & "Error: El mail smtp primario de la posición " & CStr(ic) & "es un string vacio" & ex.Message
                             GeneralPanel.Visible = False
@@ -1136,7 +1132,7 @@ Partial Public Class UserProperties
                             MemberOfPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As Exception
-                            newsame = True
+                            huboError = True
                             MsgBox("Error al insertar el mail smtp primario de la posición " & CStr(ic) & ex.Message)
                             logText = logText & vbNewLine & "Error: al insertar el mail smtp primario de la posición " & CStr(ic) & ex.Message
                             GeneralPanel.Visible = False
@@ -1159,7 +1155,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserProperty(Usuario, "mail", emailTextBox.Text)
                         Catch ex As Exception When emailListView.Items.Item(ic).Text = ""
-                            newsame = True
+                            huboError = True
                             MsgBox("Error, al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " & CStr(ic) & "es un string vacio" & ex.Message)
                             logText = logText & vbNewLine & "Error: al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " & CStr(ic) & "es un string vacio" & ex.Message
                             GeneralPanel.Visible = False
@@ -1174,7 +1170,7 @@ Partial Public Class UserProperties
                             MemberOfPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As Exception
-                            newsame = True
+                            huboError = True
                             MsgBox("Error, al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " & CStr(ic) & "es un string vacio" & ex.Message)
                             logText = logText & vbNewLine & "Error: al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " & CStr(ic) & "es un string vacio" & ex.Message
                             GeneralPanel.Visible = False
@@ -1194,7 +1190,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "smtp:" & emailListView.Items.Item(ic).Text, i)
                         Catch ex As Exception When emailListView.Items.Item(ic).Text = ""
-                            newsame = True
+                            huboError = True
                             MsgBox("Error, El mail smtp de la posición " & CStr(ic) & "es un string vacio" & ex.Message)
                             logText = logText & vbNewLine & "Error: El mail smtp de la posición " & CStr(ic) & "es un string vacio" & ex.Message
                             GeneralPanel.Visible = False
@@ -1209,7 +1205,7 @@ Partial Public Class UserProperties
                             MemberOfPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As Exception
-                            newsame = True
+                            huboError = True
                             MsgBox("Error al insertar el mail smtp de la posición " & CStr(ic) & ex.Message)
                             logText = logText & vbNewLine & "Error: al insertar el mail smtp de la posición " & CStr(ic) & ex.Message
                             GeneralPanel.Visible = False
@@ -1229,7 +1225,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "smtp:" & emailListView.Items.Item(ic).Text, i)
                         Catch ex As Exception When emailListView.Items.Item(ic).Text = ""
-                            newsame = True
+                            huboError = True
                             MsgBox("Error, El mail smtp de la posición " & CStr(ic) & "es un string vacio" & ex.Message)
                             logText = logText & vbNewLine & "Error: El mail smtp de la posición " & CStr(ic) & "es un string vacio" & ex.Message
                             GeneralPanel.Visible = False
@@ -1244,7 +1240,7 @@ Partial Public Class UserProperties
                             MemberOfPanel.Visible = False
                             SecurityPanel.Visible = False
                         Catch ex As Exception
-                            newsame = True
+                            huboError = True
                             MsgBox("Error al insertar el mail smtp de la posición " & CStr(ic) & ex.Message)
                             logText = logText & vbNewLine & "Error: al insertar el mail smtp de la posición " & CStr(ic) & ex.Message
                             GeneralPanel.Visible = False
@@ -1294,7 +1290,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer los servicios móviles" & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         EchGenFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1315,7 +1311,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer los servicios móviles" & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         EchGenFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1336,7 +1332,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer los servicios móviles" & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         EchGenFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1357,7 +1353,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer los servicios móviles" & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         EchGenFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1378,7 +1374,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer los servicios móviles" & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         EchGenFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1399,7 +1395,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer los servicios móviles" & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         EchGenFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1420,7 +1416,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer los servicios móviles" & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         EchGenFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1441,7 +1437,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
                         logText = logText & vbNewLine & "Error: al establecer los servicios móviles" & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         EchGenFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1464,7 +1460,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que eliminar los protocolos para asignarle nuevos " & ex.Message)
                     logText = logText & vbNewLine & "Error: No se sabe cual es el usuario al que eliminar los protocolos para asignarle nuevos " & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     EchGenFeaturesPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1479,7 +1475,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception
                     MsgBox("Error al eliminar los protocolos del usuario para asignar los nuevos " & ex.Message)
                     logText = logText & vbNewLine & "Error: al eliminar los protocolos del usuario para asignar los nuevos " & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     EchGenFeaturesPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1509,7 +1505,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message)
                     logText = logText & vbNewLine & "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     EchGenFeaturesPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1524,7 +1520,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception
                     MsgBox("Error al asignar los protocolos al usuario " & ex.Message)
                     logText = logText & vbNewLine & "Error: al asignar los protocolos al usuario " & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     EchGenFeaturesPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1550,7 +1546,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message)
                     logText = logText & vbNewLine & "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     EchGenFeaturesPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1565,7 +1561,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception
                     MsgBox("Error al asignar los protocolos al usuario " & ex.Message)
                     logText = logText & vbNewLine & "Error: al asignar los protocolos al usuario " & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     EchGenFeaturesPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1591,7 +1587,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message)
                     logText = logText & vbNewLine & "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     EchGenFeaturesPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1606,7 +1602,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception
                     MsgBox("Error al asignar los protocolos al usuario " & ex.Message)
                     logText = logText & vbNewLine & "Error: al asignar los protocolos al usuario " & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     EchGenFeaturesPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1631,7 +1627,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception When SimpleDisplayNameTextBox.Text = ""
                         MsgBox("El simple display no puede ser un campo vacio " & ex.Message)
                         logText = logText & vbNewLine & "Error: El simple display no puede ser un campo vacio " & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1646,7 +1642,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al asignar el simple display al usuario " & ex.Message)
                         logText = logText & vbNewLine & "Error: al asignar el simple display al usuario " & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1676,7 +1672,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al extablecer que la dirección de correo se esconda entre los destinatarios del mail " & ex.Message)
                         logText = logText & vbNewLine & "Error: al extablecer que la dirección de correo se esconda entre los destinatarios del mail " & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1697,7 +1693,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         MsgBox("Error al extablecer que la dirección de correo no se esconda entre los destinatarios del mail " & ex.Message)
                         logText = logText & vbNewLine & "Error: al extablecer que la dirección de correo no se esconda entre los destinatarios del mail " & ex.Message
-                        newsame = True
+                        huboError = True
                         GeneralPanel.Visible = False
                         ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -1725,7 +1721,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception
                     MsgBox("Error al establecer la prioridad de X400 " & ex.Message)
                     logText = logText & vbNewLine & "Error: al establecer la prioridad de X400 " & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1766,7 +1762,7 @@ Partial Public Class UserProperties
                 Catch ex As System.AccessViolationException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
                     logText = logText & vbNewLine & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     MemberOfPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1781,7 +1777,7 @@ Partial Public Class UserProperties
                 Catch ex As System.FieldAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
                     logText = logText & vbNewLine & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     MemberOfPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1796,7 +1792,7 @@ Partial Public Class UserProperties
                 Catch ex As System.MemberAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
                     logText = logText & vbNewLine & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     MemberOfPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1811,7 +1807,7 @@ Partial Public Class UserProperties
                 Catch ex As System.UnauthorizedAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
                     logText = logText & vbNewLine & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     MemberOfPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1826,7 +1822,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception
                     MsgBox("Error al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
                     logText = logText & vbNewLine & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
-                    newsame = True
+                    huboError = True
                     GeneralPanel.Visible = False
                     MemberOfPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -1857,7 +1853,7 @@ Partial Public Class UserProperties
                         Catch ex As System.AccessViolationException
                             MsgBox("Error, por falta de permisos, al añadir el usuario al grupo " & nameofgroup & " " & ex.Message)
                             logText = logText & vbNewLine & "Error, por falta de permisos, al añadir el usuario al grupo " & nameofgroup & " " & ex.Message
-                            newsame = True
+                            huboError = True
                             GeneralPanel.Visible = False
                             MemberOfPanel.Dock = DockStyle.Fill
                             AccountPanel.Visible = False
@@ -1873,7 +1869,7 @@ Partial Public Class UserProperties
                         Catch ex As System.FieldAccessException
                             MsgBox("Error, por falta de permisos, al añadir el usuario al grupo " & nameofgroup & " " & ex.Message)
                             logText = logText & vbNewLine & "Error, por falta de permisos, al añadir el usuario al grupo " & nameofgroup & " " & ex.Message
-                            newsame = True
+                            huboError = True
                             GeneralPanel.Visible = False
                             MemberOfPanel.Dock = DockStyle.Fill
                             AccountPanel.Visible = False
@@ -1888,7 +1884,7 @@ Partial Public Class UserProperties
                         Catch ex As System.MemberAccessException
                             MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
                             logText = logText & vbNewLine & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
-                            newsame = True
+                            huboError = True
                             GeneralPanel.Visible = False
                             MemberOfPanel.Dock = DockStyle.Fill
                             AccountPanel.Visible = False
@@ -1903,7 +1899,7 @@ Partial Public Class UserProperties
                         Catch ex As System.UnauthorizedAccessException
                             MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
                             logText = logText & vbNewLine & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
-                            newsame = True
+                            huboError = True
                             GeneralPanel.Visible = False
                             MemberOfPanel.Dock = DockStyle.Fill
                             AccountPanel.Visible = False
@@ -1918,7 +1914,7 @@ Partial Public Class UserProperties
                         Catch ex As Exception When eldnstring = ""
                             MsgBox("Error el Grupo al que se quiere añadir el usuario no pude ser vacío " & ex.Message)
                             logText = logText & vbNewLine & "Error: el Grupo al que se quiere añadir el usuario no pude ser vacío " & ex.Message
-                            newsame = True
+                            huboError = True
                             GeneralPanel.Visible = False
                             MemberOfPanel.Dock = DockStyle.Fill
                             AccountPanel.Visible = False
@@ -1934,7 +1930,7 @@ Partial Public Class UserProperties
                         Catch ex As Exception
                             MsgBox("Error al añadir el usuario al grupo " & nameofgroup)
                             logText = logText & vbNewLine & "Error: al añadir el usuario al grupo " & GroupsListView.Items.Item(c).SubItems.Item(0).Text & ex.Message
-                            newsame = True
+                            huboError = True
                             GeneralPanel.Visible = False
                             MemberOfPanel.Dock = DockStyle.Fill
                             AccountPanel.Visible = False
@@ -1977,7 +1973,7 @@ Partial Public Class UserProperties
                                         Try
                                             MailClass.AddAceToDaclUserNT(UsersGroupsListView.Items.Item(i).Text, DN, PermisListView.Items.Item(k).SubItems.Item(0).Text, "Allow")
                                         Catch ex As Exception
-                                            newsame = True
+                                            huboError = True
                                             MsgBox("Error al asignar permisos para el usuario a " & UsersGroupsListView.Items.Item(i).Text & ex.Message)
                                             logText = logText & vbNewLine & "Error: al asignar permisos para el usuario a " & UsersGroupsListView.Items.Item(i).Text & ex.Message
                                             GeneralPanel.Visible = False
@@ -1996,7 +1992,7 @@ Partial Public Class UserProperties
                                         Try
                                             MailClass.AddAceToDaclUserNT(UsersGroupsListView.Items.Item(i).Text, DN, PermisListView.Items.Item(k).SubItems.Item(0).Text, "deny")
                                         Catch ex As Exception
-                                            newsame = True
+                                            huboError = True
                                             MsgBox("Error al asignar permisos para el usuario a " & UsersGroupsListView.Items.Item(i).Text & ex.Message)
                                             logText = logText & vbNewLine & "Error: al asignar permisos para el usuario a " & UsersGroupsListView.Items.Item(i).Text & ex.Message
                                             GeneralPanel.Visible = False
@@ -2052,7 +2048,7 @@ Partial Public Class UserProperties
                                 Try
                                     MailClass.AddAceToDaclUserNT(TodosPermisos(i).usuario, DN, PermisListView.Items.Item(c).SubItems.Item(0).Text, "Allow")
                                 Catch ex As Exception
-                                    newsame = True
+                                    huboError = True
                                     MsgBox("Error al asignar permisos para el usuario a " & TodosPermisos(i).usuario & ex.Message)
                                     logText = logText & vbNewLine & "Error: al asignar permisos para el usuario a " & TodosPermisos(i).usuario & ex.Message
                                     GeneralPanel.Visible = False
@@ -2074,7 +2070,7 @@ Partial Public Class UserProperties
                                 Try
                                     MailClass.RemoveAceFromDaclUserNT(TodosPermisos(i).usuario, DN, PermisListView.Items.Item(c).SubItems.Item(0).Text, "Allow")
                                 Catch ex As Exception
-                                    newsame = True
+                                    huboError = True
                                     MsgBox("Error al quitar permisos para el usuario a " & TodosPermisos(i).usuario & ex.Message)
                                     logText = logText & vbNewLine & "Error: al quitar permisos para el usuario a " & TodosPermisos(i).usuario & ex.Message
                                     GeneralPanel.Visible = False
@@ -2097,7 +2093,7 @@ Partial Public Class UserProperties
 
                                     MailClass.AddAceToDaclUserNT(TodosPermisos(i).usuario, DN, PermisListView.Items.Item(c).SubItems.Item(0).Text, "deny")
                                 Catch ex As Exception
-                                    newsame = True
+                                    huboError = True
                                     MsgBox("Error al asignar permisos para el usuario a " & TodosPermisos(i).usuario & ex.Message)
                                     logText = logText & vbNewLine & "Error: al asignar permisos para el usuario a " & TodosPermisos(i).usuario & ex.Message
                                     GeneralPanel.Visible = False
@@ -2119,7 +2115,7 @@ Partial Public Class UserProperties
                                 Try
                                     MailClass.RemoveAceFromDaclUserNT(TodosPermisos(i).usuario, DN, PermisListView.Items.Item(c).SubItems.Item(0).Text, "deny")
                                 Catch ex As Exception
-                                    newsame = True
+                                    huboError = True
                                     MsgBox("Error al quitar permisos para el usuario a " & TodosPermisos(i).usuario & ex.Message)
                                     logText = logText & vbNewLine & "Error: al quitar permisos para el usuario a " & TodosPermisos(i).usuario & ex.Message
                                     GeneralPanel.Visible = False
@@ -2136,12 +2132,12 @@ Partial Public Class UserProperties
                                 End Try
                             End If
                         Next
-                        Dim detrtop As New Permissions
-                        detrtop.modificado = False
-                        detrtop.usuario = TodosPermisos(i).usuario
-                        detrtop.perms = TodosPermisos(i).perms
+                        Dim permisoGuardado As New Permissions
+                        permisoGuardado.modificado = False
+                        permisoGuardado.usuario = TodosPermisos(i).usuario
+                        permisoGuardado.perms = TodosPermisos(i).perms
                         TodosPermisos.RemoveAt(i)
-                        TodosPermisos.Add(detrtop)
+                        TodosPermisos.Add(permisoGuardado)
 
                     End If
                 Next
@@ -2175,7 +2171,7 @@ Partial Public Class UserProperties
                             ' remove calls above, which take DN.
                             MailClass.RemoveAces(UsersToRemove.Item(i), Usuario)
                         Catch ex As Exception
-                            newsame = True
+                            huboError = True
                             MsgBox("Error al quitar todos los permisos para el usuario a " & UsersToRemove.Item(i) & ex.Message)
                             logText = logText & vbNewLine & "Error: al quitar todos los permisos para el usuario a " & UsersToRemove.Item(i) & ex.Message
                             GeneralPanel.Visible = False

@@ -620,15 +620,15 @@ Partial Public Class UserProperties
                 HConnectRadioButton.Checked = True
                 TextBox3.Text = UserClass.GetUserProperty(Usuario, "homeDirectory")
                 Dim propertyHomeDrive As String = UserClass.GetUserProperty(Usuario, "homeDrive")
-                Dim jjk As Integer
+                Dim indiceUnidad As Integer
 
                 ' The drive is selected only by an exact match with an item of HConnComboBox1.
                 ' With no match the previous selection stays, and with several matches the last
                 ' one is selected.
-                For jjk = 0 To HConnComboBox1.Items.Count - 1
-                    If HConnComboBox1.Items(jjk) = propertyHomeDrive Then
+                For indiceUnidad = 0 To HConnComboBox1.Items.Count - 1
+                    If HConnComboBox1.Items(indiceUnidad) = propertyHomeDrive Then
 
-                        HConnComboBox1.SelectedIndex = jjk
+                        HConnComboBox1.SelectedIndex = indiceUnidad
 
                     End If
                 Next
@@ -671,8 +671,8 @@ Partial Public Class UserProperties
 
                 Dim homemdbArray() = homemdb.Split(",")
 
-                Dim homemdbArrayChanged1 As String = homemdbArray(0).Replace("CN=", "")
-                Dim homemdbArrayChanged2 As String = homemdbArray(1).Replace("CN=", "")
+                Dim nombreAlmacen As String = homemdbArray(0).Replace("CN=", "")
+                Dim grupoAlmacenamiento As String = homemdbArray(1).Replace("CN=", "")
                 Dim z As Integer
                 ' The search starts at 2, so z - 1 is never below 1. If no "CN=Servers" element
                 ' exists, ServersName stays Nothing and the text starts with "/". If several
@@ -682,7 +682,7 @@ Partial Public Class UserProperties
                         ServersName = homemdbArray(z - 1).Replace("CN=", "")
                     End If
                 Next
-                MailboxSTextBox.Text = ServersName & "/" & homemdbArrayChanged2 & "/" & homemdbArrayChanged1
+                MailboxSTextBox.Text = ServersName & "/" & grupoAlmacenamiento & "/" & nombreAlmacen
 
 
                 'get the alias of the mail
@@ -1012,10 +1012,9 @@ Partial Public Class UserProperties
                 ' "ou=" is removed. For example "/o=Org/ou=Group/cn=Recipients/cn=user" splits
                 ' into ("", "o=Org", "ou=Group", ...) and shows "Group". With fewer than three
                 ' segments the index throws, and the outer catch reports it as a mailbox failure.
-                Dim kkArray() = legacyexch.Split("/")
+                Dim legacyExchParts() = legacyexch.Split("/")
 
-                Dim legacyexchdnprint = kkArray(2).Replace("ou=", "")
-                AdministrativeGroupLabel.Text = legacyexchdnprint
+                AdministrativeGroupLabel.Text = legacyExchParts(2).Replace("ou=", "")
 
             End If
 

@@ -180,19 +180,19 @@ Partial Public Class UserProperties
         Dim NewCell As MyCell
 
         'Loop variables
-        Dim SubitemRight As Integer = 0
-        Dim RowBottom As Integer = 0
+        Dim ColStart As Integer = 0
+        Dim ColEnd As Integer = 0
         Dim StartLeft As Integer = 0
         'End loop variables
 
         For i As Integer = StartLeft To PermisListView.Columns.Count - 1
-            RowBottom = RowBottom + PermisListView.Columns(i).Width
+            ColEnd = ColEnd + PermisListView.Columns(i).Width
             'Search column
-            If SubitemRight <= X And X <= RowBottom Then
+            If ColStart <= X And X <= ColEnd Then
                 NewCell.Col = i + 1
                 Exit For
             End If
-            SubitemRight = SubitemRight + PermisListView.Columns(i).Width
+            ColStart = ColStart + PermisListView.Columns(i).Width
         Next
 
         'Set the order of rows. With no focused item, Col is set to 0.
@@ -215,16 +215,16 @@ Partial Public Class UserProperties
             'Obtiene los permisos solo si no los ha obtenido antes
             seleccionado = objitem.Index
             UGNameLabel.Text = objitem.Text
-            Dim lsacco As Boolean = False
+            Dim yaestaen As Boolean = False
             Dim Posicion As Integer = 0
             For j = 0 To TodosPermisos.Count - 1
                 If TodosPermisos(j).usuario = objitem.Text Then
-                    lsacco = True
+                    yaestaen = True
                     Posicion = j
                     Exit For
                 End If
             Next
-            If lsacco = False Then
+            If yaestaen = False Then
                 Dim Seleccionado2 As Integer = objitem.Index
                 Dim mispermisos(27) As allowDeny
 

@@ -339,7 +339,7 @@ Partial Public Class UserProperties
     ''' spaces in a row fail.
     ''' </summary>
     Private Function AddressCheck(ByVal Address As String, ByVal tipo As String) As Boolean
-        Dim ChkMailAdd As System.Text.RegularExpressions.Match
+        Dim coincidencia As System.Text.RegularExpressions.Match
         Dim patron As String
         If tipo = "local" Then
             patron = "^[A-Z]:(\\([A-Za-z0-9]|\ [A-Za-z0-9])+)+$"
@@ -348,8 +348,8 @@ Partial Public Class UserProperties
         End If
 
 
-        ChkMailAdd = System.Text.RegularExpressions.Regex.Match(Address, patron)
-        If ChkMailAdd.Success Then
+        coincidencia = System.Text.RegularExpressions.Regex.Match(Address, patron)
+        If coincidencia.Success Then
             Return True
         End If
         Return False
