@@ -75,7 +75,7 @@ Partial Public Class MailClass
         End Try
     End Sub
 
-    Public Shared Sub GetGuarradita(ByVal User As String, ByVal lgUser As String)
+    Public Shared Sub ShowAccountAces(ByVal User As String, ByVal lgUser As String)
         Dim SD As Object
         Dim DACL As Object
         Dim ACE As Object

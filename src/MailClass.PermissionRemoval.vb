@@ -25,9 +25,9 @@ Partial Class MailClass
         group.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         ' The mailbox rights are a security descriptor held apart from ntSecurityDescriptor,
         ' reached through the CDOEXM interface on the bound object.
-        Dim IADSsd As CDOEXM.IExchangeMailbox = group.NativeObject
-        Dim tempGuid As ActiveDs.SecurityDescriptor = IADSsd.MailboxRights
-        Dim DACL As ActiveDs.AccessControlList = tempGuid.DiscretionaryAcl
+        Dim mailbox As CDOEXM.IExchangeMailbox = group.NativeObject
+        Dim mailboxRights As ActiveDs.SecurityDescriptor = mailbox.MailboxRights
+        Dim DACL As ActiveDs.AccessControlList = mailboxRights.DiscretionaryAcl
         Dim ACE As Object = CreateObject("AccessControlEntry")
         Dim trustee As String
         trustee = GetTrustee(User)
@@ -46,8 +46,8 @@ Partial Class MailClass
         ' The edited ACL goes back into the descriptor, and the descriptor back into
         ' MailboxRights, before CommitChanges. Without that, the removals are not part of what
         ' gets written.
-        tempGuid.DiscretionaryAcl = DACL
-        IADSsd.MailboxRights = tempGuid
+        mailboxRights.DiscretionaryAcl = DACL
+        mailbox.MailboxRights = mailboxRights
         ' Only these two exception types are reported here. Any other exception, or a failed
         ' search or bind earlier on, reaches the caller.
         Try

@@ -19,11 +19,11 @@ Partial Public Class MailClass
         objUsuario.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim val As Object, rawDacl As Object, objSD As Object
 
-        Dim dacl(3) As Boolean
-        dacl(0) = False
-        dacl(1) = False
-        dacl(2) = False
-        dacl(3) = False
+        Dim acePermis(3) As Boolean
+        acePermis(0) = False
+        acePermis(1) = False
+        acePermis(2) = False
+        acePermis(3) = False
 
         Dim aclPropagado As New List(Of String)
 
@@ -132,7 +132,7 @@ Partial Public Class MailClass
         Catch ex As System.MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
-        If objSD Is Nothing Then Return dacl
+        If objSD Is Nothing Then Return acePermis
         rawDacl = objSD.DiscretionaryAcl
         Dim aceUser As Object = CreateObject("AccessControlEntry")
         ' The ACE Trustee comparison below is an exact string match. GetTrustee must return the
@@ -147,17 +147,17 @@ Partial Public Class MailClass
                 ' right. AceType 0 means allowed and AceType 1 means denied.
                 If aceUser.AccessMask = 983551 Then
                     If aceUser.AceType = 0 Then
-                        dacl(0) = True
+                        acePermis(0) = True
                         ' Only flags of exactly 18 (inherited plus container-inherit) mark the
                         ' entry as inherited. Other inherited flag combinations still set the
                         ' allow or deny flag but not this one.
                         If aceUser.AceFlags = 18 Then
-                            dacl(2) = True
+                            acePermis(2) = True
                         End If
                     ElseIf aceUser.AceType = 1 Then
-                        dacl(1) = True
+                        acePermis(1) = True
                         If aceUser.AceFlags = 18 Then
-                            dacl(3) = True
+                            acePermis(3) = True
 
                         End If
                     End If
@@ -165,14 +165,14 @@ Partial Public Class MailClass
                     If guid = "vacio" Then
                         If Not permiso = 983551 Then
                             If aceUser.AceType = 0 Then
-                                dacl(0) = True
+                                acePermis(0) = True
                                 If aceUser.AceFlags = 18 Then
-                                    dacl(2) = True
+                                    acePermis(2) = True
                                 End If
                             ElseIf aceUser.AceType = 1 Then
-                                dacl(1) = True
+                                acePermis(1) = True
                                 If aceUser.AceFlags = 18 Then
-                                    dacl(3) = True
+                                    acePermis(3) = True
                                 End If
                             End If
                         End If
@@ -181,24 +181,24 @@ Partial Public Class MailClass
                         ' Plain allow and deny entries (types 0 and 1) carry no object type. They
                         ' count for the GUID-specific right whenever the bits overlap.
                         If aceUser.AceType = 0 Then
-                            dacl(0) = True
+                            acePermis(0) = True
                             If aceUser.AceFlags = 18 Then
-                                dacl(2) = True
+                                acePermis(2) = True
                             End If
                         ElseIf aceUser.AceType = 1 Then
-                            dacl(1) = True
+                            acePermis(1) = True
                             If aceUser.AceFlags = 18 Then
-                                dacl(3) = True
+                                acePermis(3) = True
                             End If
                         ElseIf aceUser.AceType = 5 And aceUser.objectType = guid Then
-                            dacl(0) = True
+                            acePermis(0) = True
                             If aceUser.AceFlags = 18 Then
-                                dacl(2) = True
+                                acePermis(2) = True
                             End If
                         ElseIf aceUser.AceType = 6 And aceUser.objectType = guid Then
-                            dacl(1) = True
+                            acePermis(1) = True
                             If aceUser.AceFlags = 18 Then
-                                dacl(3) = True
+                                acePermis(3) = True
                             End If
                         End If
                     End If
@@ -206,7 +206,7 @@ Partial Public Class MailClass
                 End If
             End If
         Next aceUser
-        Return dacl
+        Return acePermis
 
 
     End Function

@@ -72,13 +72,13 @@ Partial Public Class MailClass
             If results.Count <> 0 Then
                 For i = 0 To results.Count - 1
                     If Server = results(i).GetDirectoryEntry.Properties("cn").Value.ToString Then
-                        Dim hhhhhhh As String = results(i).GetDirectoryEntry.Properties("distinguishedName").Value.ToString
+                        Dim serverDN As String = results(i).GetDirectoryEntry.Properties("distinguishedName").Value.ToString
 
-                        Dim rcon2 As SearchResultCollection
-                        rcon2 = GenericClass.GetMailBoxStores(hhhhhhh)
-                        If rcon2 Is Nothing Then Continue For
+                        Dim mailboxStores As SearchResultCollection
+                        mailboxStores = GenericClass.GetMailBoxStores(serverDN)
+                        If mailboxStores Is Nothing Then Continue For
 
-                        For Each MailBoxSt As Object In rcon2
+                        For Each MailBoxSt As Object In mailboxStores
                             ' If several stores on matching servers share this cn, the last one
                             ' found wins.
                             If MailBoxSt.GetDirectoryEntry.Properties("cn").Value.ToString = MailboxStoreName Then
@@ -320,12 +320,12 @@ Partial Public Class MailClass
 
                 For Each SVR As Object In results
                     If Server = SVR.GetDirectoryEntry.Properties("cn").Value.ToString Then
-                        Dim hhhhhhh As String = SVR.GetDirectoryEntry.Properties("distinguishedName").Value.ToString
-                        Dim rcon2 As SearchResultCollection
-                        rcon2 = GenericClass.GetMailBoxStores(hhhhhhh)
-                        If rcon2 Is Nothing Then Continue For
+                        Dim serverDN As String = SVR.GetDirectoryEntry.Properties("distinguishedName").Value.ToString
+                        Dim mailboxStores As SearchResultCollection
+                        mailboxStores = GenericClass.GetMailBoxStores(serverDN)
+                        If mailboxStores Is Nothing Then Continue For
 
-                        For Each MailBoxSt As Object In rcon2
+                        For Each MailBoxSt As Object In mailboxStores
                             If MailBoxSt.GetDirectoryEntry.Properties("cn").Value.ToString = MailboxStoreName Then
                                 mailboxstore = MailBoxSt.GetDirectoryEntry.path
                             End If

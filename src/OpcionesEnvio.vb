@@ -163,7 +163,7 @@ Public Class OpcionesEnvio
     ''' Runs on CheckedChanged, which also fires when the button is unchecked, so only the checked
     ''' state acts.
     ''' </summary>
-    Private Sub DefaultRecipientsRadioButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DefaultRecipientsRadioButton.CheckedChanged
+    Private Sub DefaultRecipientsRadioButton_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DefaultRecipientsRadioButton.CheckedChanged
         If DefaultRecipientsRadioButton.Checked And Not primero Then
             MaxRecipientsTextBox.Text = ""
             MaxRecipientsTextBox.Enabled = False
@@ -186,7 +186,7 @@ Public Class OpcionesEnvio
             recipients = True
         End If
     End Sub
-    Private Sub MaxRecipientsRadioButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaxRecipientsRadioButton.CheckedChanged
+    Private Sub MaxRecipientsRadioButton_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaxRecipientsRadioButton.CheckedChanged
         If MaxRecipientsRadioButton.Checked And Not primero Then
             MaxRecipientsTextBox.Enabled = True
             AcceptButton.Enabled = True
@@ -199,7 +199,7 @@ Public Class OpcionesEnvio
     ''' Choosing "Ninguna" clears the target at once. On Accept the forwarding address is then
     ''' removed.
     ''' </summary>
-    Private Sub NoneRadioButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NoneRadioButton.CheckedChanged
+    Private Sub NoneRadioButton_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NoneRadioButton.CheckedChanged
         If NoneRadioButton.Checked And Not primero Then
             ForwardToTextBox.Text = ""
             ModifyButton.Enabled = False
@@ -209,7 +209,7 @@ Public Class OpcionesEnvio
             forwarding = True
         End If
     End Sub
-    Private Sub ForwardToRadioButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ForwardToRadioButton.CheckedChanged
+    Private Sub ForwardToRadioButton_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ForwardToRadioButton.CheckedChanged
         If ForwardToRadioButton.Checked And Not primero Then
             ModifyButton.Enabled = True
             AcceptButton.Enabled = True
@@ -222,7 +222,7 @@ Public Class OpcionesEnvio
     ''' Any toggle marks forwarding as edited, so Accept writes DeliverAndRedirect together with the
     ''' forwarding address.
     ''' </summary>
-    Private Sub DeliverbothCheckBox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeliverbothCheckBox.CheckedChanged
+    Private Sub DeliverbothCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeliverbothCheckBox.CheckedChanged
         If Not primero Then
             AcceptButton.Enabled = True
             cancelButton.Enabled = True

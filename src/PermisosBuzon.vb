@@ -537,7 +537,7 @@ Public Class PermisosBuzon
     Private Sub ApplyButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton.Click
         Try 'Bloque Try para capturar errores
             Dim log As String
-            Dim err As String
+            Dim usermodif As String
             Dim UsersNames As IList(Of String)
             Dim encontrado As Boolean
             Dim i, j As Integer
@@ -547,7 +547,7 @@ Public Class PermisosBuzon
             ' Apply works in three phases in a fixed order: names missing from the DACL are added,
             ' changed existing names are updated, and queued names are removed.
             log = "---------Permisos Buzón---------" + vbCrLf + "Cambios al hacer click en el botón aplicar (Propiedades Usuario)"
-            err = ""
+            usermodif = ""
 
             log = log + vbCrLf + "Dueño del buzón:" + Usuario
 
@@ -586,10 +586,10 @@ Public Class PermisosBuzon
                                         End Try
                                     End If
                                 Next
-                                ' err keeps the last name written in the add phase. The modify
+                                ' usermodif keeps the last name written in the add phase. The modify
                                 ' phase skips that name because the fresh DACL read below would
                                 ' already list it.
-                                err = TodosPermisos(k).usuario
+                                usermodif = TodosPermisos(k).usuario
                             End If
                         Next
                     End If
@@ -610,7 +610,7 @@ Public Class PermisosBuzon
                     Next
                     If encontrado = True Then
                         For k = 0 To TodosPermisos.Count - 1
-                            If err <> UsersListView.Items(i).Text Then
+                            If usermodif <> UsersListView.Items(i).Text Then
                                 If TodosPermisos(k).usuario = UsersListView.Items(i).Text And TodosPermisos(k).modificado Then
                                     Dim myAce() As Boolean
                                     For j = 0 To 4 Step 1
@@ -719,18 +719,18 @@ Public Class PermisosBuzon
         Dim indiceBorrar As Integer 'Guarda el indice para eliminar después de quitar las ACEs
         Try 'Try para capturar errores
             ' Set when any directory write fails; the window closes only if this stays False.
-            Dim holamundo As Boolean 'Flag para llevar cuenta de si hay permisos que cargar o no.
+            Dim hayError As Boolean 'Flag para llevar cuenta de si ha habido errores.
             Dim log As String
-            Dim err As String
+            Dim usermodif As String
             Dim UsersNames As IList(Of String)
             Dim encontrado As Boolean
             Dim i, j As Integer
 
             Me.Cursor = Cursors.WaitCursor
-            holamundo = False
+            hayError = False
 
             log = "---------Permisos Buzón---------" + vbCrLf + "Cambios al hacer click en el botón aplicar (Propiedades Usuario)"
-            err = ""
+            usermodif = ""
 
             log = log + vbCrLf + "Dueño del buzón:" + Usuario
 
@@ -757,7 +757,7 @@ Public Class PermisosBuzon
                                         Catch ex As Exception
                                             MsgBox("Error al añadir un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message)
                                             log += vbCrLf + "Error: al añadir un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message
-                                            holamundo = True
+                                            hayError = True
                                         End Try
                                     ElseIf TodosPermisos(k).perms(j).deny = True Then
                                         Try
@@ -765,11 +765,11 @@ Public Class PermisosBuzon
                                         Catch ex As Exception
                                             MsgBox("Error al añadir un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message)
                                             log += vbCrLf + "Error: al añadir un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message
-                                            holamundo = True
+                                            hayError = True
                                         End Try
                                     End If
                                 Next
-                                err = TodosPermisos(k).usuario
+                                usermodif = TodosPermisos(k).usuario
                             End If
                         Next
                     End If
@@ -788,7 +788,7 @@ Public Class PermisosBuzon
                     Next
                     If encontrado = True Then
                         For k = 0 To TodosPermisos.Count - 1
-                            If err <> UsersListView.Items(i).Text Then 'En caso que el posible nuevo usuario no haya sido añadido
+                            If usermodif <> UsersListView.Items(i).Text Then 'En caso que el posible nuevo usuario no haya sido añadido
                                 If TodosPermisos(k).usuario = UsersListView.Items(i).Text And TodosPermisos(k).modificado Then
                                     Dim myAce() As Boolean
                                     For j = 0 To 4 Step 1
@@ -801,7 +801,7 @@ Public Class PermisosBuzon
                                             Catch ex As Exception
                                                 MsgBox("Error al añadir un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message)
                                                 log += vbCrLf + "Error: al añadir un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message
-                                                holamundo = True
+                                                hayError = True
                                             End Try
                                         End If
 
@@ -812,7 +812,7 @@ Public Class PermisosBuzon
                                             Catch ex As Exception
                                                 MsgBox("Error al quitar un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message)
                                                 log += vbCrLf + "Error: al quitar un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message
-                                                holamundo = True
+                                                hayError = True
                                             End Try
                                         End If
 
@@ -823,7 +823,7 @@ Public Class PermisosBuzon
                                             Catch ex As Exception
                                                 MsgBox("Error al añadir un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message)
                                                 log += vbCrLf + "Error: al añadir un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message
-                                                holamundo = True
+                                                hayError = True
                                             End Try
 
                                         End If
@@ -836,7 +836,7 @@ Public Class PermisosBuzon
                                             Catch ex As Exception
                                                 MsgBox("Error al quitar un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message)
                                                 log += vbCrLf + "Error: al quitar un permiso al buzón para " + UsersListView.Items(i).Text + ex.Message
-                                                holamundo = True
+                                                hayError = True
                                             End Try
                                         End If
                                     Next
@@ -871,7 +871,7 @@ Public Class PermisosBuzon
                                         Catch ex As Exception
                                             MsgBox("Error al quitar un permiso al buzón para " + UsersToRemove(i) + ex.Message)
                                             log += vbCrLf + "Error: al quitar un permiso al buzón para " + UsersToRemove(i) + ex.Message
-                                            holamundo = True
+                                            hayError = True
                                         End Try
                                     End If
                                     If mypermission(1) = True Then
@@ -880,7 +880,7 @@ Public Class PermisosBuzon
                                         Catch ex As Exception
                                             MsgBox("Error al quitar un permiso al buzón para " + UsersToRemove(i) + ex.Message)
                                             log += vbCrLf + "Error: al quitar un permiso al buzón para " + UsersToRemove(i) + ex.Message
-                                            holamundo = True
+                                            hayError = True
                                         End Try
                                     End If
                                 Next
@@ -888,7 +888,7 @@ Public Class PermisosBuzon
                 Next
             End If
 
-            ' Both lists are emptied even when a write failed, so a window kept open by holamundo
+            ' Both lists are emptied even when a write failed, so a window kept open by hayError
             ' shows empty lists.
             UsersListView.Items.Clear()
             UsersView.Items.Clear()
@@ -896,7 +896,7 @@ Public Class PermisosBuzon
             GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", log, False, MessageBoxIcon.Information)
 
 
-            If holamundo = False Then
+            If hayError = False Then
                 UsersView.Clear()
                 UsersListView.Clear()
                 TodosPermisos.Clear()

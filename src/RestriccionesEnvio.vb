@@ -510,18 +510,18 @@ Public Class RestriccionesEnvio
 
                     If Me.OnlyFromRadioButton.Checked Then
                         cadena = cadena + vbCrLf + "El usuario solo puede recibir mensajes de: "
-                        Dim toquedo As Boolean = False
+                        Dim hayQueIntercambiar As Boolean = False
                         'mirramos si contiene usuarios en la lista que esten en el grupo uanauth
                         For i As Integer = 0 To Me.UsersListView.Items.Count - 1
                             If MailClass.IsInOrigUnauth(Usuario, Me.UsersListView.Items(i).Text) Then
-                                toquedo = True
+                                hayQueIntercambiar = True
 
                             End If
                         Next
 
                         ' ChangeOrigAuth is called once, before any name is added, when at least
                         ' one listed name is currently in unauthOrig.
-                        If toquedo Then
+                        If hayQueIntercambiar Then
                             Try
                                 MailClass.ChangeOrigAuth(Usuario)
                             Catch ex As Exception When Usuario = ""
@@ -561,11 +561,11 @@ Public Class RestriccionesEnvio
 
                         If Me.ExceptfromRadioButton.Checked Then
                             cadena = cadena + vbCrLf + "El usuario puede recibir mensajes de cualquiera menos de: "
-                            Dim toquedo As Boolean = False
+                            Dim hayQueIntercambiar As Boolean = False
                             'mirramos si contiene usuarios en la lista que esten en el grupo auauth
                             For i As Integer = 0 To Me.UsersListView.Items.Count - 1
                                 If MailClass.IsInOrigAuth(Usuario, Me.UsersListView.Items(i).Text) Then
-                                    toquedo = True
+                                    hayQueIntercambiar = True
 
                                 End If
                             Next
@@ -573,7 +573,7 @@ Public Class RestriccionesEnvio
 
                             ' ChangeOrigAuth is called once, before any name is added, when at
                             ' least one listed name is currently in authOrig.
-                            If toquedo Then
+                            If hayQueIntercambiar Then
                                 Try
                                     MailClass.ChangeOrigAuth(Usuario)
                                 Catch ex As Exception When Usuario = ""
@@ -644,15 +644,15 @@ Public Class RestriccionesEnvio
         End If
 
         'comprobamos que el usuario no pertenezca ya a la lista
-        Dim pertenece As Boolean = True
+        Dim esNuevo As Boolean = True
         For i As Integer = 0 To Me.UsersListView.Items.Count - 1
             If Me.UsersListView.Items(i).Text = Usuañadir Then
-                pertenece = False
+                esNuevo = False
             End If
 
         Next
 
-        If pertenece Then
+        If esNuevo Then
             ' Adding marks the sender section as changed.
             from = True
 

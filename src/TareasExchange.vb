@@ -534,14 +534,14 @@ Public Class TareasExchange
             If homeMDB <> "" Then
 
                 'homeMDB es de la forma  CN=usuario MBX1 - SC,CN=nombre servidor,CN=Servers,CN=Exchange Administrtive Group (Nombre Dominio),CN=Administrative Groups,CN=SpSites,CN=Services,CN=Configuration,DC=subdominio,DC=dominio,DC=es"
-                Dim servidor, servidor_s, MDBActual As String
+                Dim servidor, grupoAlmacenamiento, MDBActual As String
                 ' Worked example: for "CN=DB1,CN=SG1,CN=InformationStore,CN=SRV1,CN=Servers,..."
-                ' this gives MDBActual "DB1", servidor_s "SG1" and servidor "SRV1", shown as
+                ' this gives MDBActual "DB1", grupoAlmacenamiento "SG1" and servidor "SRV1", shown as
                 ' "SRV1/SG1/DB1". The loop starts at 2, so i - 1 never goes below 1. If no element
                 ' equals "CN=Servers", servidor stays Nothing.
                 Dim vector() As String = homeMDB.Split(",")
 
-                servidor_s = vector(1).Replace("CN=", "")
+                grupoAlmacenamiento = vector(1).Replace("CN=", "")
                 MDBActual = vector(0).Replace("CN=", "")
 
                 'Buscamos el valor del servidor en el bucle
@@ -555,7 +555,7 @@ Public Class TareasExchange
 
 
                 'Ponemos como texto el mailboxStore actual
-                ActualMailboxTextBox.Text = servidor + "/" + servidor_s + "/" + MDBActual
+                ActualMailboxTextBox.Text = servidor + "/" + grupoAlmacenamiento + "/" + MDBActual
 
 
                 'Vamos cargar los Servidores a partir de el Site al que pertenece el servidor conectado
@@ -638,17 +638,17 @@ Public Class TareasExchange
         listaMailBoxes = GenericClass.CargarMailBoxes(ServerMComboBox.SelectedItem.ToString)
 
         Dim homeMDB_m As String
-        Dim servidor_m As String
+        Dim almacenActual As String
 
         homeMDB_m = UserClass.GetUserProperty(Usuario, "homeMDB")
 
         'Cojo la primera cadena de caracteres del homeMDB
         Dim vector() As String = homeMDB_m.Split(",")
 
-        ' Despite its name, servidor_m holds the current store name, the first part of homeMDB
+        ' almacenActual is the current store name, the first part of homeMDB
         ' without "CN=". Stores whose entry contains it are left out; the match is by substring,
         ' so a current "DB1" also drops "DB10".
-        servidor_m = vector(0).Replace("CN=", "")
+        almacenActual = vector(0).Replace("CN=", "")
 
         'Borramos los elementos del combo
         MailboxMComboBox.Items.Clear()
@@ -656,7 +656,7 @@ Public Class TareasExchange
         For i As Integer = 0 To listaMailBoxes.Count - 1
 
             'Sólo añadiremos los Mailboxes que no contengan el almacén actual
-            If Not listaMailBoxes.Item(i).Contains(servidor_m) Then
+            If Not listaMailBoxes.Item(i).Contains(almacenActual) Then
                 MailboxMComboBox.Items.Add(listaMailBoxes.Item(i))
             End If
 
