@@ -44,7 +44,7 @@ Partial Public Class PropiedadesEquipo
                                 GenericClass.Rename(Equipo, NameTextBox.Text, "computer")
                             Catch ex As Exception When DescriptionTextBox.Text = ""
                                 MsgBox("Error al asignar el nombre al equipo" & ex.Message)
-                                msg &= Chr(13) & Chr(10) & "Error: al asignar el nombre al equipo" & ex.Message
+                                msg &= vbCrLf & "Error: al asignar el nombre al equipo" & ex.Message
                                 resulterror = True
                                 GeneralPanel.Visible = True
                                 GeneralPanel.Dock = DockStyle.Fill
@@ -63,7 +63,7 @@ Partial Public Class PropiedadesEquipo
                                 GenericClass.SetComputerProperty(Equipo, "sAMAccountName", NameTextBox.Text & "$")
                             Catch ex As Exception When DescriptionTextBox.Text = ""
                                 MsgBox("Error al asignar el nombre de Login al equipo" & ex.Message)
-                                msg &= Chr(13) & Chr(10) & "Error: al asignar el nombre de Login al equipo " & ex.Message
+                                msg &= vbCrLf & "Error: al asignar el nombre de Login al equipo " & ex.Message
                                 resulterror = True
                                 GeneralPanel.Visible = True
                                 GeneralPanel.Dock = DockStyle.Fill
@@ -85,7 +85,7 @@ Partial Public Class PropiedadesEquipo
                         Else
                             'Alguno de los valores introducidos no tiene el patrón adecuado
                             MsgBox("El nombre no tiene el formato adecuado")
-                            msg &= Chr(13) & Chr(10) & "Error: al asignar el nombre al equipo, El nombre no tiene el formato adecuado"
+                            msg &= vbCrLf & "Error: al asignar el nombre al equipo, El nombre no tiene el formato adecuado"
                             resulterror = True
                             GeneralPanel.Visible = True
                             GeneralPanel.Dock = DockStyle.Fill
@@ -97,7 +97,7 @@ Partial Public Class PropiedadesEquipo
                         End If
                     Else
                         MsgBox("Error al asignar el nombre al equipo, El nombre ya existe en el dominio")
-                        msg &= Chr(13) & Chr(10) & "Error: al asignar el nombre al equipo, El nombre ya existe en el dominio"
+                        msg &= vbCrLf & "Error: al asignar el nombre al equipo, El nombre ya existe en el dominio"
                         resulterror = True
                         GeneralPanel.Visible = True
                         GeneralPanel.Dock = DockStyle.Fill
@@ -109,7 +109,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                 Else
                     MsgBox("El equipo debe tener algún nombre")
-                    msg &= Chr(13) & Chr(10) & "Error: al asignar el nombre al equipo, El equipo debe tener algún nombre"
+                    msg &= vbCrLf & "Error: al asignar el nombre al equipo, El equipo debe tener algún nombre"
                     resulterror = True
 
                     ' Each failure shows the panel holding the field that failed and hides the
@@ -133,12 +133,12 @@ Partial Public Class PropiedadesEquipo
 
             If descriptionchanged = True Then
                 If DescriptionTextBox.Text <> "" Then
-                    msg &= Chr(13) & Chr(10) & "descripción:" & DescriptionTextBox.Text
+                    msg &= vbCrLf & "descripción:" & DescriptionTextBox.Text
                     Try
                         GenericClass.SetComputerProperty(Equipo, "description", DescriptionTextBox.Text)
                     Catch ex As Exception When DescriptionTextBox.Text = ""
                         MsgBox("Error al asignar la descripción al grupo, el dato descripción debe tener algún valor " & ex.Message)
-                        msg &= Chr(13) & Chr(10) & "Error: al asignar la descripción al grupo, el dato descripción debe tener algún valor " & ex.Message
+                        msg &= vbCrLf & "Error: al asignar la descripción al grupo, el dato descripción debe tener algún valor " & ex.Message
                         resulterror = True
                         GeneralPanel.Visible = True
                         GeneralPanel.Dock = DockStyle.Fill
@@ -149,7 +149,7 @@ Partial Public Class PropiedadesEquipo
                         SecurityPanel.Visible = False
                     Catch ex As Exception
                         MsgBox("Error al asignar la descripción al grupo " & ex.Message)
-                        msg &= Chr(13) & Chr(10) & "Error: al asignar la descripción al grupo " & ex.Message
+                        msg &= vbCrLf & "Error: al asignar la descripción al grupo " & ex.Message
                         resulterror = True
                         GeneralPanel.Visible = True
                         GeneralPanel.Dock = DockStyle.Fill
@@ -192,7 +192,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                 Catch ex As AccessViolationException
                     MsgBox("Error al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no tiens permisos para hacerlo" & ex.Message)
-                    msg &= Chr(13) & Chr(10) & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no se tenían permisos para hacerlo" & ex.Message
+                    msg &= vbCrLf & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no se tenían permisos para hacerlo" & ex.Message
                     resulterror = True
                     MemberOfPanel.Visible = True
                     MemberOfPanel.Dock = DockStyle.Fill
@@ -203,7 +203,7 @@ Partial Public Class PropiedadesEquipo
                     SecurityPanel.Visible = False
                 Catch ex As FieldAccessException
                     MsgBox("Error al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no tiens permisos para hacerlo" & ex.Message)
-                    msg &= Chr(13) & Chr(10) & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no se tenían permisos para hacerlo" & ex.Message
+                    msg &= vbCrLf & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no se tenían permisos para hacerlo" & ex.Message
                     resulterror = True
                     MemberOfPanel.Visible = True
                     MemberOfPanel.Dock = DockStyle.Fill
@@ -214,7 +214,7 @@ Partial Public Class PropiedadesEquipo
                     SecurityPanel.Visible = False
                 Catch ex As MemberAccessException
                     MsgBox("Error al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no tiens permisos para hacerlo" & ex.Message)
-                    msg &= Chr(13) & Chr(10) & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no se tenían permisos para hacerlo" & ex.Message
+                    msg &= vbCrLf & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no se tenían permisos para hacerlo" & ex.Message
                     resulterror = True
                     MemberOfPanel.Visible = True
                     MemberOfPanel.Dock = DockStyle.Fill
@@ -225,7 +225,7 @@ Partial Public Class PropiedadesEquipo
                     SecurityPanel.Visible = False
                 Catch ex As UnauthorizedAccessException
                     MsgBox("Error al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no tiens permisos para hacerlo" & ex.Message)
-                    msg &= Chr(13) & Chr(10) & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no se tenían permisos para hacerlo" & ex.Message
+                    msg &= vbCrLf & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos, no se tenían permisos para hacerlo" & ex.Message
                     resulterror = True
                     MemberOfPanel.Visible = True
                     MemberOfPanel.Dock = DockStyle.Fill
@@ -236,7 +236,7 @@ Partial Public Class PropiedadesEquipo
                     SecurityPanel.Visible = False
                 Catch ex As Exception
                     MsgBox("Error al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message)
-                    msg &= Chr(13) & Chr(10) & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
+                    msg &= vbCrLf & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
                     resulterror = True
                     MemberOfPanel.Visible = True
                     MemberOfPanel.Dock = DockStyle.Fill
@@ -266,7 +266,7 @@ Partial Public Class PropiedadesEquipo
                             groupClass.SetGroupPropertyInsert(group, "member", GenericClass.GetDN(Equipo), CStr(arraygroupmembers.Count))
                         Catch ex As AccessViolationException
                             MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & group)
-                            msg &= Chr(13) & Chr(10) & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(c).SubItems(0).Text & ex.Message
+                            msg &= vbCrLf & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(c).SubItems(0).Text & ex.Message
                             resulterror = True
                             MemberOfPanel.Visible = True
                             MemberOfPanel.Dock = DockStyle.Fill
@@ -277,7 +277,7 @@ Partial Public Class PropiedadesEquipo
                             SecurityPanel.Visible = False
                         Catch ex As FieldAccessException
                             MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & group)
-                            msg &= Chr(13) & Chr(10) & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(c).SubItems(0).Text & ex.Message
+                            msg &= vbCrLf & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(c).SubItems(0).Text & ex.Message
                             resulterror = True
                             MemberOfPanel.Visible = True
                             MemberOfPanel.Dock = DockStyle.Fill
@@ -288,7 +288,7 @@ Partial Public Class PropiedadesEquipo
                             SecurityPanel.Visible = False
                         Catch ex As MemberAccessException
                             MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & group)
-                            msg &= Chr(13) & Chr(10) & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(c).SubItems(0).Text & ex.Message
+                            msg &= vbCrLf & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(c).SubItems(0).Text & ex.Message
                             resulterror = True
                             MemberOfPanel.Visible = True
                             MemberOfPanel.Dock = DockStyle.Fill
@@ -299,7 +299,7 @@ Partial Public Class PropiedadesEquipo
                             SecurityPanel.Visible = False
                         Catch ex As UnauthorizedAccessException
                             MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " & group)
-                            msg &= Chr(13) & Chr(10) & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(c).SubItems(0).Text & ex.Message
+                            msg &= vbCrLf & "Error por falta de permisos: al añadir el equipo al grupo " & GroupsListView.Items(c).SubItems(0).Text & ex.Message
                             resulterror = True
                             MemberOfPanel.Visible = True
                             MemberOfPanel.Dock = DockStyle.Fill
@@ -310,7 +310,7 @@ Partial Public Class PropiedadesEquipo
                             SecurityPanel.Visible = False
                         Catch ex As Exception When group = ""
                             MsgBox("Error el Grupo al que se quiere añadir el equipo no pude ser vacío " & ex.Message)
-                            msg &= Chr(13) & Chr(10) & "Error: el Grupo al que se quiere añadir el equipo no pude ser vacío " & ex.Message
+                            msg &= vbCrLf & "Error: el Grupo al que se quiere añadir el equipo no pude ser vacío " & ex.Message
                             resulterror = True
                             MemberOfPanel.Visible = True
                             MemberOfPanel.Dock = DockStyle.Fill
@@ -321,7 +321,7 @@ Partial Public Class PropiedadesEquipo
                             SecurityPanel.Visible = False
                         Catch ex As Exception
                             MsgBox("Error al añadir el equipo al grupo " & group)
-                            msg &= Chr(13) & Chr(10) & "Error: al añadir el equipo al grupo " & GroupsListView.Items(c).SubItems(0).Text & ex.Message
+                            msg &= vbCrLf & "Error: al añadir el equipo al grupo " & GroupsListView.Items(c).SubItems(0).Text & ex.Message
                             resulterror = True
                             MemberOfPanel.Visible = True
                             MemberOfPanel.Dock = DockStyle.Fill
@@ -349,7 +349,7 @@ Partial Public Class PropiedadesEquipo
                         GenericClass.SetComputerProperty(Equipo, "managedBy", ManagerTextBox.Text)
                     Catch ex As Exception When ManagerTextBox.Text = ""
                         MsgBox("Error al asignar el administrador del equipo, el administrador no puede ser vacío " & ex.Message)
-                        msg &= Chr(13) & Chr(10) & "Error: al asignar el administrador del equipo, el administrador no puede ser vacío " & ex.Message
+                        msg &= vbCrLf & "Error: al asignar el administrador del equipo, el administrador no puede ser vacío " & ex.Message
                         resulterror = True
                         ManagedByPanel.Visible = True
                         ManagedByPanel.Dock = DockStyle.Fill
@@ -360,7 +360,7 @@ Partial Public Class PropiedadesEquipo
                         SecurityPanel.Visible = False
                     Catch ex As Exception
                         MsgBox("Error al asignar " & ManagerTextBox.Text & " como administrador del equipo " & ex.Message)
-                        msg &= Chr(13) & Chr(10) & "Error: al asignar " & ManagerTextBox.Text & " como administrador del equipo " & ex.Message
+                        msg &= vbCrLf & "Error: al asignar " & ManagerTextBox.Text & " como administrador del equipo " & ex.Message
                         resulterror = True
                         ManagedByPanel.Visible = True
                         ManagedByPanel.Dock = DockStyle.Fill
@@ -378,7 +378,7 @@ Partial Public Class PropiedadesEquipo
                         GenericClass.ClearProperty(Equipo, "managedBy")
                     Catch ex As Exception
                         MsgBox("Error al eliminar el administrador del equipo " & ex.Message)
-                        msg &= Chr(13) & Chr(10) & "Error: al eliminar el administrador del equipo " & ex.Message
+                        msg &= vbCrLf & "Error: al eliminar el administrador del equipo " & ex.Message
                         resulterror = True
                         ManagedByPanel.Visible = True
                         ManagedByPanel.Dock = DockStyle.Fill
@@ -427,7 +427,7 @@ Partial Public Class PropiedadesEquipo
                                             MailClass.AddAceToDaclComputerNT(UsersGroupsListView.Items(j).Text, ComputerDN, PermisListView.Items(i).SubItems(0).Text, "Allow")
                                         Catch ex As Exception
                                             MsgBox("Error al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message)
-                                            msg &= Chr(13) & Chr(10) & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
+                                            msg &= vbCrLf & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
                                             resulterror = True
                                             SecurityPanel.Visible = True
                                             SecurityPanel.Dock = DockStyle.Fill
@@ -443,7 +443,7 @@ Partial Public Class PropiedadesEquipo
                                             MailClass.AddAceToDaclComputerNT(UsersGroupsListView.Items(j).Text, ComputerDN, PermisListView.Items(i).SubItems(0).Text, "deny")
                                         Catch ex As Exception
                                             MsgBox("Error al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message)
-                                            msg &= Chr(13) & Chr(10) & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
+                                            msg &= vbCrLf & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
                                             resulterror = True
                                             SecurityPanel.Visible = True
                                             SecurityPanel.Dock = DockStyle.Fill
@@ -505,7 +505,7 @@ Partial Public Class PropiedadesEquipo
                                                 MailClass.AddAceToDaclComputerNT(UsersGroupsListView.Items(j).Text, ComputerDN, PermisListView.Items(i).SubItems(0).Text, "Allow")
                                             Catch ex As Exception
                                                 MsgBox("Error al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message)
-                                                msg &= Chr(13) & Chr(10) & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
+                                                msg &= vbCrLf & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
                                                 resulterror = True
                                                 SecurityPanel.Visible = True
                                                 SecurityPanel.Dock = DockStyle.Fill
@@ -523,7 +523,7 @@ Partial Public Class PropiedadesEquipo
                                                 MailClass.RemoveAceFromDaclComputerNT(UsersGroupsListView.Items(j).Text, ComputerDN, PermisListView.Items(i).SubItems(0).Text, "Allow")
                                             Catch ex As Exception
                                                 MsgBox("Error al quitar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message)
-                                                msg &= Chr(13) & Chr(10) & "Error: al quitar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
+                                                msg &= vbCrLf & "Error: al quitar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
                                                 resulterror = True
                                                 SecurityPanel.Visible = True
                                                 SecurityPanel.Dock = DockStyle.Fill
@@ -541,7 +541,7 @@ Partial Public Class PropiedadesEquipo
                                                 MailClass.AddAceToDaclComputerNT(UsersGroupsListView.Items(j).Text, ComputerDN, PermisListView.Items(i).SubItems(0).Text, "deny")
                                             Catch ex As Exception
                                                 MsgBox("Error al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message)
-                                                msg &= Chr(13) & Chr(10) & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
+                                                msg &= vbCrLf & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
                                                 resulterror = True
                                                 SecurityPanel.Visible = True
                                                 SecurityPanel.Dock = DockStyle.Fill
@@ -559,7 +559,7 @@ Partial Public Class PropiedadesEquipo
                                                 MailClass.RemoveAceFromDaclComputerNT(UsersGroupsListView.Items(j).Text, ComputerDN, PermisListView.Items(i).SubItems(0).Text, "deny")
                                             Catch ex As Exception
                                                 MsgBox("Error al quitar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message)
-                                                msg &= Chr(13) & Chr(10) & "Error: al quitar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
+                                                msg &= vbCrLf & "Error: al quitar permisos para el equipo a " & UsersGroupsListView.Items(j).Text & ex.Message
                                                 resulterror = True
                                                 SecurityPanel.Visible = True
                                                 SecurityPanel.Dock = DockStyle.Fill
@@ -606,7 +606,7 @@ Partial Public Class PropiedadesEquipo
                             MailClass.RemoveAces(UsersToRemove(j), Equipo)
                         Catch ex As Exception
                             MsgBox("Error al quitar todos los permisos para el equipo a " & UsersToRemove(j) & ex.Message)
-                            msg &= Chr(13) & Chr(10) & "Error: al quitar todos los permisos para el equipo a " & UsersToRemove(j) & ex.Message
+                            msg &= vbCrLf & "Error: al quitar todos los permisos para el equipo a " & UsersToRemove(j) & ex.Message
                             resulterror = True
                             SecurityPanel.Visible = True
                             SecurityPanel.Dock = DockStyle.Fill

@@ -14,7 +14,7 @@ Partial Public Class UserProperties
             Dim error_b As Boolean = False
             ' Logstring collects every change and error in memory, one CR LF separated line
             ' each. It is written to the log file once, at the end.
-            Dim Logstring As String = "-------Cambios en las propiedades de usuario-------" & Chr(13) & Chr(10) & "Datos cambiados al darle al botón aceptar"
+            Dim Logstring As String = "-------Cambios en las propiedades de usuario-------" & vbCrLf & "Datos cambiados al darle al botón aceptar"
             Dim tmp As String
             ' userdn is taken before any change. It is reused by the Security section and
             ' refreshed only after a full name change.
@@ -27,7 +27,7 @@ Partial Public Class UserProperties
 
             'nombre de login:
 
-            Logstring &= Chr(13) & Chr(10) & "Nombre de login del usuario:" & Usuario
+            Logstring &= vbCrLf & "Nombre de login del usuario:" & Usuario
             'nombre
             If Not Me.FirstNameTextBox.Text = firstname And Not Me.FirstNameTextBox.Text = "" Then
 
@@ -41,7 +41,7 @@ Partial Public Class UserProperties
 
                     error_b = True
                     MsgBox("El nombre debe tener algún valor " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: El nombre debe tener algún valor " & ex.Message
+                    Logstring &= vbCrLf & "Error: El nombre debe tener algún valor " & ex.Message
                     ' Every error handler makes its own panel the only visible one and docks
                     ' it to fill the form. Settings run in panel order, so with several
                     ' failures the panel of the last failed setting stays on screen.
@@ -61,7 +61,7 @@ Partial Public Class UserProperties
 
                     error_b = True
                     MsgBox("Error al intentar asignar el nombre al usuario " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al intentar asignar el nombre al usuario " & ex.Message
+                    Logstring &= vbCrLf & "Error: al intentar asignar el nombre al usuario " & ex.Message
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -77,7 +77,7 @@ Partial Public Class UserProperties
                 End Try
                 ' This line runs whether or not the write succeeded, so the log records the
                 ' requested value either way.
-                Logstring &= Chr(13) & Chr(10) & "Nombre del usuario:" & Me.FirstNameTextBox.Text
+                Logstring &= vbCrLf & "Nombre del usuario:" & Me.FirstNameTextBox.Text
 
             End If
 
@@ -91,7 +91,7 @@ Partial Public Class UserProperties
 
                     error_b = True
                     MsgBox("Los apellidos deben tener algún valor " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: Los apellidos deben tener algún valor " & ex.Message
+                    Logstring &= vbCrLf & "Error: Los apellidos deben tener algún valor " & ex.Message
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -108,7 +108,7 @@ Partial Public Class UserProperties
 
                     error_b = True
                     MsgBox("Error al intentar asignar los apellidos al usuario " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al intentar asignar los apellidos al usuario " & ex.Message
+                    Logstring &= vbCrLf & "Error: al intentar asignar los apellidos al usuario " & ex.Message
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -122,14 +122,14 @@ Partial Public Class UserProperties
                     Me.SecurityPanel.Visible = False
 
                 End Try
-                Logstring &= Chr(13) & Chr(10) & "Apellido del usuario:" & Me.LastNameTextBox.Text
+                Logstring &= vbCrLf & "Apellido del usuario:" & Me.LastNameTextBox.Text
 
             End If
 
             'nombre completo
             If Not Me.FullNameTextBox.Text = fullname And Not Me.FullNameTextBox.Text = "" Then
 
-                Logstring &= Chr(13) & Chr(10) & "Nombre completo:" & Me.FullNameTextBox.Text
+                Logstring &= vbCrLf & "Nombre completo:" & Me.FullNameTextBox.Text
                 Try
                     ' Renaming can change the account's distinguished name, and later steps
                     ' here use that DN.
@@ -139,7 +139,7 @@ Partial Public Class UserProperties
 
                     error_b = True
                     MsgBox("El nuevo nombre completo debe tener algún valor " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: El nuevo nombre completo debe tener algún valor " & ex.Message
+                    Logstring &= vbCrLf & "Error: El nuevo nombre completo debe tener algún valor " & ex.Message
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -156,7 +156,7 @@ Partial Public Class UserProperties
 
                     error_b = True
                     MsgBox("Error al renombrar al usuario " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al renombrar al usuario " & ex.Message
+                    Logstring &= vbCrLf & "Error: al renombrar al usuario " & ex.Message
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -187,7 +187,7 @@ Partial Public Class UserProperties
 
                     error_b = True
                     MsgBox("El nombre de display debe tener algún valor " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: El nombre de display debe tener algún valor " & ex.Message
+                    Logstring &= vbCrLf & "Error: El nombre de display debe tener algún valor " & ex.Message
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -204,7 +204,7 @@ Partial Public Class UserProperties
 
                     error_b = True
                     MsgBox("Error al intentar asignar el nombre de display al usuario " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al intentar asignar el nombre de display al usuario " & ex.Message
+                    Logstring &= vbCrLf & "Error: al intentar asignar el nombre de display al usuario " & ex.Message
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -221,14 +221,14 @@ Partial Public Class UserProperties
                 ' The cached display name is updated even when the write failed, so a second
                 ' press compares against the new text.
                 displayname = Me.DisplayNameTextBox.Text
-                Logstring &= Chr(13) & Chr(10) & "Nombre de display del usuario:" & Me.DisplayNameTextBox.Text
+                Logstring &= vbCrLf & "Nombre de display del usuario:" & Me.DisplayNameTextBox.Text
 
             End If
 
             'email
             If Not Me.emailTextBox.Text = emailG And Not Me.emailTextBox.Text = "" Then
 
-                Logstring &= Chr(13) & Chr(10) & "email:" & Me.emailTextBox.Text
+                Logstring &= vbCrLf & "email:" & Me.emailTextBox.Text
                 Try
                     UserClass.SetUserProperty(Usuario, "mail", Me.emailTextBox.Text)
 
@@ -236,7 +236,7 @@ Partial Public Class UserProperties
 
                     error_b = True
                     MsgBox("El campo email debe tener algún valor " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: El campo email debe tener algún valor " & ex.Message
+                    Logstring &= vbCrLf & "Error: El campo email debe tener algún valor " & ex.Message
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -254,7 +254,7 @@ Partial Public Class UserProperties
                     error_b = True
 
                     MsgBox("Error al intentar asignar el email al usuario " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al intentar asignar el email al usuario " & ex.Message
+                    Logstring &= vbCrLf & "Error: al intentar asignar el email al usuario " & ex.Message
 
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
@@ -276,7 +276,7 @@ Partial Public Class UserProperties
 
             If Not Me.LogonNameTextBox.Text = logonname And Not Me.LogonNameTextBox.Text = "" Then
 
-                Logstring &= Chr(13) & Chr(10) & "nombre de login:" & Me.LogonNameTextBox.Text
+                Logstring &= vbCrLf & "nombre de login:" & Me.LogonNameTextBox.Text
 
                 Try
                     ' sAMAccountName is written while Usuario still holds the old login name,
@@ -294,7 +294,7 @@ Partial Public Class UserProperties
 
                     error_b = True
                     MsgBox("El nombre de login debe tener algún valor " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: El nombre de login debe tener algún valor " & ex.Message
+                    Logstring &= vbCrLf & "Error: El nombre de login debe tener algún valor " & ex.Message
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -310,7 +310,7 @@ Partial Public Class UserProperties
                 Catch ex As Exception
                     error_b = True
                     MsgBox("Error al intentar asignar el nombre de Login al usuario " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al intentar asignar el nombre de Login al usuario " & ex.Message
+                    Logstring &= vbCrLf & "Error: al intentar asignar el nombre de Login al usuario " & ex.Message
 
                     Me.GeneralPanel.Visible = True
                     Me.GeneralPanel.Dock = DockStyle.Fill
@@ -343,7 +343,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         error_b = True
                         MsgBox("Error al intentar asignar el nombre de oficina al usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al intentar asignar el nombre de oficina al usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: al intentar asignar el nombre de oficina al usuario " & ex.Message
                         Me.GeneralPanel.Visible = True
                         Me.GeneralPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -358,7 +358,7 @@ Partial Public Class UserProperties
 
                     End Try
 
-                    Logstring &= Chr(13) & Chr(10) & "Nombre de oficina del usuario:" & Me.OfficeTextBox.Text
+                    Logstring &= vbCrLf & "Nombre de oficina del usuario:" & Me.OfficeTextBox.Text
 
                 Else
                     ' This clear is outside any inner Try. A failure here goes to the outer
@@ -366,7 +366,7 @@ Partial Public Class UserProperties
                     ' applies to the other ClearUserProperty calls made outside a Try.
                     UserClass.ClearUserProperty(Usuario, "physicalDeliveryOfficeName")
 
-                    Logstring &= Chr(13) & Chr(10) & "Nombre de oficina del usuario borrado"
+                    Logstring &= vbCrLf & "Nombre de oficina del usuario borrado"
 
                 End If
 
@@ -384,7 +384,7 @@ Partial Public Class UserProperties
 
                         error_b = True
                         MsgBox("Error al intentar asignar la descripción al usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al intentar asignar la descripción al usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: al intentar asignar la descripción al usuario " & ex.Message
                         Me.GeneralPanel.Visible = True
                         Me.GeneralPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -398,12 +398,12 @@ Partial Public Class UserProperties
                         Me.SecurityPanel.Visible = False
 
                     End Try
-                    Logstring &= Chr(13) & Chr(10) & "Descripción del usuario:" & Me.DescriptionTextBox.Text
+                    Logstring &= vbCrLf & "Descripción del usuario:" & Me.DescriptionTextBox.Text
 
                 Else
                     UserClass.ClearUserProperty(Usuario, "description")
 
-                    Logstring &= Chr(13) & Chr(10) & "descripción del usuario borrado"
+                    Logstring &= vbCrLf & "descripción del usuario borrado"
 
                 End If
 
@@ -419,7 +419,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         error_b = True
                         MsgBox("Error al intentar asignar el teléfono al usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al intentar asignar el teléfono al usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: al intentar asignar el teléfono al usuario " & ex.Message
                         Me.GeneralPanel.Visible = True
                         Me.GeneralPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -434,12 +434,12 @@ Partial Public Class UserProperties
 
                     End Try
 
-                    Logstring &= Chr(13) & Chr(10) & "TEléfono del usuario:" & Me.TelephoneTextBox.Text
+                    Logstring &= vbCrLf & "TEléfono del usuario:" & Me.TelephoneTextBox.Text
 
                 Else
                     UserClass.ClearUserProperty(Usuario, "telephoneNumber")
 
-                    Logstring &= Chr(13) & Chr(10) & "teléfono del usuario borrado"
+                    Logstring &= vbCrLf & "teléfono del usuario borrado"
                 End If
 
             End If
@@ -455,7 +455,7 @@ Partial Public Class UserProperties
                     Catch ex As Exception
                         error_b = True
                         MsgBox("Error al intentar asignar la web al usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al intentar asignar la web al usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: al intentar asignar la web al usuario " & ex.Message
                         Me.GeneralPanel.Visible = True
                         Me.GeneralPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -470,12 +470,12 @@ Partial Public Class UserProperties
 
                     End Try
 
-                    Logstring &= Chr(13) & Chr(10) & "Web del usuario:" & Me.WebTextBox.Text
+                    Logstring &= vbCrLf & "Web del usuario:" & Me.WebTextBox.Text
                 Else
 
                     UserClass.ClearUserProperty(Usuario, "wWWHomePage")
 
-                    Logstring &= Chr(13) & Chr(10) & "web del usuario borrado"
+                    Logstring &= vbCrLf & "web del usuario borrado"
                 End If
 
             End If
@@ -508,7 +508,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("La fecha debe ser posterior a la fecha de hoy " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: La fecha debe ser posterior a la fecha de hoy " & ex.Message
+                        Logstring &= vbCrLf & "Error: La fecha debe ser posterior a la fecha de hoy " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -526,7 +526,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Error al establecer la fecha de expiración de la cuenta del usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer la fecha de expiración de la cuenta del usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer la fecha de expiración de la cuenta del usuario " & ex.Message
 
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
@@ -542,7 +542,7 @@ Partial Public Class UserProperties
 
                     End Try
 
-                    Logstring &= Chr(13) & Chr(10) & "La cuenta expira el:" & ExDateTimePicker.Value.ToString
+                    Logstring &= vbCrLf & "La cuenta expira el:" & ExDateTimePicker.Value.ToString
                     ' expira is set to True after this step whether the date was written or
                     ' not.
                     expira = True
@@ -555,7 +555,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Error al eliminar la fecha en la que expira la cuenta " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al eliminar la fecha en la que expira la cuenta " & ex.Message
+                        Logstring &= vbCrLf & "Error: al eliminar la fecha en la que expira la cuenta " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -569,7 +569,7 @@ Partial Public Class UserProperties
                         Me.SecurityPanel.Visible = False
 
                     End Try
-                    Logstring &= Chr(13) & Chr(10) & "La cuenta no expira"
+                    Logstring &= vbCrLf & "La cuenta no expira"
 
                     expira = False
 
@@ -591,7 +591,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Error al deshabilitar el usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al deshabilitar el usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: al deshabilitar el usuario " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -606,7 +606,7 @@ Partial Public Class UserProperties
 
                     End Try
 
-                    Logstring &= Chr(13) & Chr(10) & "Cuenta deshabilitada"
+                    Logstring &= vbCrLf & "Cuenta deshabilitada"
                     deshabilitada = True
                 Else
 
@@ -617,7 +617,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Error al habilitar el usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al habilitar el usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: al habilitar el usuario " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -631,7 +631,7 @@ Partial Public Class UserProperties
                         Me.SecurityPanel.Visible = False
 
                     End Try
-                    Logstring &= Chr(13) & Chr(10) & "Cuenta habilitada"
+                    Logstring &= vbCrLf & "Cuenta habilitada"
                     deshabilitada = False
 
                 End If
@@ -651,7 +651,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Error al establecer que el password de la cuenta no expire " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer que el password de la cuenta no expire " & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer que el password de la cuenta no expire " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -665,7 +665,7 @@ Partial Public Class UserProperties
                         Me.SecurityPanel.Visible = False
 
                     End Try
-                    Logstring &= Chr(13) & Chr(10) & "password de la cuenta no expira"
+                    Logstring &= vbCrLf & "password de la cuenta no expira"
 
                     passNoexpira = True
                 Else
@@ -677,7 +677,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Error al establecer que el password de la cuente expire " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error al establecer que el password de la cuente expire " & ex.Message
+                        Logstring &= vbCrLf & "Error al establecer que el password de la cuente expire " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -692,7 +692,7 @@ Partial Public Class UserProperties
 
                     End Try
 
-                    Logstring &= Chr(13) & Chr(10) & "Password de la cuenta expira"
+                    Logstring &= vbCrLf & "Password de la cuenta expira"
 
                     passNoexpira = False
 
@@ -713,7 +713,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Se ha producido un error al denegar el cambio de password al usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: Se ha producido un error al denegar el cambio de password al usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: Se ha producido un error al denegar el cambio de password al usuario " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -728,7 +728,7 @@ Partial Public Class UserProperties
 
                     End Try
                     denychpass = True
-                    Logstring &= Chr(13) & Chr(10) & "El usuario no puede cambiar el password"
+                    Logstring &= vbCrLf & "El usuario no puede cambiar el password"
 
                 Else
 
@@ -739,7 +739,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Se ha producido un error al permitir el cambio de password al usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: Se ha producido un error al permitir el cambio de password al usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: Se ha producido un error al permitir el cambio de password al usuario " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -754,7 +754,7 @@ Partial Public Class UserProperties
 
                     End Try
 
-                    Logstring &= Chr(13) & Chr(10) & "El usuario puede cambiar el password"
+                    Logstring &= vbCrLf & "El usuario puede cambiar el password"
                     denychpass = False
 
                 End If
@@ -768,7 +768,7 @@ Partial Public Class UserProperties
                 ' Item 1 is "cannot change password", item 2 is "password never expires" and
                 ' item 3 is "account disabled". The four sections below depend on that order.
                 If Me.OptionsCheckedListBox.GetItemChecked(0) = True Then
-                    Logstring &= Chr(13) & Chr(10) & "El usuario tiene que cambiar el password en el siguiente acceso"
+                    Logstring &= vbCrLf & "El usuario tiene que cambiar el password en el siguiente acceso"
 
                     Try
 
@@ -779,7 +779,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Error al establecer que el usuario tenga que cambiar el password en el siguiente acceso " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer que el usuario tenga que cambiar el password en el siguiente acceso " & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer que el usuario tenga que cambiar el password en el siguiente acceso " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -796,7 +796,7 @@ Partial Public Class UserProperties
 
                     chpassnextlog = True
                 Else
-                    Logstring &= Chr(13) & Chr(10) & "El usuario no tiene que cambiar el password en el siguiente acceso"
+                    Logstring &= vbCrLf & "El usuario no tiene que cambiar el password en el siguiente acceso"
 
                     Try
                         ' Writing -1 to pwdLastSet sets it to the current time, which lifts
@@ -807,7 +807,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Error al eliminar que el usuario tenga que cambiar el password en el siguiente acceso " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al eliminar que el usuario tenga que cambiar el password en el siguiente acceso " & ex.Message
+                        Logstring &= vbCrLf & "Error: al eliminar que el usuario tenga que cambiar el password en el siguiente acceso " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -833,7 +833,7 @@ Partial Public Class UserProperties
                 ' Only unlocking is done here. It needs the checkbox to be enabled and
                 ' unchecked; no branch locks an account.
                 If Me.LockedCheckBox.Enabled And Not Me.LockedCheckBox.Checked Then
-                    Logstring &= Chr(13) & Chr(10) & "El usuario se ha desbloqueado"
+                    Logstring &= vbCrLf & "El usuario se ha desbloqueado"
 
                     Try
                         UserClass.UnlockUser(Usuario)
@@ -842,7 +842,7 @@ Partial Public Class UserProperties
                         error_b = True
 
                         MsgBox("Error al desbloquear el usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al desbloquear el usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: al desbloquear el usuario " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.AccountPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = True
@@ -881,7 +881,7 @@ Partial Public Class UserProperties
                             error_b = True
 
                             MsgBox("La dirección del perfíl no puede ser un campo vacío " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: La dirección del perfíl no puede ser un campo vacío " & ex.Message
+                            Logstring &= vbCrLf & "Error: La dirección del perfíl no puede ser un campo vacío " & ex.Message
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -898,7 +898,7 @@ Partial Public Class UserProperties
 
                             error_b = True
                             MsgBox("Error al asignar la dirección del perfíl " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al asignar la dirección del perfíl " & ex.Message
+                            Logstring &= vbCrLf & "Error: al asignar la dirección del perfíl " & ex.Message
 
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
@@ -914,7 +914,7 @@ Partial Public Class UserProperties
 
                         End Try
 
-                        Logstring &= Chr(13) & Chr(10) & "Cambio en la dirección del perfíl" & Me.DirpefilTextBox.Text
+                        Logstring &= vbCrLf & "Cambio en la dirección del perfíl" & Me.DirpefilTextBox.Text
                         perfilpath = False
                     Else
                         ' A rejected format clears the box and resets the flag without setting
@@ -924,7 +924,7 @@ Partial Public Class UserProperties
 
                         Me.DirpefilTextBox.Text = ""
 
-                        Logstring &= Chr(13) & Chr(10) & "Error: al asignar la dirección del perfíl, no tiene el formato adecuado "
+                        Logstring &= vbCrLf & "Error: al asignar la dirección del perfíl, no tiene el formato adecuado "
                         perfilpath = False
                     End If
 
@@ -947,7 +947,7 @@ Partial Public Class UserProperties
                             error_b = True
 
                             MsgBox("La dirección del script no puede ser un campo vacío " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: La dirección del script no puede ser un campo vacío " & ex.Message
+                            Logstring &= vbCrLf & "Error: La dirección del script no puede ser un campo vacío " & ex.Message
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -965,7 +965,7 @@ Partial Public Class UserProperties
                             error_b = True
 
                             MsgBox("Error al asignar la dirección del perfíl " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error al asignar la dirección del perfíl " & ex.Message
+                            Logstring &= vbCrLf & "Error al asignar la dirección del perfíl " & ex.Message
 
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
@@ -981,7 +981,7 @@ Partial Public Class UserProperties
 
                         End Try
 
-                        Logstring &= Chr(13) & Chr(10) & "Cambio en la dirección del script" & Me.scriptdirTextBox.Text
+                        Logstring &= vbCrLf & "Cambio en la dirección del script" & Me.scriptdirTextBox.Text
                         scriptpath = False
                     Else
                         ' As with the profile path, a rejected format is reported but does not
@@ -990,7 +990,7 @@ Partial Public Class UserProperties
                         Me.scriptdirTextBox.Text = ""
                         scriptpath = False
 
-                        Logstring &= Chr(13) & Chr(10) & "Error: al asignar la dirección del script de logon, no tiene el formato adecuado "
+                        Logstring &= vbCrLf & "Error: al asignar la dirección del script de logon, no tiene el formato adecuado "
                     End If
                 Else
                     UserClass.ClearUserProperty(Usuario, "scriptPath")
@@ -1010,7 +1010,7 @@ Partial Public Class UserProperties
 
                     If AddressCheck(Me.HlocPathTextBox.Text, "local") Then
 
-                        Logstring &= Chr(13) & Chr(10) & "Cambio en la dirección del directorio home" & Me.HlocPathTextBox.Text
+                        Logstring &= vbCrLf & "Cambio en la dirección del directorio home" & Me.HlocPathTextBox.Text
                         Try
                             UserClass.SetUserProperty(Usuario, "homeDirectory", Me.HlocPathTextBox.Text)
 
@@ -1022,7 +1022,7 @@ Partial Public Class UserProperties
                             error_b = True
 
                             MsgBox("La dirección del script no puede ser un campo vacío " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: La dirección del script no puede ser un campo vacío " & ex.Message
+                            Logstring &= vbCrLf & "Error: La dirección del script no puede ser un campo vacío " & ex.Message
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1040,7 +1040,7 @@ Partial Public Class UserProperties
                             error_b = True
 
                             MsgBox("Error al asignar la dirección del perfíl " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al asignar la dirección del perfíl " & ex.Message
+                            Logstring &= vbCrLf & "Error: al asignar la dirección del perfíl " & ex.Message
 
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
@@ -1065,7 +1065,7 @@ Partial Public Class UserProperties
 
                         Hlocpath = False
 
-                        Logstring &= Chr(13) & Chr(10) & "Error: al asignar la dirección de la Home, no tiene el formato adecuado "
+                        Logstring &= vbCrLf & "Error: al asignar la dirección de la Home, no tiene el formato adecuado "
                     End If
 
                 Else
@@ -1078,7 +1078,7 @@ Partial Public Class UserProperties
                     ' homeDirectory itself receives the TextBox3 text alone.
                     If AddressCheck(Me.HConnComboBox1.SelectedItem.ToString & Me.TextBox3.Text, "shared") Then
 
-                        Logstring &= Chr(13) & Chr(10) & "Cambio en la dirección del directorio home" & Me.TextBox3.Text
+                        Logstring &= vbCrLf & "Cambio en la dirección del directorio home" & Me.TextBox3.Text
                         Try
 
                             UserClass.SetUserProperty(Usuario, "homeDirectory", Me.TextBox3.Text)
@@ -1087,7 +1087,7 @@ Partial Public Class UserProperties
 
                             error_b = True
                             MsgBox("La dirección de la home no puede ser un campo vacío " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: La dirección de la home no puede ser un campo vacío " & ex.Message
+                            Logstring &= vbCrLf & "Error: La dirección de la home no puede ser un campo vacío " & ex.Message
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1103,7 +1103,7 @@ Partial Public Class UserProperties
 
                         Catch ex As Exception
                             MsgBox("Error al asignar la dirección de la home " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al asignar la dirección de la home " & ex.Message
+                            Logstring &= vbCrLf & "Error: al asignar la dirección de la home " & ex.Message
                             error_b = True
 
                             Me.GeneralPanel.Visible = False
@@ -1147,7 +1147,7 @@ Partial Public Class UserProperties
 
 
                             MsgBox("La unidad de la home no puede ser un campo vacío " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: La unidad de la home no puede ser un campo vacío " & ex.Message
+                            Logstring &= vbCrLf & "Error: La unidad de la home no puede ser un campo vacío " & ex.Message
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1164,7 +1164,7 @@ Partial Public Class UserProperties
 
                             error_b = True
                             MsgBox("Error al asignar la unidad de la home " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al asignar la unidad de la home " & ex.Message
+                            Logstring &= vbCrLf & "Error: al asignar la unidad de la home " & ex.Message
 
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
@@ -1187,7 +1187,7 @@ hola:
 
                         Me.HConnectPath = False
 
-                        Logstring &= Chr(13) & Chr(10) & "Error: al asignar la dirección de la Home, no tiene el formato adecuado "
+                        Logstring &= vbCrLf & "Error: al asignar la dirección de la Home, no tiene el formato adecuado "
                     End If
 
                 Else
@@ -1196,7 +1196,7 @@ hola:
                 ' When both home boxes are empty, homeDirectory and homeDrive are cleared
                 ' together.
                 If Me.TextBox3.Text = "" And Me.HlocPathTextBox.Text = "" Then
-                    Logstring &= Chr(13) & Chr(10) & "Borrada la dirección del directorio home"
+                    Logstring &= vbCrLf & "Borrada la dirección del directorio home"
                     Try
                         UserClass.ClearUserProperty(Usuario, "homeDirectory")
                         UserClass.ClearUserProperty(Usuario, "homeDrive")
@@ -1204,7 +1204,7 @@ hola:
                     Catch ex As Exception
 
                         MsgBox("Error al asignar la dirección de la home " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al asignar la dirección de la home " & ex.Message
+                        Logstring &= vbCrLf & "Error: al asignar la dirección de la home " & ex.Message
                         error_b = True
 
                         Me.GeneralPanel.Visible = False
@@ -1238,7 +1238,7 @@ hola:
 
                 ' An empty alias clears mailNickName instead of writing an empty value.
                 If Not AliasTextBox.Text = "" Then
-                    Logstring &= Chr(13) & Chr(10) & "Cambio en el nick del correo" & Me.AliasTextBox.Text
+                    Logstring &= vbCrLf & "Cambio en el nick del correo" & Me.AliasTextBox.Text
                     Try
                         UserClass.SetUserProperty(Usuario, "mailNickName", Me.AliasTextBox.Text)
 
@@ -1248,7 +1248,7 @@ hola:
 
 
                         MsgBox("El nick del mail no puede ser un campo vacío " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: El nick del mail no puede ser un campo vacío " & ex.Message
+                        Logstring &= vbCrLf & "Error: El nick del mail no puede ser un campo vacío " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.ExchGneralPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1265,7 +1265,7 @@ hola:
                         error_b = True
 
                         MsgBox("Error al asignar el nick del mail " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al asignar el nick del mail " & ex.Message
+                        Logstring &= vbCrLf & "Error: al asignar el nick del mail " & ex.Message
                         Me.GeneralPanel.Visible = False
                         Me.ExchGneralPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1311,7 +1311,7 @@ hola:
                     error_b = True
 
                     MsgBox("Error al eliminar las cuentas de correo del usuario para agregar las nuevas " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al eliminar las cuentas de correo del usuario para agregar las nuevas " & ex.Message
+                    Logstring &= vbCrLf & "Error: al eliminar las cuentas de correo del usuario para agregar las nuevas " & ex.Message
 
                     Me.GeneralPanel.Visible = False
                     Me.EchMailPanel.Dock = DockStyle.Fill
@@ -1326,7 +1326,7 @@ hola:
                     Me.SecurityPanel.Visible = False
 
                 End Try
-                Logstring &= Chr(13) & Chr(10) & "Cambio en las direcciones de correo"
+                Logstring &= vbCrLf & "Cambio en las direcciones de correo"
 
                 For i As Integer = 0 To oldproxvalues.Length - 1
                     ' Only the text before the first colon is used, as the address type. For
@@ -1344,7 +1344,7 @@ hola:
                             error_b = True
 
                             MsgBox("Error, El mail no smtp de la posición " & i & "es un string vacio" & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: El mail no smtp de la posición " & i & "es un string vacio" & ex.Message
+                            Logstring &= vbCrLf & "Error: El mail no smtp de la posición " & i & "es un string vacio" & ex.Message
 
 
                             Me.GeneralPanel.Visible = False
@@ -1363,7 +1363,7 @@ hola:
                         Catch ex As Exception
                             error_b = True
                             MsgBox("Error al insertar el mail no smtp de la posición " & i & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al insertar el mail no smtp de la posición " & i & ex.Message
+                            Logstring &= vbCrLf & "Error: al insertar el mail no smtp de la posición " & i & ex.Message
                             Me.GeneralPanel.Visible = False
                             Me.EchMailPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1385,7 +1385,7 @@ hola:
                 Me.emailListView.Refresh()
 
                 For i As Integer = 0 To Me.emailListView.Items.Count - 1
-                    Logstring &= Chr(13) & Chr(10) & "dirección de correo" & i & ":" & Me.emailListView.Items(i).Text
+                    Logstring &= vbCrLf & "dirección de correo" & i & ":" & Me.emailListView.Items(i).Text
                     ' A MediumTurquoise fore colour marks the primary address in the list. It
                     ' is written with the upper-case "SMTP:" prefix, which marks the primary
                     ' address in proxyAddresses, and is also copied to the mail attribute so
@@ -1399,7 +1399,7 @@ hola:
 
 
                             MsgBox("Error, El mail smtp primario de la posición " & i & "es un string vacio" & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: El mail smtp primario de la posición " & i & "es un string vacio" & ex.Message
+                            Logstring &= vbCrLf & "Error: El mail smtp primario de la posición " & i & "es un string vacio" & ex.Message
 
                             Me.GeneralPanel.Visible = False
                             Me.EchMailPanel.Dock = DockStyle.Fill
@@ -1417,7 +1417,7 @@ hola:
 
                             error_b = True
                             MsgBox("Error al insertar el mail smtp primario de la posición " & i & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al insertar el mail smtp primario de la posición " & i & ex.Message
+                            Logstring &= vbCrLf & "Error: al insertar el mail smtp primario de la posición " & i & ex.Message
                             Me.GeneralPanel.Visible = False
                             Me.EchMailPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1444,7 +1444,7 @@ hola:
 
 
                             MsgBox("Error, al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " & i & "es un string vacio" & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " & i & "es un string vacio" & ex.Message
+                            Logstring &= vbCrLf & "Error: al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " & i & "es un string vacio" & ex.Message
 
 
                             Me.GeneralPanel.Visible = False
@@ -1463,7 +1463,7 @@ hola:
                         Catch ex As Exception
                             error_b = True
                             MsgBox("Error, al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " & i & "es un string vacio" & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " & i & "es un string vacio" & ex.Message
+                            Logstring &= vbCrLf & "Error: al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " & i & "es un string vacio" & ex.Message
 
                             Me.GeneralPanel.Visible = False
                             Me.EchMailPanel.Dock = DockStyle.Fill
@@ -1488,7 +1488,7 @@ hola:
 
 
                             MsgBox("Error, El mail smtp de la posición " & i & "es un string vacio" & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: El mail smtp de la posición " & i & "es un string vacio" & ex.Message
+                            Logstring &= vbCrLf & "Error: El mail smtp de la posición " & i & "es un string vacio" & ex.Message
 
                             Me.GeneralPanel.Visible = False
                             Me.EchMailPanel.Dock = DockStyle.Fill
@@ -1505,7 +1505,7 @@ hola:
                         Catch ex As Exception
                             error_b = True
                             MsgBox("Error al insertar el mail smtp de la posición " & i & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al insertar el mail smtp de la posición " & i & ex.Message
+                            Logstring &= vbCrLf & "Error: al insertar el mail smtp de la posición " & i & ex.Message
 
                             Me.GeneralPanel.Visible = False
                             Me.EchMailPanel.Dock = DockStyle.Fill
@@ -1531,7 +1531,7 @@ hola:
 
 
                             MsgBox("Error, El mail smtp de la posición " & i & "es un string vacio" & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: El mail smtp de la posición " & i & "es un string vacio" & ex.Message
+                            Logstring &= vbCrLf & "Error: El mail smtp de la posición " & i & "es un string vacio" & ex.Message
 
 
                             Me.GeneralPanel.Visible = False
@@ -1550,7 +1550,7 @@ hola:
                             error_b = True
 
                             MsgBox("Error al insertar el mail smtp de la posición " & i & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al insertar el mail smtp de la posición " & i & ex.Message
+                            Logstring &= vbCrLf & "Error: al insertar el mail smtp de la posición " & i & ex.Message
 
 
                             Me.GeneralPanel.Visible = False
@@ -1603,8 +1603,8 @@ hola:
                     End If
                 Next
 
-                Logstring &= Chr(13) & Chr(10) & "opciones Exchange"
-                Logstring &= Chr(13) & Chr(10) & "cambios en los servicios Móviles"
+                Logstring &= vbCrLf & "opciones Exchange"
+                Logstring &= vbCrLf & "cambios en los servicios Móviles"
 
                 ' The eight If blocks below encode the three flags as one number. tmpint(2)
                 ' adds 1, tmpint(0) adds 2 and tmpint(1) adds 4. For example, tmpint = {1, 0,
@@ -1618,7 +1618,7 @@ hola:
                     Catch ex As Exception
 
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer los servicios móviles" & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer los servicios móviles" & ex.Message
 
                         error_b = True
 
@@ -1647,7 +1647,7 @@ hola:
                     Catch ex As Exception
 
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer los servicios móviles" & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer los servicios móviles" & ex.Message
 
                         error_b = True
 
@@ -1675,7 +1675,7 @@ hola:
                     Catch ex As Exception
 
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer los servicios móviles" & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer los servicios móviles" & ex.Message
 
                         error_b = True
 
@@ -1703,7 +1703,7 @@ hola:
                     Catch ex As Exception
 
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer los servicios móviles" & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer los servicios móviles" & ex.Message
 
                         error_b = True
 
@@ -1731,7 +1731,7 @@ hola:
                     Catch ex As Exception
 
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer los servicios móviles" & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer los servicios móviles" & ex.Message
 
                         error_b = True
 
@@ -1758,7 +1758,7 @@ hola:
                     Catch ex As Exception
 
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer los servicios móviles" & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer los servicios móviles" & ex.Message
 
                         error_b = True
 
@@ -1784,7 +1784,7 @@ hola:
                     Catch ex As Exception
 
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer los servicios móviles" & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer los servicios móviles" & ex.Message
 
                         error_b = True
 
@@ -1810,7 +1810,7 @@ hola:
                     Catch ex As Exception
 
                         MsgBox("Error al establecer los servicios móviles" & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al establecer los servicios móviles" & ex.Message
+                        Logstring &= vbCrLf & "Error: al establecer los servicios móviles" & ex.Message
 
                         error_b = True
 
@@ -1838,7 +1838,7 @@ hola:
                 Catch ex As Exception When Usuario = ""
 
                     MsgBox("No se sabe cual es el usuario al que eliminar los protocolos para asignarle nuevos " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: No se sabe cual es el usuario al que eliminar los protocolos para asignarle nuevos " & ex.Message
+                    Logstring &= vbCrLf & "Error: No se sabe cual es el usuario al que eliminar los protocolos para asignarle nuevos " & ex.Message
 
                     error_b = True
 
@@ -1858,7 +1858,7 @@ hola:
                 Catch ex As Exception
 
                     MsgBox("Error al eliminar los protocolos del usuario para asignar los nuevos " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al eliminar los protocolos del usuario para asignar los nuevos " & ex.Message
+                    Logstring &= vbCrLf & "Error: al eliminar los protocolos del usuario para asignar los nuevos " & ex.Message
 
                     error_b = True
 
@@ -1875,7 +1875,7 @@ hola:
                     Me.SecurityPanel.Visible = False
 
                 End Try
-                Logstring &= Chr(13) & Chr(10) & "cambios en los Protocolos"
+                Logstring &= vbCrLf & "cambios en los Protocolos"
                 ' Item 6 of ExchFeaturesListView drives the POP3 value. The two strings differ
                 ' only in the second §-separated field: 1 when the item reads "Enabled" and 0
                 ' otherwise. All other fields are written unchanged.
@@ -1893,7 +1893,7 @@ hola:
                 Catch ex As Exception When Usuario = ""
 
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message
+                    Logstring &= vbCrLf & "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message
 
                     error_b = True
 
@@ -1912,7 +1912,7 @@ hola:
                 Catch ex As Exception
 
                     MsgBox("Error al asignar los protocolos al usuario " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al asignar los protocolos al usuario " & ex.Message
+                    Logstring &= vbCrLf & "Error: al asignar los protocolos al usuario " & ex.Message
 
                     error_b = True
 
@@ -1946,7 +1946,7 @@ hola:
 
 
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message
+                    Logstring &= vbCrLf & "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message
 
                     error_b = True
 
@@ -1965,7 +1965,7 @@ hola:
                 Catch ex As Exception
 
                     MsgBox("Error al asignar los protocolos al usuario " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al asignar los protocolos al usuario " & ex.Message
+                    Logstring &= vbCrLf & "Error: al asignar los protocolos al usuario " & ex.Message
 
                     error_b = True
 
@@ -2000,7 +2000,7 @@ hola:
                 Catch ex As Exception When Usuario = ""
 
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message
+                    Logstring &= vbCrLf & "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " & ex.Message
 
                     error_b = True
 
@@ -2019,7 +2019,7 @@ hola:
                 Catch ex As Exception
 
                     MsgBox("Error al asignar los protocolos al usuario " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al asignar los protocolos al usuario " & ex.Message
+                    Logstring &= vbCrLf & "Error: al asignar los protocolos al usuario " & ex.Message
 
                     error_b = True
 
@@ -2049,7 +2049,7 @@ hola:
                 ' An empty box clears displayNamePrintable instead of writing an empty value.
                 If Not Me.SimpleDisplayNameTextBox.Text = "" Then
 
-                    Logstring &= Chr(13) & Chr(10) & "displayNamePrintable del usuario:" & Me.SimpleDisplayNameTextBox.Text
+                    Logstring &= vbCrLf & "displayNamePrintable del usuario:" & Me.SimpleDisplayNameTextBox.Text
 
                     Try
 
@@ -2058,7 +2058,7 @@ hola:
                     Catch ex As Exception When Me.SimpleDisplayNameTextBox.Text = ""
 
                         MsgBox("El simple display no puede ser un campo vacio " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: El simple display no puede ser un campo vacio " & ex.Message
+                        Logstring &= vbCrLf & "Error: El simple display no puede ser un campo vacio " & ex.Message
                         error_b = True
 
                         Me.GeneralPanel.Visible = False
@@ -2075,7 +2075,7 @@ hola:
 
                     Catch ex As Exception
                         MsgBox("Error al asignar el simple display al usuario " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al asignar el simple display al usuario " & ex.Message
+                        Logstring &= vbCrLf & "Error: al asignar el simple display al usuario " & ex.Message
                         error_b = True
 
                         Me.GeneralPanel.Visible = False
@@ -2103,14 +2103,14 @@ hola:
                 ' section runs only when the checkbox differs from hidefromadress.
                 If Me.HideEchCheckBox.Checked Then
 
-                    Logstring &= Chr(13) & Chr(10) & "Esconder la dirección de correo entre los destinatarios del mail"
+                    Logstring &= vbCrLf & "Esconder la dirección de correo entre los destinatarios del mail"
                     Try
 
                         UserClass.SetUserPropertyBool(Usuario, "msExchHideFromAddressLists", True)
                     Catch ex As Exception
 
                         MsgBox("Error al extablecer que la dirección de correo se esconda entre los destinatarios del mail " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al extablecer que la dirección de correo se esconda entre los destinatarios del mail " & ex.Message
+                        Logstring &= vbCrLf & "Error: al extablecer que la dirección de correo se esconda entre los destinatarios del mail " & ex.Message
                         error_b = True
 
                         Me.GeneralPanel.Visible = False
@@ -2127,12 +2127,12 @@ hola:
 
                     End Try
                 Else
-                    Logstring &= Chr(13) & Chr(10) & "Deajr de esconder la dirección de correo entre los destinatarios del mail"
+                    Logstring &= vbCrLf & "Deajr de esconder la dirección de correo entre los destinatarios del mail"
                     Try
                         UserClass.SetUserPropertyBool(Usuario, "msExchHideFromAddressLists", False)
                     Catch ex As Exception
                         MsgBox("Error al extablecer que la dirección de correo no se esconda entre los destinatarios del mail " & ex.Message)
-                        Logstring &= Chr(13) & Chr(10) & "Error: al extablecer que la dirección de correo no se esconda entre los destinatarios del mail " & ex.Message
+                        Logstring &= vbCrLf & "Error: al extablecer que la dirección de correo no se esconda entre los destinatarios del mail " & ex.Message
                         error_b = True
 
                         Me.GeneralPanel.Visible = False
@@ -2155,14 +2155,14 @@ hola:
 
             'Quitar prioridad a X400
             If ALtaPX400CheckBox.Checked <> downgradeX400 Then
-                Logstring &= Chr(13) & Chr(10) & "Quitar prioridad a X400"
+                Logstring &= vbCrLf & "Quitar prioridad a X400"
                 Try
                     ' The checkbox state is passed straight to x400downgrad. The section runs
                     ' whenever it differs from downgradeX400.
                     UserClass.x400downgrad(Usuario, ALtaPX400CheckBox.Checked)
                 Catch ex As Exception
                     MsgBox("Error al establecer la prioridad de X400 " & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al establecer la prioridad de X400 " & ex.Message
+                    Logstring &= vbCrLf & "Error: al establecer la prioridad de X400 " & ex.Message
                     error_b = True
 
                     Me.GeneralPanel.Visible = False
@@ -2187,7 +2187,7 @@ hola:
 
             If groupslviewchanged Then
                 'Obtenemos el grupo principal y lo asignamos
-                Logstring &= Chr(13) & Chr(10) & "cambios en los grupos de los que es miembro el usuario"
+                Logstring &= vbCrLf & "cambios en los grupos de los que es miembro el usuario"
                 ' The primary group is resolved first because both the removal loop and the
                 ' add loop skip it. Membership in the primary group is carried by
                 ' primaryGroupID, not by the group's member attribute, so it cannot be removed
@@ -2208,7 +2208,7 @@ hola:
 
                 Catch ex As System.AccessViolationException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
+                    Logstring &= vbCrLf & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
                     error_b = True
 
                     Me.GeneralPanel.Visible = False
@@ -2225,7 +2225,7 @@ hola:
 
                 Catch ex As System.FieldAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
+                    Logstring &= vbCrLf & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
                     error_b = True
 
                     Me.GeneralPanel.Visible = False
@@ -2242,7 +2242,7 @@ hola:
 
                 Catch ex As System.MemberAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
+                    Logstring &= vbCrLf & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
                     error_b = True
 
                     Me.GeneralPanel.Visible = False
@@ -2259,7 +2259,7 @@ hola:
 
                 Catch ex As System.UnauthorizedAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
+                    Logstring &= vbCrLf & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
                     error_b = True
 
                     Me.GeneralPanel.Visible = False
@@ -2276,7 +2276,7 @@ hola:
 
                 Catch ex As Exception
                     MsgBox("Error al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
-                    Logstring &= Chr(13) & Chr(10) & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
+                    Logstring &= vbCrLf & "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
                     error_b = True
 
                     Me.GeneralPanel.Visible = False
@@ -2318,7 +2318,7 @@ hola:
 
                         Catch ex As AccessViolationException
                             MsgBox("Error, por falta de permisos, al añadir el usuario al grupo " & grupo & " " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error, por falta de permisos, al añadir el usuario al grupo " & grupo & " " & ex.Message
+                            Logstring &= vbCrLf & "Error, por falta de permisos, al añadir el usuario al grupo " & grupo & " " & ex.Message
                             error_b = True
 
                             Me.GeneralPanel.Visible = False
@@ -2335,7 +2335,7 @@ hola:
 
                         Catch ex As FieldAccessException
                             MsgBox("Error, por falta de permisos, al añadir el usuario al grupo " & grupo & " " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error, por falta de permisos, al añadir el usuario al grupo " & grupo & " " & ex.Message
+                            Logstring &= vbCrLf & "Error, por falta de permisos, al añadir el usuario al grupo " & grupo & " " & ex.Message
                             error_b = True
 
                             Me.GeneralPanel.Visible = False
@@ -2351,7 +2351,7 @@ hola:
                             Me.SecurityPanel.Visible = False
                         Catch ex As MemberAccessException
                             MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
+                            Logstring &= vbCrLf & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
                             error_b = True
 
                             Me.GeneralPanel.Visible = False
@@ -2368,7 +2368,7 @@ hola:
 
                         Catch ex As UnauthorizedAccessException
                             MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
+                            Logstring &= vbCrLf & "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" & ex.Message
                             error_b = True
 
                             Me.GeneralPanel.Visible = False
@@ -2386,7 +2386,7 @@ hola:
                         Catch ex As Exception When groupdn = ""
 
                             MsgBox("Error el Grupo al que se quiere añadir el usuario no pude ser vacío " & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: el Grupo al que se quiere añadir el usuario no pude ser vacío " & ex.Message
+                            Logstring &= vbCrLf & "Error: el Grupo al que se quiere añadir el usuario no pude ser vacío " & ex.Message
                             error_b = True
 
                             Me.GeneralPanel.Visible = False
@@ -2404,7 +2404,7 @@ hola:
                         Catch ex As Exception
 
                             MsgBox("Error al añadir el usuario al grupo " & grupo)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al añadir el usuario al grupo " & Me.GroupsListView.Items(i).SubItems(0).Text & ex.Message
+                            Logstring &= vbCrLf & "Error: al añadir el usuario al grupo " & Me.GroupsListView.Items(i).SubItems(0).Text & ex.Message
                             error_b = True
 
                             Me.GeneralPanel.Visible = False
@@ -2438,7 +2438,7 @@ hola:
             tmp = ""
             If usersadd Then
 
-                Logstring &= Chr(13) & Chr(10) & "Cambios en la seguridad"
+                Logstring &= vbCrLf & "Cambios en la seguridad"
                 Dim perm As Boolean = False
                 ' permlist holds the names already present in the user object's DACL. A
                 ' principal from UsersGroupsListView counts as new only when no name in
@@ -2465,7 +2465,7 @@ hola:
                                 ' 28 entries.
                                 For i4 As Integer = 0 To 27
                                     'Si el permiso esta marcado creamos el allow de ese permiso
-                                    Logstring &= Chr(13) & Chr(10) & "Añadir permisos al usuario" & Me.UsersGroupsListView.Items(i).Text
+                                    Logstring &= vbCrLf & "Añadir permisos al usuario" & Me.UsersGroupsListView.Items(i).Text
                                     ' Allow is tested first and deny only in the ElseIf, so a
                                     ' permission marked both ways gets only an Allow ACE for a
                                     ' new principal. The log line above is appended once per
@@ -2480,7 +2480,7 @@ hola:
                                         Catch ex As Exception
                                             error_b = True
                                             MsgBox("Error al asignar permisos para el usuario a " & Me.UsersGroupsListView.Items(i).Text & ex.Message)
-                                            Logstring &= Chr(13) & Chr(10) & "Error: al asignar permisos para el usuario a " & Me.UsersGroupsListView.Items(i).Text & ex.Message
+                                            Logstring &= vbCrLf & "Error: al asignar permisos para el usuario a " & Me.UsersGroupsListView.Items(i).Text & ex.Message
 
                                             Me.GeneralPanel.Visible = False
                                             Me.SecurityPanel.Dock = DockStyle.Fill
@@ -2502,7 +2502,7 @@ hola:
                                         Catch ex As Exception
                                             error_b = True
                                             MsgBox("Error al asignar permisos para el usuario a " & Me.UsersGroupsListView.Items(i).Text & ex.Message)
-                                            Logstring &= Chr(13) & Chr(10) & "Error: al asignar permisos para el usuario a " & Me.UsersGroupsListView.Items(i).Text & ex.Message
+                                            Logstring &= vbCrLf & "Error: al asignar permisos para el usuario a " & Me.UsersGroupsListView.Items(i).Text & ex.Message
 
                                             Me.GeneralPanel.Visible = False
                                             Me.SecurityPanel.Dock = DockStyle.Fill
@@ -2532,7 +2532,7 @@ hola:
 
             If permisChange Then
 
-                Logstring &= Chr(13) & Chr(10) & "Cambios en la seguridad"
+                Logstring &= vbCrLf & "Cambios en la seguridad"
                 Dim perm As Boolean = False
                 Dim permlist As IList(Of String) = MailClass.GetDaclNamesNT(Usuario)
                 perm = False
@@ -2565,14 +2565,14 @@ hola:
                             ' independently, so both can end up present for the same
                             ' permission.
                             If Me.TodosPermisos(j).perms(i4).allow = True AndAlso change(0) = False Then
-                                Logstring &= Chr(13) & Chr(10) & "Añadir permisos al usuario" & Me.TodosPermisos(i).usuario
+                                Logstring &= vbCrLf & "Añadir permisos al usuario" & Me.TodosPermisos(i).usuario
                                 Try
                                     MailClass.AddAceToDaclUserNT(Me.TodosPermisos(i).usuario, userdn, Me.PermisListView.Items(i4).SubItems(0).Text, "Allow")
 
                                 Catch ex As Exception
                                     error_b = True
                                     MsgBox("Error al asignar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message)
-                                    Logstring &= Chr(13) & Chr(10) & "Error: al asignar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message
+                                    Logstring &= vbCrLf & "Error: al asignar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message
 
                                     Me.GeneralPanel.Visible = False
                                     Me.SecurityPanel.Dock = DockStyle.Fill
@@ -2590,14 +2590,14 @@ hola:
                             End If
 
                             If Me.TodosPermisos(j).perms(i4).allow = False AndAlso change(0) = True Then
-                                Logstring &= Chr(13) & Chr(10) & "Quitar permisos al usuario" & Me.TodosPermisos(i).usuario
+                                Logstring &= vbCrLf & "Quitar permisos al usuario" & Me.TodosPermisos(i).usuario
                                 Try
                                     MailClass.RemoveAceFromDaclUserNT(Me.TodosPermisos(i).usuario, userdn, Me.PermisListView.Items(i4).SubItems(0).Text, "Allow")
 
                                 Catch ex As Exception
                                     error_b = True
                                     MsgBox("Error al quitar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message)
-                                    Logstring &= Chr(13) & Chr(10) & "Error: al quitar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message
+                                    Logstring &= vbCrLf & "Error: al quitar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message
 
                                     Me.GeneralPanel.Visible = False
                                     Me.SecurityPanel.Dock = DockStyle.Fill
@@ -2615,14 +2615,14 @@ hola:
                             End If
 
                             If Me.TodosPermisos(j).perms(i4).deny = True AndAlso change(1) = False Then
-                                Logstring &= Chr(13) & Chr(10) & "Añadir permisos al usuario" & Me.TodosPermisos(i).usuario
+                                Logstring &= vbCrLf & "Añadir permisos al usuario" & Me.TodosPermisos(i).usuario
                                 Try
                                     MailClass.AddAceToDaclUserNT(Me.TodosPermisos(i).usuario, userdn, Me.PermisListView.Items(i4).SubItems(0).Text, "deny")
 
                                 Catch ex As Exception
                                     error_b = True
                                     MsgBox("Error al asignar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message)
-                                    Logstring &= Chr(13) & Chr(10) & "Error: al asignar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message
+                                    Logstring &= vbCrLf & "Error: al asignar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message
 
                                     Me.GeneralPanel.Visible = False
                                     Me.SecurityPanel.Dock = DockStyle.Fill
@@ -2640,14 +2640,14 @@ hola:
                             End If
 
                             If Me.TodosPermisos(j).perms(i4).deny = False AndAlso change(1) = True Then
-                                Logstring &= Chr(13) & Chr(10) & "Añadir permisos al usuario" & Me.TodosPermisos(i).usuario
+                                Logstring &= vbCrLf & "Añadir permisos al usuario" & Me.TodosPermisos(i).usuario
                                 Try
                                     MailClass.RemoveAceFromDaclUserNT(Me.TodosPermisos(i).usuario, userdn, Me.PermisListView.Items(i4).SubItems(0).Text, "deny")
 
                                 Catch ex As Exception
                                     error_b = True
                                     MsgBox("Error al quitar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message)
-                                    Logstring &= Chr(13) & Chr(10) & "Error: al quitar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message
+                                    Logstring &= vbCrLf & "Error: al quitar permisos para el usuario a " & Me.TodosPermisos(i).usuario & ex.Message
 
                                     Me.GeneralPanel.Visible = False
                                     Me.SecurityPanel.Dock = DockStyle.Fill
@@ -2690,7 +2690,7 @@ hola:
                     Next
                     If perm Then
 
-                        Logstring &= Chr(13) & Chr(10) & "Quitar todos los permisos al usuario" & Me.UsersToRemove.Item(i)
+                        Logstring &= vbCrLf & "Quitar todos los permisos al usuario" & Me.UsersToRemove.Item(i)
                         For i2 As Integer = 0 To Me.TodosPermisos.Count - 1
 
                             If Me.TodosPermisos(i2).usuario = Me.UsersToRemove.Item(i) Then
@@ -2704,7 +2704,7 @@ hola:
                         Catch ex As Exception
                             error_b = True
                             MsgBox("Error al quitar todos los permisos para el usuario a " & Me.UsersToRemove.Item(i) & ex.Message)
-                            Logstring &= Chr(13) & Chr(10) & "Error: al quitar todos los permisos para el usuario a " & Me.UsersToRemove.Item(i) & ex.Message
+                            Logstring &= vbCrLf & "Error: al quitar todos los permisos para el usuario a " & Me.UsersToRemove.Item(i) & ex.Message
 
                             Me.GeneralPanel.Visible = False
                             Me.SecurityPanel.Dock = DockStyle.Fill
