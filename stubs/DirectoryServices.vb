@@ -443,7 +443,7 @@ Namespace System.DirectoryServices
         Public Function GetAccessRules(ByVal includeExplicit As Boolean, ByVal includeInherited As Boolean, ByVal targetType As Type) As AuthorizationRuleCollection
             Dim rules As New AuthorizationRuleCollection()
             For Each e In Aces()
-                Dim inherited As Boolean = (e.AceFlags And &H10) <> 0
+                Dim inherited As Boolean = (e.AceFlags And AceFlags.Inherited) <> 0
                 ' As in .NET, entries that grant or deny nothing (mask 0) are no rules.
                 If e.AceType > 1 AndAlso e.AceType <> 5 AndAlso e.AceType <> 6 OrElse e.AccessMask = 0 OrElse If(inherited, Not includeInherited, Not includeExplicit) Then Continue For
                 Dim id As IdentityReference = If(targetType Is GetType(SecurityIdentifier), CType(ads.Bind.SidOf(e.Trustee), IdentityReference), New NTAccount(e.Trustee))
@@ -468,7 +468,7 @@ Namespace System.DirectoryServices
             Dim a = Ace(rule)
             Dim list = Aces()
             If list.Any(Function(x) x.SameAs(a)) Then Return
-            list.Insert(If(a.AceType = 1 OrElse a.AceType = 6, 0, list.Where(Function(x) (x.AceFlags And &H10) = 0).Count()), a)
+            list.Insert(If(a.AceType = 1 OrElse a.AceType = 6, 0, list.Where(Function(x) (x.AceFlags And AceFlags.Inherited) = 0).Count()), a)
             ads.MarkChanged("nTSecurityDescriptor")
         End Sub
 

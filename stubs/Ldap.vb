@@ -86,8 +86,8 @@ Namespace System.DirectoryServices
                 c = New LdapConnection()
                 Dim host() As String = Server.Split(":"c)
                 Try
-                    c.Connect(host(0), If(host.Length > 1, Integer.Parse(host(1)), 389))
-                    c.Bind(3, If(u, ""), If(p, ""))
+                    c.Connect(host(0), If(host.Length > 1, Integer.Parse(host(1)), LdapConnection.DEFAULT_PORT))
+                    c.Bind(LdapConnection.Ldap_V3, If(u, ""), If(p, ""))
                 Catch ex As LdapException
                     Throw Failure(ex)
                 End Try
@@ -104,12 +104,12 @@ Namespace System.DirectoryServices
         Public Shared Function Failure(ByVal ex As LdapException) As COMException
             Dim hr As Integer
             Select Case ex.ResultCode
-                Case 32 : hr = &H80072030         ' no such object
-                Case 49 : hr = &H8007052E         ' logon failure
-                Case 50 : hr = &H80070005         ' access denied
-                Case 19 : hr = &H8007202F         ' constraint violation
-                Case 68 : hr = &H80071392         ' already exists
-                Case 53 : hr = &H80072035         ' unwilling to perform
+                Case LdapException.NO_SUCH_OBJECT : hr = &H80072030
+                Case LdapException.INVALID_CREDENTIALS : hr = &H8007052E
+                Case LdapException.INSUFFICIENT_ACCESS_RIGHTS : hr = &H80070005
+                Case LdapException.CONSTRAINT_VIOLATION : hr = &H8007202F
+                Case LdapException.ENTRY_ALREADY_EXISTS : hr = &H80071392
+                Case LdapException.UNWILLING_TO_PERFORM : hr = &H80072035
                 Case Else : hr = &H80004005
             End Select
             Return New COMException(ex.LdapErrorMessage & " (LDAP " & ex.ResultCode & ": " & ex.resultCodeToString() & ")", hr)
