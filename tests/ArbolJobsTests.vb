@@ -9,7 +9,7 @@ Public Class ArbolJobsTests
 
     ''' <summary>An entry for Preparar: its class, its name (cn and sAMAccountName, a computer's with
     ''' "$"; "OU=..." for an OU) and more "attribute: value" lines.</summary>
-    Private Shared Function E(ByVal clase As String, ByVal nombre As String, ByVal ParamArray mas As String()) As String
+    Private Shared Function Entrada(ByVal clase As String, ByVal nombre As String, ByVal ParamArray mas As String()) As String
         If clase = "organizationalUnit" Then Return "dn: " & nombre & ",{0}" & vbLf & "objectClass: " & clase & vbLf & vbLf
         Return String.Join(vbLf, {"dn: CN=" & nombre & ",{0}", "objectClass: " & clase, "sAMAccountName: " & nombre & If(clase = "computer", "$", "")}.Concat(mas)) & vbLf & vbLf
     End Function
@@ -99,7 +99,7 @@ Public Class ArbolJobsTests
         Return String.Join(vbNewLine, l)
     End Function
 
-    Private Shared Sub Arbolito(ByVal f As Form, ByVal ParamArray ruta As String())
+    Private Shared Sub ElegirEnMover(ByVal f As Form, ByVal ParamArray ruta As String())
         Dim t = CType(Usuario.Control(f, "ContenedoresTreeView"), TreeView)
         For Each dn In ruta
             t.SelectedNode = t.Nodes.Find(dn, True)(0)
@@ -108,7 +108,7 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub BuscarListsTheUsersGroupsAndComputersThatMatch()
-        Dim ou = Preparar("bu", E("user", "t5-bu1", "userPrincipalName: t5-bu1@ejemplo.test"), E("group", "t5-bug"), E("computer", "t5-bupc"))
+        Dim ou = Preparar("bu", Entrada("user", "t5-bu1", "userPrincipalName: t5-bu1@ejemplo.test"), Entrada("group", "t5-bug"), Entrada("computer", "t5-bupc"))
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
@@ -130,13 +130,13 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub MovesAUserAGroupAndAComputerIntoANestedContainer()
-        Dim ou = Preparar("mv", E("organizationalUnit", "OU=t5-mv2"), E("user", "t5-mvu"), E("group", "t5-mvg"), E("computer", "t5-mvpc"))
+        Dim ou = Preparar("mv", Entrada("organizationalUnit", "OU=t5-mv2"), Entrada("user", "t5-mvu"), Entrada("group", "t5-mvg"), Entrada("computer", "t5-mvpc"))
         Dim destino = "OU=t5-mv2," & ou
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
                 u.Cuando("Mover", Sub(f)
-                                      Arbolito(f, ou, destino)
+                                      ElegirEnMover(f, ou, destino)
                                       Usuario.Pulsar(f, "AceptarButton")
                                       If f.Visible Then f.Close()
                                   End Sub)
@@ -156,13 +156,13 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub AReopenedMoverKeepsNoContainerChosenInACancelledOne()
-        Dim ou = Preparar("mn", E("organizationalUnit", "OU=t5-mn2"), E("user", "t5-mnu"))
+        Dim ou = Preparar("mn", Entrada("organizationalUnit", "OU=t5-mn2"), Entrada("user", "t5-mnu"))
         Dim elegido As String = Nothing
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
                 u.Cuando("Mover", Sub(f)
-                                      Arbolito(f, ou, "OU=t5-mn2," & ou)
+                                      ElegirEnMover(f, ou, "OU=t5-mn2," & ou)
                                       Usuario.Pulsar(f, "CancelarButton")
                                   End Sub)
                 Elegir(a, "t5-mnu", "Mover")
@@ -183,7 +183,7 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub RenamesAUserAGroupAndAComputer()
-        Dim ou = Preparar("rn", E("user", "t5-rnu", "givenName: Usu"), E("group", "t5-rng"), E("computer", "t5-rnpc"))
+        Dim ou = Preparar("rn", Entrada("user", "t5-rnu", "givenName: Usu"), Entrada("group", "t5-rng"), Entrada("computer", "t5-rnpc"))
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
@@ -217,7 +217,7 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub RenameRefusesBadEmptyAndTakenNamesAndAClosedDialogRenamesNothing()
-        Dim ou = Preparar("rr", E("group", "t5-rrg"), E("computer", "t5-rrpc"), E("computer", "t5-rrpc2"))
+        Dim ou = Preparar("rr", Entrada("group", "t5-rrg"), Entrada("computer", "t5-rrpc"), Entrada("computer", "t5-rrpc2"))
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
@@ -252,8 +252,8 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub DeletesADisabledUserWithItsMailboxAGroupAndADisabledComputer()
-        Dim ou = Preparar("el", E("user", "t5-elu", "mailNickname: t5-elu", "homeMDB: CN=Almacen de buzones (EXCH01),CN=Primer grupo de almacenamiento,CN=InformationStore,CN=EXCH01,CN=Servers,CN=Primer grupo administrativo,CN=Administrative Groups,CN=Ejemplo,CN=Microsoft Exchange,CN=Services,CN=Configuration,DC=ejemplo,DC=test"),
-                            E("group", "t5-elg"), E("computer", "t5-elpc", "userAccountControl: 4098"))
+        Dim ou = Preparar("el", Entrada("user", "t5-elu", "mailNickname: t5-elu", "homeMDB: CN=Almacen de buzones (EXCH01),CN=Primer grupo de almacenamiento,CN=InformationStore,CN=EXCH01,CN=Servers,CN=Primer grupo administrativo,CN=Administrative Groups,CN=Ejemplo,CN=Microsoft Exchange,CN=Services,CN=Configuration,DC=ejemplo,DC=test"),
+                            Entrada("group", "t5-elg"), Entrada("computer", "t5-elpc", "userAccountControl: 4098"))
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
@@ -276,7 +276,7 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub DeleteRefusesAnEnabledAccountKeepsTheObjectOnNoAndLogsAFailure()
-        Dim ou = Preparar("er", E("user", "t5-eru", "userAccountControl: 544"), E("group", "t5-erg"), E("computer", "t5-erpc", "userAccountControl: 4098"),
+        Dim ou = Preparar("er", Entrada("user", "t5-eru", "userAccountControl: 544"), Entrada("group", "t5-erg"), Entrada("computer", "t5-erpc", "userAccountControl: 4098"),
                             "dn: CN=t5-hijo,CN=t5-erpc,{0}" & vbLf & "objectClass: serviceConnectionPoint" & vbLf)
         Using u As New Usuario()
             Dim a = Abrir(ou)
@@ -301,7 +301,7 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub DisablesAndEnablesAUserAndAComputer()
-        Dim ou = Preparar("hb", E("user", "t5-hbu", "userAccountControl: 544"), E("computer", "t5-hbpc", "userAccountControl: 4096"))
+        Dim ou = Preparar("hb", Entrada("user", "t5-hbu", "userAccountControl: 544"), Entrada("computer", "t5-hbpc", "userAccountControl: 4096"))
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
@@ -324,7 +324,7 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub UnlocksALockedUserAndOffersItOnlyToLockedOnes()
-        Dim ou = Preparar("db", E("user", "t5-dbu", "lockoutTime: 134000000000000000"))
+        Dim ou = Preparar("db", Entrada("user", "t5-dbu", "lockoutTime: 134000000000000000"))
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
@@ -342,9 +342,9 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub CopiesAUserAGroupAndAComputerWithTheirGroupsAndPermissionsInANestedContainer()
-        Dim ou = Preparar("cp", E("organizationalUnit", "OU=t5-cp2"),
-                          Dentro("OU=t5-cp2", E("user", "t5-cpu", "description: Comercial t5", "telephoneNumber: 910000555"), E("computer", "t5-cppc", "description: Equipo t5"),
-                                 E("group", "t5-cpg", "description: Grupo t5", "member: CN=t5-cpu,{0}", "member: CN=t5-cppc,{0}")))
+        Dim ou = Preparar("cp", Entrada("organizationalUnit", "OU=t5-cp2"),
+                          Dentro("OU=t5-cp2", Entrada("user", "t5-cpu", "description: Comercial t5", "telephoneNumber: 910000555"), Entrada("computer", "t5-cppc", "description: Equipo t5"),
+                                 Entrada("group", "t5-cpg", "description: Grupo t5", "member: CN=t5-cpu,{0}", "member: CN=t5-cppc,{0}")))
         Dim sub2 = "OU=t5-cp2," & ou
         For Each n In {"t5-cpu", "t5-cppc", "t5-cpg"}
             Permisos("CN=" & n & "," & sub2, "(A;;RPWP;;;BG)")
@@ -379,7 +379,7 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub CopyRefusesALongNameAndACopyThatExists()
-        Dim ou = Preparar("cr", E("user", "t5-crlargo12"), E("computer", "t5-crpc"), E("computer", "Copia de t5-crpc"))
+        Dim ou = Preparar("cr", Entrada("user", "t5-crlargo12"), Entrada("computer", "t5-crpc"), Entrada("computer", "Copia de t5-crpc"))
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
@@ -396,8 +396,8 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub OpensTheExchangeTasksAndThePropertiesOfTheSelectedObject()
-        Dim ou = Preparar("pr", E("user", "t5-pru", "userAccountControl: 544", "description: Usuario t5"), E("user", "t5-prd"),
-                          E("group", "t5-prg", "description: Grupo t5"), E("computer", "t5-prpc", "description: Equipo t5"))
+        Dim ou = Preparar("pr", Entrada("user", "t5-pru", "userAccountControl: 544", "description: Usuario t5"), Entrada("user", "t5-prd"),
+                          Entrada("group", "t5-prg", "description: Grupo t5"), Entrada("computer", "t5-prpc", "description: Equipo t5"))
         Using u As New Usuario()
             Dim a = Abrir(ou)
             Try
@@ -425,13 +425,13 @@ Public Class ArbolJobsTests
 
     <Fact>
     Public Sub F5TheMenuAndTheToolbarShowTheObjectsThatCameAndWent()
-        Dim ou = Preparar("rf", E("group", "t5-rf0"))
+        Dim ou = Preparar("rf", Entrada("group", "t5-rf0"))
         Dim a = Abrir(ou)
         Try
             Dim f5 As Action = Sub() GetType(Arbol).GetMethod("Arbol_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a, {a, New KeyEventArgs(Keys.F5)})
             Dim refrescos = {f5, Sub() Usuario.Menu(a, "ActualizarToolStripMenuItem"), Sub() Usuario.Menu(a, "RefreshToolStripButton")}
             For i = 1 To 3
-                Herramienta("ldapadd", Admin, String.Format(E("group", "t5-rf" & i), ou))
+                Herramienta("ldapadd", Admin, String.Format(Entrada("group", "t5-rf" & i), ou))
                 Borrar(String.Format("CN=t5-rf{0},{1}", i - 1, ou))
                 refrescos(i - 1)()
                 Assert.Equal({"t5-rf" & i}, From r As DataGridViewRow In a.DataGridView1.Rows Select CStr(r.Cells("HiddenName").Value))
