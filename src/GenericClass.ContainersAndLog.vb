@@ -252,7 +252,7 @@ Partial Public Class GenericClass
 
 
             Usuario = WMIClass.getWinUser(".")
-            EquipoNombre = Environment.MachineName.ToString
+            EquipoNombre = Environment.MachineName
             SO = Environment.OSVersion.ToString
             IPEquipoPCName = Dns.GetHostName()
             ' Takes the first address the host resolves to. An empty list throws and lands in the
@@ -260,7 +260,7 @@ Partial Public Class GenericClass
             DirecIP = System.Net.Dns.GetHostByName(IPEquipoPCName).AddressList(0).ToString
             Hora = DateTime.Now.Hour
             Minuto = DateTime.Now.Minute
-            fecha = DateTime.Now.ToShortDateString.ToString & Chr(32) & DateTime.Now.ToLongTimeString.ToString
+            fecha = DateTime.Now.ToShortDateString & Chr(32) & DateTime.Now.ToLongTimeString
 
             If (System.IO.File.Exists(sPathName & "\AdmintoolLog(" & sDay & ").txt")) Then
                 sw = File.AppendText(sPathName & "\AdmintoolLog(" & sDay & ").txt")

@@ -1856,7 +1856,7 @@ Public Class groupClass
             Next
 
             If existe = False Then
-                entryGrp.Invoke("Add", New Object() {entryUsr.Path.ToString})
+                entryGrp.Invoke("Add", New Object() {entryUsr.Path})
             End If
 
             Try

@@ -355,7 +355,7 @@ Partial Public Class UserClass
     ''' </summary>
     Private Sub SetPassword(ByVal dEntry As DirectoryEntry, ByVal sPassword As String)
         Dim oPassword() As Object = {sPassword}
-        Dim ret As Object = dEntry.Invoke("SetPassword", oPassword)
+        dEntry.Invoke("SetPassword", oPassword)
         dEntry.CommitChanges()
     End Sub
 End Class
