@@ -80,27 +80,27 @@ Partial Public Class GenericClass
 
             'Copiar grupos
             Try
-                Dim HavePart1 As String
-                Dim HavePart2 As String = GetComputerPropertyRefresh(Computer, "primaryGroupID")
+                Dim primaryGroup As String
+                Dim primaryGroupID As String = GetComputerPropertyRefresh(Computer, "primaryGroupID")
 
-                HavePart1 = UserClass.GetPrimaryGroup(HavePart2, Computer)
-                Dim attribsToCheck As List(Of String)
-                attribsToCheck = GetComputerGroups(Computer)
+                primaryGroup = UserClass.GetPrimaryGroup(primaryGroupID, Computer)
+                Dim computerGroups As List(Of String)
+                computerGroups = GetComputerGroups(Computer)
 
-                If attribsToCheck.Count > 0 Then
-                    For i As Integer = 0 To attribsToCheck.Count - 1
+                If computerGroups.Count > 0 Then
+                    For i As Integer = 0 To computerGroups.Count - 1
                         ' The primary group is skipped. In Active Directory that membership is
                         ' carried by primaryGroupID, not by the group's member list.
-                        If Not attribsToCheck(i) = HavePart1 Then
-                            Dim valueOfTempList As String = GetDN(attribsToCheck(i))
-                            Dim grupo As String = attribsToCheck(i)
-                            Dim HavePart3 As List(Of String) = New List(Of String)
+                        If Not computerGroups(i) = primaryGroup Then
+                            Dim groupDN As String = GetDN(computerGroups(i))
+                            Dim grupo As String = computerGroups(i)
+                            Dim groupMembers As List(Of String) = New List(Of String)
 
-                            HavePart3 = groupClass.GetGroupMembers(grupo)
+                            groupMembers = groupClass.GetGroupMembers(grupo)
 
                             '-------------------------------------------grupos-------------------------------------------
                             Try
-                                groupClass.SetGroupPropertyInsert(grupo, "member", GetDN(NameComputer), CStr(HavePart3.Count))
+                                groupClass.SetGroupPropertyInsert(grupo, "member", GetDN(NameComputer), CStr(groupMembers.Count))
                             Catch ex As AccessViolationException
                                 MsgBox("Error, por falta de permisos, al añadir el equipo al grupo " + grupo + " " + ex.Message)
                                 LogCopiar += vbNewLine + "Error, por falta de permisos, al añadir el equipo al grupo " + grupo + " " + ex.Message
@@ -113,12 +113,12 @@ Partial Public Class GenericClass
                             Catch ex As UnauthorizedAccessException
                                 MsgBox("Error, por falta de permisos, al añadir el equipo al grupo" + ex.Message)
                                 LogCopiar += vbNewLine + "Error por falta de permisos: al añadir el equipo al grupo" + ex.Message
-                            Catch ex As Exception When valueOfTempList = ""
+                            Catch ex As Exception When groupDN = ""
                                 MsgBox("Error el Grupo al que se quiere añadir el equipo no pude ser vacío " + ex.Message)
                                 LogCopiar += vbNewLine + "Error: el Grupo al que se quiere añadir el equipo no pude ser vacío " + ex.Message
                             Catch ex As Exception
                                 MsgBox("Error al añadir el equipo al grupo " + grupo)
-                                LogCopiar += vbNewLine + "Error: al añadir el equipo al grupo " + attribsToCheck.Item(i) + ex.Message
+                                LogCopiar += vbNewLine + "Error: al añadir el equipo al grupo " + computerGroups.Item(i) + ex.Message
                             End Try
                             '-------------------------------------------Grupos-------------------------------------------
                         End If
@@ -152,8 +152,8 @@ Partial Public Class GenericClass
         GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", LogCopiar, False, MessageBoxIcon.Information)
     End Sub
 
-    Public Shared Function HavePart(ByVal ToSearch As String, ByVal tipo As String) As List(Of String)
-        Dim Propertys As New List(Of String)
+    Public Shared Function SearchByNamePrefix(ByVal ToSearch As String, ByVal tipo As String) As List(Of String)
+        Dim accountNames As New List(Of String)
         Dim DirEntry As New System.DirectoryServices.DirectoryEntry()
         DirEntry.Username = Settings.adminLogon
         DirEntry.Password = Settings.adminPassword
@@ -174,7 +174,7 @@ Partial Public Class GenericClass
                 ' returned.
                 For i As Integer = 0 To resultCollection.Count - 1
                     result = resultCollection(i)
-                    Propertys.Add(result.GetDirectoryEntry().Properties("sAMAccountName").Value.ToString())
+                    accountNames.Add(result.GetDirectoryEntry().Properties("sAMAccountName").Value.ToString())
                 Next
 
             Catch ex As FormatException
@@ -199,7 +199,7 @@ Partial Public Class GenericClass
         resultCollection.Dispose()
         mySearcher.Dispose()
         DirEntry.Dispose()
-        Return Propertys
+        Return accountNames
     End Function
 
     ''' <summary>

@@ -264,14 +264,14 @@ Partial Public Class MailClass
         'Esta función se utiliza para Obtener los objetos con permisos sobre el
         'parámetro de entrada
 
-        Dim objRootDSE As New DirectoryEntry
+        Dim rootEntry As New DirectoryEntry
         ' A DirectoryEntry with no path binds to the current domain, so the subtree search below
         ' covers the whole domain.
-        objRootDSE.Username = Settings.adminLogon
-        objRootDSE.Password = Settings.adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
+        rootEntry.Username = Settings.adminLogon
+        rootEntry.Password = Settings.adminPassword
+        rootEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
-        Dim Searcher As New System.DirectoryServices.DirectorySearcher(objRootDSE)
+        Dim Searcher As New System.DirectoryServices.DirectorySearcher(rootEntry)
 
         ' The account name is escaped so that characters typed by the user cannot change the
         ' filter's structure.
@@ -284,19 +284,19 @@ Partial Public Class MailClass
         ' Only the first match is used, and an empty result throws here, outside the Catch handlers,
         ' so the caller receives the error. GetObject returns a late-bound ADSI object, which is how
         ' MailboxRights is reached; DirectoryEntry does not expose that property.
-        Dim miCursor
+        Dim adsObject
         Try
-            miCursor = GetObject(resultados.Item(0).Path)
+            adsObject = GetObject(resultados.Item(0).Path)
         Finally
             resultados.Dispose()
             Searcher.Dispose()
-            objRootDSE.Dispose()
+            rootEntry.Dispose()
         End Try
-        Dim usuario
+        Dim descriptor
         Try
             ' Reads the mailbox permissions, not the permissions on the directory object.
             ' GetDaclNamesNT reads those.
-            usuario = miCursor.MailboxRights
+            descriptor = adsObject.MailboxRights
         Catch ex As FormatException
             MsgBox("Error de formato del dato a obtener los objetos con permisos sobre " & User & ex.Message)
         Catch ex As AccessViolationException
@@ -314,9 +314,9 @@ Partial Public Class MailClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los objetos con permisos sobre, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
-        If usuario Is Nothing Then Return Lista
+        If descriptor Is Nothing Then Return Lista
 
-        Dim crSD = usuario.DiscretionaryAcl
+        Dim crSD = descriptor.DiscretionaryAcl
         Dim crSAce As Object = CreateObject("AccessControlEntry")
 
         For Each crSAce In crSD
@@ -368,12 +368,12 @@ Partial Public Class MailClass
         'Esta función se utiliza para Obtener los objetos con permisos sobre el
         'parámetro de entrada
 
-        Dim objRootDSE As New DirectoryEntry
-        objRootDSE.Username = Settings.adminLogon
-        objRootDSE.Password = Settings.adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
+        Dim rootEntry As New DirectoryEntry
+        rootEntry.Username = Settings.adminLogon
+        rootEntry.Password = Settings.adminPassword
+        rootEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
-        Dim Searcher As New System.DirectoryServices.DirectorySearcher(objRootDSE)
+        Dim Searcher As New System.DirectoryServices.DirectorySearcher(rootEntry)
         ' This filter has no objectClass term, so any object with this sAMAccountName matches,
         ' including groups and computers.
         Searcher.Filter = "(&(sAMAccountName=" & EscapeLdapFilterValue(User) & "))"
@@ -382,19 +382,19 @@ Partial Public Class MailClass
         Dim resultados As DirectoryServices.SearchResultCollection = Searcher.FindAll
         Dim Lista As New List(Of String)
 
-        Dim miCursor
+        Dim adsObject
         Try
-            miCursor = GetObject(resultados.Item(0).Path)
+            adsObject = GetObject(resultados.Item(0).Path)
         Finally
             resultados.Dispose()
             Searcher.Dispose()
-            objRootDSE.Dispose()
+            rootEntry.Dispose()
         End Try
-        Dim usuario
+        Dim descriptor
         Try
             ' The ADSI security descriptor object has the same DiscretionaryAcl shape as
             ' MailboxRights, so the loop below is identical to the one in GetDaclNames.
-            usuario = miCursor.Get("ntSecurityDescriptor")
+            descriptor = adsObject.Get("ntSecurityDescriptor")
         Catch ex As FormatException
             MsgBox("Error de formato del dato a obtener los objetos con permisos sobre " & User & ex.Message)
         Catch ex As AccessViolationException
@@ -412,9 +412,9 @@ Partial Public Class MailClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los objetos con permisos sobre, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
-        If usuario Is Nothing Then Return Lista
+        If descriptor Is Nothing Then Return Lista
 
-        Dim crSD = usuario.DiscretionaryAcl
+        Dim crSD = descriptor.DiscretionaryAcl
         Dim crSAce As Object = CreateObject("AccessControlEntry")
 
         For Each crSAce In crSD

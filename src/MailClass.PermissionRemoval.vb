@@ -5,11 +5,11 @@ Partial Class MailClass
     Public Shared Sub RemoveAcesMailbox(ByVal User As String, ByVal logonU As String)
 
 
-        Dim Users As New DirectoryServices.DirectoryEntry
-        Users.Username = adminLogon
-        Users.Password = adminPassword
-        Users.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
-        Dim search As New DirectoryServices.DirectorySearcher(Users)
+        Dim searchRoot As New DirectoryServices.DirectoryEntry
+        searchRoot.Username = adminLogon
+        searchRoot.Password = adminPassword
+        searchRoot.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
+        Dim search As New DirectoryServices.DirectorySearcher(searchRoot)
         ' Backslash is escaped first so the backslashes added by the later escapes are not escaped
         ' again. For example, "a*b" becomes "a\2ab" in the filter.
         search.Filter = "(&(sAMAccountName=" & Replace(Replace(Replace(Replace(logonU, "\", "\5c"), "*", "\2a"), "(", "\28"), ")", "\29") & "))"
@@ -18,14 +18,14 @@ Partial Class MailClass
         Dim results As DirectoryServices.SearchResultCollection = search.FindAll()
         Dim users2 As New List(Of String)
         ' Only the first match is used, so logonU is expected to name a single account.
-        Dim group As New DirectoryServices.DirectoryEntry(results(0).Path)
+        Dim objectEntry As New DirectoryServices.DirectoryEntry(results(0).Path)
         results.Dispose()
-        group.Username = adminLogon
-        group.Password = adminPassword
-        group.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
+        objectEntry.Username = adminLogon
+        objectEntry.Password = adminPassword
+        objectEntry.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         ' The mailbox rights are a security descriptor held apart from ntSecurityDescriptor,
         ' reached through the CDOEXM interface on the bound object.
-        Dim mailbox As CDOEXM.IExchangeMailbox = group.NativeObject
+        Dim mailbox As CDOEXM.IExchangeMailbox = objectEntry.NativeObject
         Dim mailboxRights As ActiveDs.SecurityDescriptor = mailbox.MailboxRights
         Dim DACL As ActiveDs.AccessControlList = mailboxRights.DiscretionaryAcl
         Dim ACE As Object = CreateObject("AccessControlEntry")
@@ -52,27 +52,27 @@ Partial Class MailClass
         ' search or bind earlier on, reaches the caller.
         Try
             ' Save changes to property
-            group.CommitChanges()
+            objectEntry.CommitChanges()
         Catch ex1 As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al usuario " & User & ex1.Message())
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar los permisos al usuario " & User & " se viola una restricción " & ex.Message())
         End Try
-        group.Dispose()
+        objectEntry.Dispose()
         search.Dispose()
-        Users.Dispose()
+        searchRoot.Dispose()
     End Sub
     Public Shared Sub RemoveAceFromDaclUserNT(ByVal User As String, ByVal logonU As String, ByVal Permission As String, ByVal tipo As String)
 
-        Dim Users As New DirectoryServices.DirectoryEntry
-        Users.Username = adminLogon
-        Users.Password = adminPassword
-        Users.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
+        Dim searchRoot As New DirectoryServices.DirectoryEntry
+        searchRoot.Username = adminLogon
+        searchRoot.Password = adminPassword
+        searchRoot.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         Dim users2 As New List(Of String)
         Dim Ace As Object
         Dim aceT As Object
         Dim guid As String = "vacio"
-        Dim Group As DirectoryServices.DirectoryEntry
+        Dim objectEntry As DirectoryServices.DirectoryEntry
         Dim objectTypeGuid As String
         Dim AC As Object
         Dim DACL As ActiveDs.AccessControlList
@@ -164,13 +164,13 @@ Partial Class MailClass
             guid = "web"
         End If
 
-        Group = New DirectoryServices.DirectoryEntry("LDAP://" & ldapServerName & "/" & logonU)
-        Group.Username = adminLogon
-        Group.Password = adminPassword
-        Group.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
+        objectEntry = New DirectoryServices.DirectoryEntry("LDAP://" & ldapServerName & "/" & logonU)
+        objectEntry.Username = adminLogon
+        objectEntry.Password = adminPassword
+        objectEntry.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         ' Returns the object's whole descriptor. The DACL edited below is written back into this
         ' descriptor through the same property.
-        Dim temp As ActiveDs.IADsSecurityDescriptor = Group.Properties("ntSecurityDescriptor").Value 'Security descriptor del objeto
+        Dim temp As ActiveDs.IADsSecurityDescriptor = objectEntry.Properties("ntSecurityDescriptor").Value 'Security descriptor del objeto
         DACL = temp.DiscretionaryAcl
         Ace = CreateObject("AccessControlEntry")
         ' Plain ACE types are 0 for allow and 1 for deny. Any tipo other than "Allow" is treated
@@ -330,31 +330,31 @@ Partial Class MailClass
         ' The same write-back order as for mailboxes applies: ACL into descriptor, descriptor into
         ' ntSecurityDescriptor, then commit.
         temp.DiscretionaryAcl = DACL
-        Group.Properties("ntSecurityDescriptor").Value = temp
+        objectEntry.Properties("ntSecurityDescriptor").Value = temp
         Try
             ' Save changes to property
-            Group.CommitChanges()
+            objectEntry.CommitChanges()
         Catch ex1 As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al usuario " & ex1.Message())
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar el permiso al usuario se viola una restricción " & ex.Message())
         End Try
-        Group.Dispose()
-        Users.Dispose()
+        objectEntry.Dispose()
+        searchRoot.Dispose()
 
 
     End Sub
     Public Shared Sub RemoveAceFromDaclComputerNT(ByVal User As String, ByVal logonU As String, ByVal Permission As String, ByVal tipo As String)
 
-        Dim Users As New DirectoryServices.DirectoryEntry
-        Users.Username = adminLogon
-        Users.Password = adminPassword
-        Users.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
+        Dim searchRoot As New DirectoryServices.DirectoryEntry
+        searchRoot.Username = adminLogon
+        searchRoot.Password = adminPassword
+        searchRoot.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         Dim users2 As New List(Of String)
         Dim Ace As Object
         Dim aceT As Object
         Dim guid As String = "vacio"
-        Dim Group As DirectoryServices.DirectoryEntry
+        Dim objectEntry As DirectoryServices.DirectoryEntry
         Dim objectTypeGuid As String
         Dim AC As Object
         Dim DACL As ActiveDs.AccessControlList
@@ -420,11 +420,11 @@ Partial Class MailClass
             guid = "{E48D0154-BCF8-11D1-8702-00C04FB96050}"
         End If
 
-        Group = New DirectoryServices.DirectoryEntry("LDAP://" & ldapServerName & "/" & logonU)
-        Group.Username = adminLogon
-        Group.Password = adminPassword
-        Group.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
-        Dim temp As ActiveDs.IADsSecurityDescriptor = Group.Properties("ntSecurityDescriptor").Value 'Security descriptor del objeto
+        objectEntry = New DirectoryServices.DirectoryEntry("LDAP://" & ldapServerName & "/" & logonU)
+        objectEntry.Username = adminLogon
+        objectEntry.Password = adminPassword
+        objectEntry.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
+        Dim temp As ActiveDs.IADsSecurityDescriptor = objectEntry.Properties("ntSecurityDescriptor").Value 'Security descriptor del objeto
         DACL = temp.DiscretionaryAcl
         Ace = CreateObject("AccessControlEntry")
         ' Without an object type the plain types are used (0 allow, 1 deny). With one, the object
@@ -476,17 +476,17 @@ Partial Class MailClass
         ' The descriptor must be reassigned to the property before CommitChanges for the edited
         ' DACL to be written.
         temp.DiscretionaryAcl = DACL
-        Group.Properties("ntSecurityDescriptor").Value = temp
+        objectEntry.Properties("ntSecurityDescriptor").Value = temp
         Try
             ' Save changes to property
-            Group.CommitChanges()
+            objectEntry.CommitChanges()
         Catch ex1 As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al equipo " & ex1.Message())
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al quitar el permiso al usuario se viola una restricción " & ex.Message())
         End Try
-        Group.Dispose()
-        Users.Dispose()
+        objectEntry.Dispose()
+        searchRoot.Dispose()
 
 
     End Sub

@@ -394,7 +394,7 @@ Partial Public Class PropiedadesEquipo
             ' Holds the last user granted permissions in the block below. The modify block
             ' skips that user, so ACEs just written are not compared against the server again
             ' in the same click.
-            Dim admin As String = ""
+            Dim usermodif As String = ""
             If usersadd = True Then
 
                 msg = msg + vbNewLine + "Conceder permisos a:"
@@ -456,7 +456,7 @@ Partial Public Class PropiedadesEquipo
                                     End If
 
                                 Next
-                                admin = TodosPermisos(x).usuario
+                                usermodif = TodosPermisos(x).usuario
 
                             End If
 
@@ -492,7 +492,7 @@ Partial Public Class PropiedadesEquipo
                         'Busca las tablas de permisos del usuario
                         For x = 0 To TodosPermisos.Count - 1
                             'Comprueba que el nombre del usuario no sea el administrador 
-                            If admin <> UsersGroupsListView.Items(j).Text Then
+                            If usermodif <> UsersGroupsListView.Items(j).Text Then
                                 'Encuentra la tabla de permisos del usuario
                                 If TodosPermisos(x).usuario = UsersGroupsListView.Items(j).Text And TodosPermisos(x).modificado = True Then
                                     For i = 0 To 19

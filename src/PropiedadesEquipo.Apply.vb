@@ -374,7 +374,7 @@ Partial Public Class PropiedadesEquipo
             End If
 
             'cambio en los permisos de usuarios y añadir nuevos usuarios con permisos
-            Dim userRefresh As String = ""
+            Dim usermodif As String = ""
             If usersadd = True Then
                 consol += vbCrLf & "Conceder permisos a:"
                 ' The ACL names are read once before the loop. Users already present in the ACL
@@ -432,7 +432,7 @@ Partial Public Class PropiedadesEquipo
                                         End Try
                                     End If
                                 Next
-                                userRefresh = TodosPermisos(u).usuario
+                                usermodif = TodosPermisos(u).usuario
                             End If
                         Next
                     End If
@@ -459,7 +459,7 @@ Partial Public Class PropiedadesEquipo
                     Next
                     If igual = True Then
                         For u = 0 To TodosPermisos.Count - 1
-                            If Not userRefresh = UsersGroupsListView.Items(g).Text Then
+                            If Not usermodif = UsersGroupsListView.Items(g).Text Then
                                 If TodosPermisos(u).usuario = UsersGroupsListView.Items(g).Text And TodosPermisos(u).modificado = True Then
                                     For per = 0 To 19
                                         ' The result has two flags: index 0 says an Allow entry

@@ -28,7 +28,7 @@ Partial Public Class UserClass
         ds.SearchScope = SearchScope.Subtree
 
 
-        Dim entua As Object
+        Dim adsUser As Object
         Dim dsearch As SearchResultCollection = ds.FindAll()
         If dsearch.Count = 0 Then
             dsearch.Dispose()
@@ -38,7 +38,7 @@ Partial Public Class UserClass
         End If
         ' GetObject binds through late-bound COM, not through de, so the credentials set on de are
         ' not passed to this bind.
-        entua = GetObject(dsearch(0).Path)
+        adsUser = GetObject(dsearch(0).Path)
         Dim hasProtocol As Boolean = dsearch(0).Properties("securityProtocol").Count > 0
         dsearch.Dispose()
         ds.Dispose()
@@ -52,8 +52,8 @@ Partial Public Class UserClass
 
         ' If element 3 is Nothing, no Return runs and the function gives the Boolean default,
         ' False.
-        If entua.securityProtocol(3) IsNot Nothing Then
-            Dim securityProtocol As Object = entua.securityProtocol
+        If adsUser.securityProtocol(3) IsNot Nothing Then
+            Dim securityProtocol As Object = adsUser.securityProtocol
             ' And does not short-circuit, so all four bytes are compared every time.
             If CBool(securityProtocol(0) = 0 And _
                       securityProtocol(1) = 0 And _
@@ -72,10 +72,10 @@ Partial Public Class UserClass
     End Function
 
     ''' <summary>
-    ''' When [bool] is True, writes the four-byte pattern that x400downgraded checks for. When
+    ''' When downgrade is True, writes the four-byte pattern that x400downgraded checks for. When
     ''' False, clears the attribute so that check fails.
     ''' </summary>
-    Public Shared Sub x400downgrad(ByVal User As String, ByVal [bool] As Boolean)
+    Public Shared Sub x400downgrad(ByVal User As String, ByVal downgrade As Boolean)
 
 
         Dim de As New DirectoryEntry
@@ -90,22 +90,22 @@ Partial Public Class UserClass
 
 
         Dim dsearch As SearchResultCollection = ds.FindAll()
-        Dim entua As DirectoryEntry
+        Dim userEntry As DirectoryEntry
         If dsearch.Count = 0 Then
             dsearch.Dispose()
             ds.Dispose()
             de.Dispose()
             Return
         End If
-        entua = New DirectoryEntry(dsearch(0).Path, adminLogon, adminPassword, de.AuthenticationType)
+        userEntry = New DirectoryEntry(dsearch(0).Path, adminLogon, adminPassword, de.AuthenticationType)
         dsearch.Dispose()
         ds.Dispose()
         de.Dispose()
 
 
-        If Not [bool] Then
+        If Not downgrade Then
             ' Assigning Nothing removes the attribute rather than storing an empty value.
-            entua.Properties("securityProtocol").Value = Nothing
+            userEntry.Properties("securityProtocol").Value = Nothing
 
         Else
             Dim securityProtocol(3) As Byte
@@ -118,21 +118,21 @@ Partial Public Class UserClass
             securityProtocol(3) = CByte(i)
 
 
-            entua.Properties("securityProtocol").Value = securityProtocol
+            userEntry.Properties("securityProtocol").Value = securityProtocol
 
 
         End If
         ' Only UnauthorizedAccessException is caught; any other failure from CommitChanges reaches
         ' the caller.
         Try
-            entua.CommitChanges()
+            userEntry.CommitChanges()
 
         Catch ex As System.UnauthorizedAccessException
 
             MsgBox("No tienes permisos para establecer la prioridad de X400 " & ex.Message)
 
         Finally
-            entua.Dispose()
+            userEntry.Dispose()
         End Try
 
 

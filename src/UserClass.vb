@@ -69,7 +69,7 @@ Partial Public Class UserClass
         End Try
     End Function
 
-    Shared Function GetUserlogonNCN(ByVal UserDN As String) As String
+    Shared Function GetUserlogonNCN(ByVal UserCN As String) As String
         Dim rsAll As SearchResultCollection = Nothing
         Try
             ' Search for user
@@ -78,9 +78,9 @@ Partial Public Class UserClass
             entry.Password = Settings.adminPassword
             entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Dim ds As New DirectorySearcher(entry)
-            ' UserDN is compared with cn here, not distinguishedName, so callers must pass the
+            ' UserCN is compared with cn here, not distinguishedName, so callers must pass the
             ' common name.
-            ds.Filter = "(&(objectClass=user) (cn=" + EscaparFiltroLdap(UserDN) + "))"
+            ds.Filter = "(&(objectClass=user) (cn=" + EscaparFiltroLdap(UserCN) + "))"
             ds.SearchScope = SearchScope.Subtree
             Dim rs As SearchResult
             rsAll = ds.FindAll
@@ -297,7 +297,7 @@ Partial Public Class UserClass
         End If
     End Function
 
-    Shared Function GetUserPropertyGN(ByVal UserName As String, ByVal UserProperty As String) As String
+    Shared Function GetUserPropertyGN(ByVal GivenName As String, ByVal UserProperty As String) As String
         Dim root As New DirectoryEntry
         root.Username = Settings.adminLogon
         root.Password = Settings.adminPassword
@@ -305,7 +305,7 @@ Partial Public Class UserClass
         ' create search object
         Dim search As New DirectorySearcher(root)
         ' must be a user, and must have the given first name
-        search.Filter = "(&(objectClass=user) (givenName=" + EscaparFiltroLdap(UserName) + "))"
+        search.Filter = "(&(objectClass=user) (givenName=" + EscaparFiltroLdap(GivenName) + "))"
         search.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection
         Dim result As SearchResult

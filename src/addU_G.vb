@@ -51,7 +51,7 @@ Public Class Añadir
             Dim groupList As New List(Of String)
             Dim computerList As New List(Of String)
             If tipo = "vacio" Or tipo = "user" Or tipo = "usergroup" Or tipo = "userExch" Or tipo = "userGroupExch" Then
-                userList = GenericClass.HavePart(ToSearchTextBox.Text, "user")
+                userList = GenericClass.SearchByNamePrefix(ToSearchTextBox.Text, "user")
                 If userList.Count > 0 Then
                     For i = 0 To userList.Count - 1
                         'Primero hay que buscar el userPrincipal
@@ -81,7 +81,7 @@ Public Class Añadir
                 End If
             End If
             If tipo = "vacio" Or tipo = "group" Or tipo = "usergroup" Or tipo = "userGroupExch" Then
-                groupList = GenericClass.HavePart(ToSearchTextBox.Text, "group")
+                groupList = GenericClass.SearchByNamePrefix(ToSearchTextBox.Text, "group")
                 If groupList.Count > 0 Then
                     For i = 0 To groupList.Count - 1
                         ' Only "userGroupExch" makes groups need a legacyExchangeDN; the other
@@ -106,7 +106,7 @@ Public Class Añadir
                 End If
             End If
             If tipo = "vacio" Or tipo = "computer" Then
-                computerList = GenericClass.HavePart(ToSearchTextBox.Text, "computer")
+                computerList = GenericClass.SearchByNamePrefix(ToSearchTextBox.Text, "computer")
                 If computerList.Count > 0 Then
                     For i = 0 To computerList.Count - 1
                         Dim itemC(1) As String
