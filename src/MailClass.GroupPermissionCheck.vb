@@ -4,15 +4,15 @@ Partial Public Class MailClass
 
     Public Shared Function GetAcePermissionNT(ByVal User As String, ByVal lgUser As String, ByVal Permission As String) As Boolean()
         ' Dim (3) creates four slots, 0 to 3, returned in this order.
-        Dim AcePermision(3) As Boolean 'Paso 2: Declarar array de booleanos para almacenar los resultados
+        Dim AcePermision(3) As Boolean 'Declarar array de booleanos para almacenar los resultados
         AcePermision(0) = False 'Permiso Directo Concedido
         AcePermision(1) = False 'Permiso Directo Denegado
         AcePermision(2) = False 'Permiso Heredado Concedido
         AcePermision(3) = False 'Permiso Heredado Denegado
-        Dim DACL As Object 'Paso 1: Obtener la lista DACL del objeto de AD
-        Dim ace As Object = Nothing 'Paso 3: Obtener elementos ACE de la lista con un "For"
+        Dim DACL As Object 'Obtener la lista DACL del objeto de AD
+        Dim ace As Object = Nothing 'Obtener elementos ACE de la lista con un "For"
         Dim ntSD As Object = Nothing 'Ace Security Descriptor, contiene la lista DACL
-        Dim accessMask As Object = Nothing 'Paso 5: Comprobar el campo "accestype" según el tipo de permiso 
+        Dim accessMask As Object = Nothing 'Comprobar el campo "accestype" según el tipo de permiso 
         Dim Permission_List As New List(Of String)
         ' "vacio" means the permission has no object type. Only the extended-right permissions
         ' replace it with a GUID.
@@ -71,8 +71,8 @@ Partial Public Class MailClass
             Return AcePermision
         End If
 
-        DACL = ntSD.DiscretionaryAcl 'Paso 3: Obtener el array (DACL)
-        ace = CreateObject("AccessControlEntry") 'Paso 4: Iterar
+        DACL = ntSD.DiscretionaryAcl 'Obtener el array (DACL)
+        ace = CreateObject("AccessControlEntry") 'Iterar
         Dim trustee As String = GetTrustee(User)
         For Each ace In DACL
             ' The trustee must equal exactly the string returned by GetTrustee.

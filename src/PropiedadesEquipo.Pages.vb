@@ -74,7 +74,7 @@ Partial Public Class PropiedadesEquipo
 
                 With PermisListView
                     For n = 0 To 19
-                        'PASO1: Encontrado
+                        'Encontrado
                         .Items.Add(permisos(n))
                         .Items(n).UseItemStyleForSubItems = False
                         ' Chr(254) marks a set box and Chr(168) an empty one, drawn with the
@@ -117,7 +117,7 @@ Partial Public Class PropiedadesEquipo
                             Else
                                 todos(n).deny = False
                             End If
-                            'PASO2: Pintado
+                            'Pintado
                         Catch ex As Exception
                             MsgBox("Error al asignar el permiso" & PermisListView.Items(n).SubItems(0).Text & "para el equipo" & Equipo & " a " & UsersGroupsListView.Items(i).Text & ex.Message)
                             error_cadena = error_cadena & vbCrLf & "Error: al asignar permisos para el equipo a " & UsersGroupsListView.Items(i).Text & ex.Message
