@@ -200,16 +200,16 @@ Partial Public Class MailClass
             ADEntry.Password = Settings.adminPassword
             ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
-            Dim newUnauthList As New List(Of String)
+            Dim newAuthList As New List(Of String)
             For Each user As String In ADEntry.Properties("authOrig")
-                newUnauthList.Add(user)
+                newAuthList.Add(user)
             Next
 
             ' The account name is resolved to its distinguished name before being stored in
             ' authOrig.
-            newUnauthList.Add(ADEntry2.Properties("distinguishedName").Value.ToString())
+            newAuthList.Add(ADEntry2.Properties("distinguishedName").Value.ToString())
 
-            ADEntry.Properties("authOrig").Value = newUnauthList.ToArray()
+            ADEntry.Properties("authOrig").Value = newAuthList.ToArray()
 
             Try
 
@@ -385,9 +385,9 @@ Partial Public Class MailClass
             ADEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim userExists As Boolean = False
-            Dim newUnauthList As New List(Of String)
+            Dim newDelegates As New List(Of String)
             For Each user As String In ADEntry.Properties("publicDelegates")
-                newUnauthList.Add(user)
+                newDelegates.Add(user)
                 ' This exact, case-sensitive comparison keeps the same delegate from being
                 ' appended twice.
                 If user = userDN2 Then
@@ -396,11 +396,11 @@ Partial Public Class MailClass
             Next
 
             If Not userExists Then
-                newUnauthList.Add(userDN2)
+                newDelegates.Add(userDN2)
             End If
 
             ' The full list, old delegates plus the new one, replaces the attribute in one write.
-            ADEntry.Properties("publicDelegates").Value = newUnauthList.ToArray()
+            ADEntry.Properties("publicDelegates").Value = newDelegates.ToArray()
 
             Try
 
@@ -460,7 +460,7 @@ Partial Public Class MailClass
 
             ' With an empty lNewList every current delegate is kept and the property is written
             ' back unchanged.
-            Dim newUnauthList As New List(Of String)
+            Dim newDelegates As New List(Of String)
             For Each user As String In ADEntry.Properties("publicDelegates")
                 ' The flag is reset for each delegate because it is shared across iterations; a
                 ' delegate is kept only if it matches none of the listed users.
@@ -478,7 +478,7 @@ Partial Public Class MailClass
                 Next
 
                 If userExists Then
-                    newUnauthList.Add(user)
+                    newDelegates.Add(user)
                 End If
 
 
@@ -486,7 +486,7 @@ Partial Public Class MailClass
 
 
             ADEntry.Properties("publicDelegates").Value = vbNull
-            ADEntry.Properties("publicDelegates").Value = newUnauthList.ToArray()
+            ADEntry.Properties("publicDelegates").Value = newDelegates.ToArray()
 
             Try
 

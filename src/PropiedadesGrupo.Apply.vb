@@ -438,14 +438,14 @@ Partial Public Class PropiedadesGrupo
                 ' is never passed to RemoveMemberOfGroup.
                 Dim PrimaryGid As String = groupClass.GetGroupPropertyRefresh(Me.Grupo, "primaryGroupID")
                 Dim user_group As String = If(PrimaryGid = "", "", UserClass.GetPrimaryGroup(PrimaryGid, Me.Grupo))
-                Dim List As List(Of String) = groupClass.GetGroupGroups(Me.Grupo)
+                Dim gruposPadre As List(Of String) = groupClass.GetGroupGroups(Me.Grupo)
                 ' This Try wraps the whole loop, so the first failed removal skips all the
                 ' remaining removals. The insert loop below runs in any case.
                 Try
-                    If List.Count > 0 Then
-                        For i = 0 To List.Count - 1
-                            If List.Item(i) <> user_group Then
-                                groupClass.RemoveMemberOfGroup(Me.Grupo, List.Item(i))
+                    If gruposPadre.Count > 0 Then
+                        For i = 0 To gruposPadre.Count - 1
+                            If gruposPadre.Item(i) <> user_group Then
+                                groupClass.RemoveMemberOfGroup(Me.Grupo, gruposPadre.Item(i))
                             End If
                         Next
                     End If

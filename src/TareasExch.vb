@@ -391,31 +391,31 @@ Public Class TareasExch
         LegacyExchangeDN = UserClass.GetUserProperty(Usuario, "legacyExchangeDN")
 
         Dim homebd_values As String()
-        Dim DN_values As String
-        Dim ou As String
+        Dim almacenActual As String
+        Dim grupoAlmacenamiento As String
         Dim serverActual As String
         If Not homeMDB = "" Then
-            ' homeMDB is a distinguished name. The first RDN is the store, the second is what goes
-            ' into ou, and the server is the RDN just before "CN=Servers". For example,
+            ' homeMDB is a distinguished name. The first RDN is the store, the second is the storage
+            ' group, and the server is the RDN just before "CN=Servers". For example,
             ' "CN=Store1,CN=SG1,CN=InformationStore,CN=SRV01,CN=Servers,..." shows as
             ' "SRV01/SG1/Store1". If there is no "CN=Servers" part, serverActual stays Nothing.
             homebd_values = homeMDB.Split(",")
-            DN_values = homebd_values(0).Replace("CN=", "")
-            ou = homebd_values(1).Replace("CN=", "")
+            almacenActual = homebd_values(0).Replace("CN=", "")
+            grupoAlmacenamiento = homebd_values(1).Replace("CN=", "")
             For i = 2 To homebd_values.Length - 1
                 If homebd_values(i) = "CN=Servers" Then
                     serverActual = homebd_values(i - 1).Replace("CN=", "")
                 End If
             Next
-            ActualMailboxTextBox.Text = serverActual & "/" & ou & "/" & DN_values
+            ActualMailboxTextBox.Text = serverActual & "/" & grupoAlmacenamiento & "/" & almacenActual
             Dim ServerList As New List(Of String)
             Dim data As String()
-            Dim DominioN As String
+            Dim grupoAdministrativo As String
             ' Split("/") gives the text before the first slash in data(0). data(2), the
             ' administrative group with "ou=" removed, is what selects the servers listed.
             data = LegacyExchangeDN.Split("/")
-            DominioN = data(2).Replace("ou=", "")
-            ServerList = CargarServidoresExchMove(DominioN)
+            grupoAdministrativo = data(2).Replace("ou=", "")
+            ServerList = CargarServidoresExchMove(grupoAdministrativo)
 
             ServerMComboBox.Items.Clear()
             For i = 0 To ServerList.Count - 1
