@@ -21,9 +21,8 @@ Partial Public Class GenericClass
             ' when it looks up the new account afterwards.
             equipo.Properties("SAMAccountName").Value = Name + "$"
 
-            ' Only these three error types are shown to the user. Any other failure, including a
-            ' unit that is not found, goes to the outer handler, which writes only to the console,
-            ' so the caller gets no signal either way.
+            ' Only these three error types get their own message. Any other failure, including a
+            ' unit that is not found, goes to the outer handler, which shows its message.
             Try
                 equipo.CommitChanges()
             Catch ex As UnauthorizedAccessException
@@ -34,7 +33,7 @@ Partial Public Class GenericClass
                 MsgBox("Error al crear un nuevo equipo, uno o varios de los argumetos es nulo " + ex.Message)
             End Try
         Catch ex As Exception
-            Console.WriteLine(ex)
+            MsgBox("Error al crear un nuevo equipo " + ex.Message)
         End Try
     End Sub
 

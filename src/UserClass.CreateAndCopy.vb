@@ -96,7 +96,7 @@ Partial Public Class UserClass
             End If
 
         Catch ex As Exception
-            Console.WriteLine(ex)
+            MsgBox("Error al crear el usuario " + ex.Message)
         End Try
 
     End Sub
@@ -113,7 +113,16 @@ Partial Public Class UserClass
             MsgBox("No se puede copiar el usuario porque su nombre de Login no puede pasar de once caracteres")
 
         ElseIf (Not UserExists("Copia de " + Usuario)) Then
-            CreateAdAccount2("Copia de " + Usuario, "123456", "Copia de " + Usuario, OU_AC, "Copia de " + GetUserProperty(Usuario, "cn"))
+            ' Each copy gets a random password of its own, to be set with Cambiar contraseña before
+            ' its first logon.
+            Dim clave(17) As Byte
+            Security.Cryptography.RandomNumberGenerator.Create().GetBytes(clave)
+            CreateAdAccount2("Copia de " + Usuario, "Aa1." + Convert.ToBase64String(clave), "Copia de " + Usuario, OU_AC, "Copia de " + GetUserProperty(Usuario, "cn"))
+            If Not UserExists("Copia de " + Usuario) Then
+                change += vbNewLine + "Error: no se pudo crear el usuario Copia de " + Usuario
+                GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", change, False, MessageBoxIcon.Information)
+                Exit Sub
+            End If
 
             Try
                 SetUserProperty("Copia de " + Usuario, "DisplayName", "Copia de" + GetUserProperty(Usuario, "DisplayName"))

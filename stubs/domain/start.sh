@@ -33,8 +33,6 @@ if [ ! -f "$CONF" ]; then
     --dns-backend=NONE --adminpass=Admin.Pass1 --targetdir="$RUN" --host-name=dc1 --option="netbios name=DC1" \
     --option="interfaces=lo" --option="bind interfaces only=yes" --configfile=/dev/null >"$RUN/provision.log" 2>&1 \
     || { cat "$RUN/provision.log"; rm -f "$RUN/etc/smb.conf"; exit 1; }
-  # The password policy AdminTool assumes: its copied users get the password 123456 (UserClass.CopyUser).
-  samba-tool domain passwordsettings set --complexity=off --min-pwd-length=6 -H "$RUN/private/sam.ldb" -s "$CONF" >>"$RUN/provision.log"
   sed -i '/^\s*server services\s*=/d; s/^\[global\]$/[global]\n\tldap server require strong auth = no\n\tdsdb:schema update allowed = true\n\tserver services = ldap, rpc, kdc, cldap/' "$CONF"
 fi
 
