@@ -19,14 +19,14 @@ Public Class EliminarAviso
         salida = salida & vbCrLf & "Eliminar: " & Nlogin & " tipo: " & tipo
         salida = salida & vbCrLf & "Eliminar..."
         Try
-            ' Only PERSON objects with a non-empty homeMDB lose their mailbox, and this happens
-            ' before the directory removal.
-            If tipo = "PERSON" Then
-                If UserClass.GetUserProperty(Nlogin, "homeMDB") <> "" Then
-                    MailClass.DeleteMailbox(Nlogin)
-                End If
-            End If
             Try
+                ' Only PERSON objects with a non-empty homeMDB lose their mailbox, and this happens
+                ' before the directory removal. A failure here is reported and removes nothing.
+                If tipo = "PERSON" Then
+                    If UserClass.GetUserProperty(Nlogin, "homeMDB") <> "" Then
+                        MailClass.DeleteMailbox(Nlogin)
+                    End If
+                End If
                 GenericClass.RemoveFromOU(Nlogin, OU)
                 salida = salida & vbCrLf & "Se ha eliminado"
             Catch ex As Exception When Nlogin = ""
