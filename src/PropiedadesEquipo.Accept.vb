@@ -42,7 +42,7 @@ Partial Public Class PropiedadesEquipo
 
                             Try
                                 GenericClass.Rename(Equipo, NameTextBox.Text, "computer")
-                            Catch ex As Exception When DescriptionTextBox.Text = ""
+                            Catch ex As Exception
                                 MsgBox("Error al asignar el nombre al equipo" & ex.Message)
                                 msg &= vbCrLf & "Error: al asignar el nombre al equipo" & ex.Message
                                 resulterror = True
@@ -55,13 +55,15 @@ Partial Public Class PropiedadesEquipo
                                 SecurityPanel.Visible = False
                             End Try
 
+                            Dim samCambiado As Boolean = False
                             Try
                                 ' A computer's sAMAccountName is its name followed by "$", so
                                 ' "PC01" is stored as "PC01$". At this point Equipo still
                                 ' holds the old name, because it is only updated after both
                                 ' writes.
                                 GenericClass.SetComputerProperty(Equipo, "sAMAccountName", NameTextBox.Text & "$")
-                            Catch ex As Exception When DescriptionTextBox.Text = ""
+                                samCambiado = True
+                            Catch ex As Exception
                                 MsgBox("Error al asignar el nombre de Login al equipo" & ex.Message)
                                 msg &= vbCrLf & "Error: al asignar el nombre de Login al equipo " & ex.Message
                                 resulterror = True
@@ -77,10 +79,10 @@ Partial Public Class PropiedadesEquipo
                             Namechanged = False
                             NameLabel.Text = NameTextBox.Text
                             ' Later steps address the account by its new sAMAccountName, so
-                            ' Equipo takes the new name plus "$". Renaming to "PC01" gives
-                            ' "PC01$". The DN is read again because the rename changes it, and
-                            ' the permission calls below use ComputerDN.
-                            Equipo = NameTextBox.Text & "$"
+                            ' Equipo takes the new name plus "$" once it was written. Renaming to
+                            ' "PC01" gives "PC01$". The DN is read again because the rename
+                            ' changes it, and the permission calls below use ComputerDN.
+                            If samCambiado Then Equipo = NameTextBox.Text & "$"
                             ComputerDN = GenericClass.GetComputerProperty(Equipo, "distinguishedName")
                         Else
                             'Alguno de los valores introducidos no tiene el patrón adecuado

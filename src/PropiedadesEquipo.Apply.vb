@@ -32,7 +32,7 @@ Partial Public Class PropiedadesEquipo
                             consol += vbCrLf & "nombre:" & NameTextBox.Text
                             Try
                                 GenericClass.Rename(Equipo, NameTextBox.Text, "computer")
-                            Catch ex As Exception When DescriptionTextBox.Text = ""
+                            Catch ex As Exception
                                 MsgBox("Error al asignar el nombre al equipo" & ex.Message)
                                 consol += vbCrLf & "Error: al asignar el nombre al equipo" & ex.Message
                                 errorAlguno = True
@@ -47,13 +47,15 @@ Partial Public Class PropiedadesEquipo
                                 ObjectPanel.Visible = False
                                 SecurityPanel.Visible = False
                             End Try
+                            Dim samCambiado As Boolean = False
                             Try
                                 ' A computer account's logon name is its name plus a trailing "$".
                                 ' For example, the name PC01 gives the sAMAccountName PC01$.
                                 ' Rename changes the object's name but not this attribute, so both
                                 ' calls are needed.
                                 GenericClass.SetComputerProperty(Equipo, "sAMAccountName", NameTextBox.Text & "$")
-                            Catch ex As Exception When DescriptionTextBox.Text = ""
+                                samCambiado = True
+                            Catch ex As Exception
                                 MsgBox("Error al asignar el nombre de Login al equipo" & ex.Message)
                                 consol += vbCrLf & "Error: al asignar el nombre de Login al equipo " & ex.Message
                                 errorAlguno = True
@@ -69,8 +71,9 @@ Partial Public Class PropiedadesEquipo
                             NameLabel.Text = NameTextBox.Text
                             ' From here on Equipo holds the new logon name, with its "$", and the
                             ' later sections look the account up by it. It must be set after the
-                            ' two directory writes above and before those sections run.
-                            Equipo = NameTextBox.Text & "$"
+                            ' two directory writes above, only when the logon name was written,
+                            ' and before those sections run.
+                            If samCambiado Then Equipo = NameTextBox.Text & "$"
                             ' Renaming changes the relative name and therefore the
                             ' distinguishedName. The ACE calls below use path, so it must be
                             ' refreshed here.

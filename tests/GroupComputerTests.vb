@@ -351,6 +351,12 @@ Public Class GroupComputerTests
                 Assert.Equal({"El equipo debe tener algún nombre", Tomado, Tomado, Tomado, "El nombre no tiene el formato adecuado"}, u.Mensajes)
                 Assert.Equal({Dn("t8-pc")}, Valores("t8-pc$", "distinguishedName"))
                 Assert.Equal({"CN=PC01,OU=Equipos," & Raiz}, Valores("PC01$", "distinguishedName"))
+                Ldif("dn: CN=t8-u," & Ou & "|objectClass: user|sAMAccountName: t8-pcd$")
+                p.NameTextBox.Text = "t8-pcd"
+                p.DescriptionTextBox.Text = "sin login nuevo"
+                Usuario.Pulsar(p, "ApplyButton")
+                Assert.StartsWith("Error al asignar el nombre de Login al equipo", u.Mensajes.Last())
+                Assert.Equal({"sin login nuevo"}, Valores("t8-pc$", "description"))
             Finally
                 Cerrar()
             End Try
