@@ -1076,7 +1076,7 @@ Partial Public Class UserProperties
 
                     ' The drive from HConnComboBox1 is prepended only for the format check.
                     ' homeDirectory itself receives the TextBox3 text alone.
-                    If AddressCheck(Me.HConnComboBox1.SelectedItem.ToString & Me.TextBox3.Text, "shared") Then
+                    If AddressCheck(Me.HConnComboBox1.Text & Me.TextBox3.Text, "shared") Then
 
                         Logstring &= vbCrLf & "Cambio en la dirección del directorio home" & Me.TextBox3.Text
                         Try
@@ -1121,9 +1121,9 @@ Partial Public Class UserProperties
 
 
                         Try
-                            ' With no drive chosen, homeDirectory has already been written but
-                            ' homeDrive is left unchanged. error_b keeps the form open so the
-                            ' user can pick one.
+                            ' An empty drive already fails the format check above, before
+                            ' homeDirectory is written. error_b keeps the form open so the user
+                            ' can pick one.
                             If Me.HConnComboBox1.Text = "" Then
                                 MsgBox("Elija la unidad que conectar")
                                 error_b = True
@@ -2535,10 +2535,10 @@ hola:
                 Logstring &= vbCrLf & "Cambios en la seguridad"
                 Dim perm As Boolean = False
                 Dim permlist As IList(Of String) = MailClass.GetDaclNamesNT(Usuario)
-                perm = False
                 Dim change As Boolean() = {False, False}
                 For i As Integer = 0 To Me.TodosPermisos.Count - 1
                     Dim j As Integer = 0
+                    perm = False
                     For i2 As Integer = 0 To permlist.Count - 1
 
                         If Me.TodosPermisos(i).usuario = permlist(i2) Then

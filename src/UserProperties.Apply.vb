@@ -859,7 +859,7 @@ Partial Public Class UserProperties
                     ' The connected form is validated as drive plus path combined. homeDirectory,
                     ' however, receives only TextBox3's text, and the drive goes separately into
                     ' homeDrive.
-                    If AddressCheck(HConnComboBox1.SelectedItem.ToString + TextBox3.Text, "shared") = True Then
+                    If AddressCheck(HConnComboBox1.Text + TextBox3.Text, "shared") = True Then
                         logText = logText & vbNewLine & "Cambio en la dirección del directorio home" & TextBox3.Text
                         Try
                             UserClass.SetUserProperty(Usuario, "homeDirectory", TextBox3.Text)
@@ -895,8 +895,8 @@ Partial Public Class UserProperties
                             SecurityPanel.Visible = False
                         End Try
                         Try
-                            ' When no drive is chosen, homeDrive is not written, but homeDirectory
-                            ' has already been written above.
+                            ' An empty drive already fails the format check above, before
+                            ' homeDirectory is written.
                             If HConnComboBox1.Text = "" Then
                                 MsgBox("Elija la unidad que conectar")
                                 huboError = True
@@ -2022,11 +2022,11 @@ Partial Public Class UserProperties
                 Dim UsersPermission As IList(Of String)
                 UsersPermission = MailClass.GetDaclNamesNT(Usuario)
                 Dim isName As Boolean
-                isName = False
                 Dim permisosactuales(1) As Boolean
                 For i = 0 To TodosPermisos.Count - 1
                     Dim z As Integer
                     z = 0
+                    isName = False
                     For j = 0 To UsersPermission.Count - 1
                         If TodosPermisos(i).usuario = UsersPermission(j) Then
                             isName = True
@@ -2136,8 +2136,7 @@ Partial Public Class UserProperties
                         permisoGuardado.modificado = False
                         permisoGuardado.usuario = TodosPermisos(i).usuario
                         permisoGuardado.perms = TodosPermisos(i).perms
-                        TodosPermisos.RemoveAt(i)
-                        TodosPermisos.Add(permisoGuardado)
+                        TodosPermisos(i) = permisoGuardado
 
                     End If
                 Next

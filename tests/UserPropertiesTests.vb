@@ -227,6 +227,7 @@ Public Class UserPropertiesTests
     Public Sub SecurityListsTheHoldersAndAplicarAddsChangesAndRemovesOne()
         Crear("u6")
         Grupo("t7-G6")
+        Grupo("t7-G7")
         Using u As New Usuario()
             Try
                 Dim p = Abrir("u6", "SecurityToolStripButton")
@@ -235,14 +236,23 @@ Public Class UserPropertiesTests
                 Assert.Contains("Domain Admins", titulares.Select(Function(i) i.Text))
                 p.RemovePButton.PerformClick()
                 Elegir(u, p.AddPButton, "t7-G6")
+                Elegir(u, p.AddPButton, "t7-G7")
                 Usuario.Pulsar(p, "ApplyButton")
                 Assert.True(Permiso("t7-u6", "t7-G6", 0, &H20014))
                 Elegir(u, p.AddPButton, "t7-G6")
-                p.PermisListView.FocusedItem = p.PermisListView.Items(2)
                 Dim denegar = p.PermisListView.Columns(0).Width + p.PermisListView.Columns(1).Width + 5
-                GetType(UserProperties).GetMethod("PermisListView_MouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(p, {p.PermisListView, New MouseEventArgs(MouseButtons.Left, 1, denegar, 5, 0)})
+                Const Privado = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                For Each g In {"t7-G6", "t7-G7"}
+                    p.UsersGroupsListView.SelectedItems.Clear()
+                    titulares.First(Function(i) i.Text = g).Selected = True
+                    GetType(UserProperties).GetMethod("UsersGroupsListView_Click", Privado).Invoke(p, {p.UsersGroupsListView, EventArgs.Empty})
+                    p.PermisListView.FocusedItem = p.PermisListView.Items(2)
+                    GetType(UserProperties).GetMethod("PermisListView_MouseUp", Privado).Invoke(p, {p.PermisListView, New MouseEventArgs(MouseButtons.Left, 1, denegar, 5, 0)})
+                Next
                 Usuario.Pulsar(p, "ApplyButton")
                 Assert.True(Permiso("t7-u6", "t7-G6", 1, &H28))
+                Assert.True(Permiso("t7-u6", "t7-G7", 1, &H28))
+                p.UsersGroupsListView.SelectedItems.Clear()
                 titulares.First(Function(i) i.Text = "t7-G6").Selected = True
                 p.RemovePButton.PerformClick()
                 Usuario.Pulsar(p, "ApplyButton")
@@ -325,6 +335,11 @@ Public Class UserPropertiesTests
             Try
                 Dim p = Abrir("r4", "ProfileToolStripButton")
                 Dim antes = Log().Length
+                p.HConnectRadioButton.Checked = True
+                p.TextBox3.Text = "\\FS01\t7NoExiste"
+                Usuario.Pulsar(p, "ApplyButton")
+                Assert.Equal({"La dirección de la Home no se ha asignado porque no tiene el formato adecuado"}, u.Mensajes)
+                u.Mensajes.Clear()
                 p.DirpefilTextBox.Text = "\\FS01\Perfiles"
                 p.HConnectRadioButton.Checked = True
                 p.HConnComboBox1.SelectedItem = "H:"
