@@ -795,13 +795,13 @@ Public Class SeguridadCarpeta
             'AÑADIMOS LOS NUEVOS
             If usersadd Then
                 log = log & vbCrLf & "Añadir permisos a:"
-                ' An account not returned here is treated as new, and all its set rights are
-                ' added.
+                ' An account not returned here (by its name after any "DOMAIN\" prefix, as the
+                ' list shows it) is treated as new, and all its set rights are added.
                 Dim usersenlaces As IList(Of String) = WMIClass.getElementsP(carpeta)
                 For i = 0 To UsersListView.Items.Count - 1
                     Dim existe As Boolean = False
                     For k = 0 To usersenlaces.Count - 1
-                        If usersenlaces(k) = UsersListView.Items(i).Text Then
+                        If usersenlaces(k).Split("\").Last() = UsersListView.Items(i).Text Then
                             existe = True
                         End If
                     Next
@@ -841,10 +841,10 @@ Public Class SeguridadCarpeta
                 log = log & vbCrLf & "Modificar permisos:"
                 ' The list is read again so that accounts just added count as existing.
                 Dim usersenlaces As IList(Of String) = WMIClass.getElementsP(carpeta)
-                Dim existe As Boolean = False
                 For i = 0 To UsersListView.Items.Count - 1
+                    Dim existe As Boolean = False
                     For k = 0 To usersenlaces.Count - 1
-                        If usersenlaces(k) = UsersListView.Items(i).Text Then
+                        If usersenlaces(k).Split("\").Last() = UsersListView.Items(i).Text Then
                             existe = True
                         End If
                     Next
@@ -956,7 +956,7 @@ Public Class SeguridadCarpeta
                 For i = 0 To UsersListView.Items.Count - 1
                     Dim existe As Boolean = False
                     For k = 0 To usersenlaces.Count - 1
-                        If usersenlaces(k) = UsersListView.Items(i).Text Then
+                        If usersenlaces(k).Split("\").Last() = UsersListView.Items(i).Text Then
                             existe = True
                         End If
                     Next
@@ -993,10 +993,10 @@ Public Class SeguridadCarpeta
             If permisChange Then
                 log = log & vbCrLf & "Modificar permisos:"
                 Dim usersenlaces As IList(Of String) = WMIClass.getElementsP(carpeta)
-                Dim existe As Boolean = False
                 For i = 0 To UsersListView.Items.Count - 1
+                    Dim existe As Boolean = False
                     For k = 0 To usersenlaces.Count - 1
-                        If usersenlaces(k) = UsersListView.Items(i).Text Then
+                        If usersenlaces(k).Split("\").Last() = UsersListView.Items(i).Text Then
                             existe = True
                         End If
                     Next
