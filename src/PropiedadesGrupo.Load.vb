@@ -1008,90 +1008,91 @@ Partial Public Class PropiedadesGrupo
                 ReDim bOWCheck(I)
             Next I
         End With
-        ' J stays 0, so only the first entry of UsersGroupsListView is read. Because of the
-        ' ascending sort set earlier, that is the alphabetically first principal name, not the
-        ' first one GetDaclNamesNT returned.
-        J = 0
-        Dim fallo As Boolean = False
-        For I = 0 To 9
-            Try
-                Dim temp As Boolean()
-                ' The row's display text from Permisos is passed as the permission argument.
-                ' Renaming or reordering an entry in Permisos changes what is requested for that
-                ' row. temp(0) to temp(3) are read as allow, deny, fijoA and fijoD.
-                temp = MailClass.GetAcePermissionNT(UsersGroupsListView.Items(J).Text, grupoDN, PermisListView.Items(I).SubItems(0).Text)
-                DACE(I).fijoA = temp(2)
-                DACE(I).fijoD = temp(3)
-                If temp(0) Then
-                    DACE(I).allow = True
-                Else
-                    DACE(I).allow = False
-                End If
-                If temp(1) Then
-                    DACE(I).deny = True
-                Else
-                    DACE(I).deny = False
-                End If
-            Catch ex As Exception
-                fallo = True
-                MsgBox("Error al obtener el permiso " + PermisListView.Items(I).SubItems(0).Text + "sobre el grupo" + grupoDN + "concedido a " + UsersGroupsListView.Items(J).Text + ex.Message)
-                LogCadena = LogCadena + vbCrLf + "Error al obtener el permiso " + PermisListView.Items(I).SubItems(0).Text + "sobre el grupo" + grupoDN + "concedido a " + UsersGroupsListView.Items(J).Text + ex.Message
-                err = True
-                GeneralPanel.Visible = False
-                SecurityPanel.Dock = DockStyle.Fill
-                MembersPanel.Visible = False
-                MemberOfPanel.Visible = False
-                ExchGeneralPanel.Visible = False
-                EchMailPanel.Visible = False
-                ExchAdvFeaturesPanel.Visible = False
-                ManagedByPanel.Visible = False
-                ObjectPanel.Visible = False
-                SecurityPanel.Visible = True
-            End Try
-        Next I
-        PERM.perms = DACE
-        PERM.modificado = False
-        PERM.fallido = fallo
-        ' Only the principal at index J = 0 is evaluated, and this line has no Try around it. If
-        ' UsersGroupsListView has no entries, each pass of the loop above fails, and then this
-        ' line throws out of the Load handler.
-        PERM.usuario = UsersGroupsListView.Items(J).Text
-        TodosPermisos.Add(PERM)
-        UGNameLabel.Text = TodosPermisos(0).usuario
-        For I = 0 To 9
-            If TodosPermisos(0).perms(I).allow = True Then
-                With PermisListView
-                    .Items(I).SubItems(1).Text = Chr(254)
-                    ' A set flag is drawn in DarkGray when fijoA is true and in black otherwise.
-                    ' Unset marks are always black.
-                    If TodosPermisos(0).perms(I).fijoA Then
-                        .Items(I).SubItems(1).ForeColor = Color.DarkGray
+        If UsersGroupsListView.Items.Count > 0 Then
+            ' J stays 0, so only the first entry of UsersGroupsListView is read. Because of the
+            ' ascending sort set earlier, that is the alphabetically first principal name, not the
+            ' first one GetDaclNamesNT returned.
+            J = 0
+            Dim fallo As Boolean = False
+            For I = 0 To 9
+                Try
+                    Dim temp As Boolean()
+                    ' The row's display text from Permisos is passed as the permission argument.
+                    ' Renaming or reordering an entry in Permisos changes what is requested for that
+                    ' row. temp(0) to temp(3) are read as allow, deny, fijoA and fijoD.
+                    temp = MailClass.GetAcePermissionNT(UsersGroupsListView.Items(J).Text, grupoDN, PermisListView.Items(I).SubItems(0).Text)
+                    DACE(I).fijoA = temp(2)
+                    DACE(I).fijoD = temp(3)
+                    If temp(0) Then
+                        DACE(I).allow = True
                     Else
+                        DACE(I).allow = False
+                    End If
+                    If temp(1) Then
+                        DACE(I).deny = True
+                    Else
+                        DACE(I).deny = False
+                    End If
+                Catch ex As Exception
+                    fallo = True
+                    MsgBox("Error al obtener el permiso " + PermisListView.Items(I).SubItems(0).Text + "sobre el grupo" + grupoDN + "concedido a " + UsersGroupsListView.Items(J).Text + ex.Message)
+                    LogCadena = LogCadena + vbCrLf + "Error al obtener el permiso " + PermisListView.Items(I).SubItems(0).Text + "sobre el grupo" + grupoDN + "concedido a " + UsersGroupsListView.Items(J).Text + ex.Message
+                    err = True
+                    GeneralPanel.Visible = False
+                    SecurityPanel.Dock = DockStyle.Fill
+                    MembersPanel.Visible = False
+                    MemberOfPanel.Visible = False
+                    ExchGeneralPanel.Visible = False
+                    EchMailPanel.Visible = False
+                    ExchAdvFeaturesPanel.Visible = False
+                    ManagedByPanel.Visible = False
+                    ObjectPanel.Visible = False
+                    SecurityPanel.Visible = True
+                End Try
+            Next I
+            PERM.perms = DACE
+            PERM.modificado = False
+            PERM.fallido = fallo
+            ' Only the principal at index J = 0 is evaluated. With no entries in
+            ' UsersGroupsListView, none of this runs.
+            PERM.usuario = UsersGroupsListView.Items(J).Text
+            TodosPermisos.Add(PERM)
+            UGNameLabel.Text = TodosPermisos(0).usuario
+            For I = 0 To 9
+                If TodosPermisos(0).perms(I).allow = True Then
+                    With PermisListView
+                        .Items(I).SubItems(1).Text = Chr(254)
+                        ' A set flag is drawn in DarkGray when fijoA is true and in black otherwise.
+                        ' Unset marks are always black.
+                        If TodosPermisos(0).perms(I).fijoA Then
+                            .Items(I).SubItems(1).ForeColor = Color.DarkGray
+                        Else
+                            .Items(I).SubItems(1).ForeColor = Color.Black
+                        End If
+                    End With
+                Else
+                    With PermisListView
+                        .Items(I).SubItems(1).Text = Chr(168)
                         .Items(I).SubItems(1).ForeColor = Color.Black
-                    End If
-                End With
-            Else
-                With PermisListView
-                    .Items(I).SubItems(1).Text = Chr(168)
-                    .Items(I).SubItems(1).ForeColor = Color.Black
-                End With
-            End If
-            If TodosPermisos(0).perms(I).deny = True Then
-                With PermisListView
-                    .Items(I).SubItems(2).Text = Chr(254)
-                    If TodosPermisos(0).perms(I).fijoD Then
-                        .Items(I).SubItems(2).ForeColor = Color.DarkGray
-                    Else
+                    End With
+                End If
+                If TodosPermisos(0).perms(I).deny = True Then
+                    With PermisListView
+                        .Items(I).SubItems(2).Text = Chr(254)
+                        If TodosPermisos(0).perms(I).fijoD Then
+                            .Items(I).SubItems(2).ForeColor = Color.DarkGray
+                        Else
+                            .Items(I).SubItems(2).ForeColor = Color.Black
+                        End If
+                    End With
+                Else
+                    With PermisListView
+                        .Items(I).SubItems(2).Text = Chr(168)
                         .Items(I).SubItems(2).ForeColor = Color.Black
-                    End If
-                End With
-            Else
-                With PermisListView
-                    .Items(I).SubItems(2).Text = Chr(168)
-                    .Items(I).SubItems(2).ForeColor = Color.Black
-                End With
-            End If
-        Next I
+                    End With
+                End If
+            Next I
+        End If
         If err Then
             ' The accumulated text is written to the "Log" path under the application folder only
             ' when err was set.
