@@ -370,6 +370,7 @@ Partial Public Class UserClass
         Dim Results As SearchResultCollection
         'Get the search results
         Results = Searcher.FindAll
+        If Results.Count = 0 Then Return False
         Dim ADuser As DirectoryEntry
 
         ADuser = New DirectoryEntry(Results.Item(0).Path)

@@ -149,8 +149,9 @@ Partial Public Class UserClass
 
                     Dim tempArray As Object()
                     ' A multi-valued attribute comes back as an Object array. A single value comes
-                    ' back as the bare value and does not match this cast.
-                    tempArray = DirectCast(objDirectoryEntryUser.Properties(UserProperty).Value, Object())
+                    ' back as the bare value and is taken as a one-item array.
+                    Dim valor As Object = objDirectoryEntryUser.Properties(UserProperty).Value
+                    tempArray = If(TypeOf valor Is Object(), valor, New Object() {valor})
                     ' Only the last element is kept. For example, {"a", "b", "c"} gives "c".
                     ResultString = tempArray(tempArray.Length - 1).ToString()
                 Else
