@@ -277,7 +277,7 @@ Partial Public Class GenericClass
         searchEntry = New DirectoryEntry(configPath, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim ADSearcher As New DirectorySearcher(searchEntry)
-        ADSearcher.Filter = "((objectClass=msExchAdminGroup))"
+        ADSearcher.Filter = "(objectClass=msExchAdminGroup)"
         ADSearcher.SearchScope = SearchScope.Subtree
         searchGruposAdminCol = ADSearcher.FindAll()
         Try

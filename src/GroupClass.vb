@@ -1898,7 +1898,7 @@ Public Class groupClass
         If GroupName <> "Domain Users" Then
             ' Matches an object of any class by sAMAccountName. It must exist, because the first
             ' result is indexed without checking.
-            search.Filter = "((sAMAccountName=" & EscapeFilterValue(Name) & "))"
+            search.Filter = "(sAMAccountName=" & EscapeFilterValue(Name) & ")"
             Dim resultUsr As SearchResultCollection = search.FindAll
             Dim entryUsr As New DirectoryEntry(resultUsr(0).Path)
             search.Filter = "(&(objectClass=group) (cn=" & EscapeFilterValue(GroupName) & "))"
