@@ -245,7 +245,7 @@ Public Class NUsuario
                 End If
                 If ManagedByCheckBox.Checked Then
                     Try
-                        Call SetComputerProperty(NameTextBox.Text + "$", "objectGUID", GUIDTextBox.Text)
+                        GenericClass.SetComputerPropertyHex(NameTextBox.Text + "$", "netbootGUID", GUIDTextBox.Text)
                     Catch ex As Exception When NameTextBox.Text = ""
                         MsgBox("Error al asignar el GUID al equipo, el nombre del equipo no puede ser vacío " & ex.Message)
                         mensaje += vbCrLf & "Error: al asignar el GUID al equipo, el nombre del equipo no puede ser vacío " & ex.Message
