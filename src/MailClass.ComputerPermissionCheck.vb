@@ -12,7 +12,7 @@ Partial Public Class MailClass
     ''' <summary>
     ''' Reports the explicit rights User holds on the object at lgUser for the named Permission.
     ''' Slot 0 is set by allow entries (types 0 and 5) and slot 1 by deny entries (types 1 and 6).
-    ''' Slots 2 and 3 are set alongside them when the entry's flags equal 18. An unmatched
+    ''' Slots 2 and 3 are set alongside them when the entry is inherited (flag 16). An unmatched
     ''' Permission name returns four False values, unless an entry has the full 0xF01FF mask.
     ''' </summary>
     Public Shared Function GetAcePermissionComputerNT(ByVal User As String, ByVal lgUser As String, ByVal Permission As String) As Boolean()
@@ -136,12 +136,12 @@ Partial Public Class MailClass
                 If Ace.AccessMask = &HF01FF Then
                     If Ace.AceType = 0 Then
                         acePermis(0) = True
-                        If Ace.AceFlags = 18 Then
+                        If (Ace.AceFlags And 16) = 16 Then
                             acePermis(2) = True
                         End If
                     ElseIf Ace.AceType = 1 Then
                         acePermis(1) = True
-                        If Ace.AceFlags = 18 Then
+                        If (Ace.AceFlags And 16) = 16 Then
                             acePermis(3) = True
                         End If
                     End If
@@ -156,12 +156,12 @@ Partial Public Class MailClass
                             If Not perm = &HF01FF Then
                                 If Ace.AceType = 0 Then
                                     acePermis(0) = True
-                                    If Ace.AceFlags = 18 Then
+                                    If (Ace.AceFlags And 16) = 16 Then
                                         acePermis(2) = True
                                     End If
                                 ElseIf Ace.AceType = 1 Then
                                     acePermis(1) = True
-                                    If Ace.AceFlags = 18 Then
+                                    If (Ace.AceFlags And 16) = 16 Then
                                         acePermis(3) = True
                                     End If
                                 End If
@@ -173,23 +173,23 @@ Partial Public Class MailClass
                             ' requested.
                             If Ace.AceType = 0 Then
                                 acePermis(0) = True
-                                If Ace.AceFlags = 18 Then
+                                If (Ace.AceFlags And 16) = 16 Then
                                     acePermis(2) = True
                                 End If
                             ElseIf Ace.AceType = 1 Then
                                 acePermis(1) = True
-                                If Ace.AceFlags = 18 Then
+                                If (Ace.AceFlags And 16) = 16 Then
                                     acePermis(3) = True
                                 End If
 
                             ElseIf Ace.AceType = 5 And Ace.objectType = objectType Then
                                 acePermis(0) = True
-                                If Ace.AceFlags = 18 Then
+                                If (Ace.AceFlags And 16) = 16 Then
                                     acePermis(2) = True
                                 End If
                             ElseIf Ace.AceType = 6 And Ace.objectType = objectType Then
                                 acePermis(1) = True
-                                If Ace.AceFlags = 18 Then
+                                If (Ace.AceFlags And 16) = 16 Then
                                     acePermis(3) = True
                                 End If
                             End If

@@ -80,14 +80,14 @@ Partial Public Class MailClass
                 If ace.AccessMask = &HF01FF Then
                     If ace.AceType = 0 Then
                         AcePermision(0) = True
-                        ' &H12 marks an entry as inherited by a container. It moves the match into
-                        ' the inherited slots as well as the direct ones.
-                        If ace.AceFlags = &H12 Then
+                        ' The &H10 bit marks an inherited entry. It moves the match into the
+                        ' inherited slots as well as the direct ones.
+                        If (ace.AceFlags And &H10) = &H10 Then
                             AcePermision(2) = True
                         End If
                     ElseIf ace.AceType = 1 Then
                         AcePermision(1) = True
-                        If ace.AceFlags = &H12 Then
+                        If (ace.AceFlags And &H10) = &H10 Then
                             AcePermision(3) = True
                         End If
                     End If
@@ -100,12 +100,12 @@ Partial Public Class MailClass
                         If Not accessMask = &HF01FF Then
                             If ace.AceType = 0 Then
                                 AcePermision(0) = True
-                                If ace.AceFlags = &H12 Then
+                                If (ace.AceFlags And &H10) = &H10 Then
                                     AcePermision(2) = True
                                 End If
                             ElseIf ace.AceType = 1 Then
                                 AcePermision(1) = True
-                                If ace.AceFlags = &H12 Then
+                                If (ace.AceFlags And &H10) = &H10 Then
                                     AcePermision(3) = True
                                 End If
                             End If
@@ -113,22 +113,22 @@ Partial Public Class MailClass
                     Else
                         If ace.AceType = 0 Then
                             AcePermision(0) = True
-                            If ace.AceFlags = &H12 Then
+                            If (ace.AceFlags And &H10) = &H10 Then
                                 AcePermision(2) = True
                             End If
                         ElseIf ace.AceType = 1 Then
                             AcePermision(1) = True
-                            If ace.AceFlags = &H12 Then
+                            If (ace.AceFlags And &H10) = &H10 Then
                                 AcePermision(3) = True
                             End If
                         ElseIf ace.AceType = 5 And ace.objectType = objectType Then
                             AcePermision(0) = True
-                            If ace.AceFlags = &H12 Then
+                            If (ace.AceFlags And &H10) = &H10 Then
                                 AcePermision(2) = True
                             End If
                         ElseIf ace.AceType = 6 And ace.objectType = objectType Then
                             AcePermision(1) = True
-                            If ace.AceFlags = &H12 Then
+                            If (ace.AceFlags And &H10) = &H10 Then
                                 AcePermision(3) = True
                             End If
                         End If

@@ -114,7 +114,7 @@ Partial Public Class MailClass
 
     ''' <summary>
     ''' Returns four flags for User's rights on lgUser's mailbox. Index 0 means allowed, 1 means
-    ''' denied, 2 means allowed with AceFlags 18, and 3 means denied with AceFlags 18.
+    ''' denied, 2 means allowed by an inherited entry (AceFlags bit 16), and 3 means denied by one.
     ''' </summary>
     Public Shared Function GetAcePermission(ByVal User As String, ByVal lgUser As String, ByVal Permission As String) As Boolean()
         Dim DACL As Object
@@ -204,15 +204,15 @@ Partial Public Class MailClass
                         ' 131072 gives 131072, which is True.
                         If ACE.AccessMask And vAcceso_Total Then
                             nobjReturn(0) = True    '''permiso mailbox
-                            ' AceFlags 18 is 0x12, which is CONTAINER_INHERIT plus INHERITED.
-                            If ACE.AceFlags = 18 Then
+                            ' AceFlags bit 16 (0x10) is INHERITED.
+                            If (ACE.AceFlags And 16) = 16 Then
                                 nobjReturn(2) = True   ''obj perm mailbox
                             End If
                         End If
                     ElseIf ACE.AceType = 1 Then
                         If ACE.AccessMask And vAcceso_Total Then
                             nobjReturn(1) = True    '''permiso mailbox
-                            If ACE.AceFlags = 18 Then
+                            If (ACE.AceFlags And 16) = 16 Then
                                 nobjReturn(3) = True
                             End If
                         End If
@@ -222,7 +222,7 @@ Partial Public Class MailClass
 
                             If ACE.AccessMask And vAcceso_Total Then
                                 nobjReturn(0) = True    '''permiso mailbox
-                                If ACE.AceFlags = 18 Then
+                                If (ACE.AceFlags And 16) = 16 Then
                                     nobjReturn(2) = True   ''obj perm mailbox
                                 End If
                             End If
@@ -230,7 +230,7 @@ Partial Public Class MailClass
 
                             If ACE.AccessMask And vAcceso_Total Then
                                 nobjReturn(1) = True    '''permiso mailbox
-                                If ACE.AceFlags = 18 Then
+                                If (ACE.AceFlags And 16) = 16 Then
                                     nobjReturn(3) = True
                                 End If
                             End If

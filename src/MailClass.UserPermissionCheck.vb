@@ -148,15 +148,14 @@ Partial Public Class MailClass
                 If aceUser.AccessMask = 983551 Then
                     If aceUser.AceType = 0 Then
                         acePermis(0) = True
-                        ' Only flags of exactly 18 (inherited plus container-inherit) mark the
-                        ' entry as inherited. Other inherited flag combinations still set the
-                        ' allow or deny flag but not this one.
-                        If aceUser.AceFlags = 18 Then
+                        ' Any entry with the inherited flag (16) is marked as inherited, whatever
+                        ' its other flags.
+                        If (aceUser.AceFlags And 16) = 16 Then
                             acePermis(2) = True
                         End If
                     ElseIf aceUser.AceType = 1 Then
                         acePermis(1) = True
-                        If aceUser.AceFlags = 18 Then
+                        If (aceUser.AceFlags And 16) = 16 Then
                             acePermis(3) = True
 
                         End If
@@ -166,12 +165,12 @@ Partial Public Class MailClass
                         If Not permiso = 983551 Then
                             If aceUser.AceType = 0 Then
                                 acePermis(0) = True
-                                If aceUser.AceFlags = 18 Then
+                                If (aceUser.AceFlags And 16) = 16 Then
                                     acePermis(2) = True
                                 End If
                             ElseIf aceUser.AceType = 1 Then
                                 acePermis(1) = True
-                                If aceUser.AceFlags = 18 Then
+                                If (aceUser.AceFlags And 16) = 16 Then
                                     acePermis(3) = True
                                 End If
                             End If
@@ -182,22 +181,22 @@ Partial Public Class MailClass
                         ' count for the GUID-specific right whenever the bits overlap.
                         If aceUser.AceType = 0 Then
                             acePermis(0) = True
-                            If aceUser.AceFlags = 18 Then
+                            If (aceUser.AceFlags And 16) = 16 Then
                                 acePermis(2) = True
                             End If
                         ElseIf aceUser.AceType = 1 Then
                             acePermis(1) = True
-                            If aceUser.AceFlags = 18 Then
+                            If (aceUser.AceFlags And 16) = 16 Then
                                 acePermis(3) = True
                             End If
                         ElseIf aceUser.AceType = 5 And aceUser.objectType = guid Then
                             acePermis(0) = True
-                            If aceUser.AceFlags = 18 Then
+                            If (aceUser.AceFlags And 16) = 16 Then
                                 acePermis(2) = True
                             End If
                         ElseIf aceUser.AceType = 6 And aceUser.objectType = guid Then
                             acePermis(1) = True
-                            If aceUser.AceFlags = 18 Then
+                            If (aceUser.AceFlags And 16) = 16 Then
                                 acePermis(3) = True
                             End If
                         End If
