@@ -109,21 +109,25 @@ Partial Public Class GenericClass
         serverEntry.Password = adminPassword
         serverEntry.AuthenticationType = dmn.AuthenticationTypes.Secure Or dmn.AuthenticationTypes.Delegation
         Dim serverSearcher As New dmn.DirectorySearcher(serverEntry)
-        serverSearcher.Filter = "(&(canonicalName=" & EscapeLdapFilterValue(Name) & "))"
+        ' The directory computes canonicalName and cannot search on it, so the objects named as the
+        ' last part of Name are searched and the one whose canonicalName is Name is taken.
+        serverSearcher.Filter = "(name=" & EscapeLdapFilterValue(Name.Substring(Name.LastIndexOf("/") + 1)) & ")"
+        serverSearcher.PropertiesToLoad.Add("canonicalName")
         serverSearcher.SearchScope = dmn.SearchScope.Subtree
 
         Dim serverResults As dmn.SearchResultCollection = serverSearcher.FindAll()
-        Dim result As dmn.SearchResult
+        Dim result As dmn.SearchResult = Nothing
+        For Each r As dmn.SearchResult In serverResults
+            If r.Properties("canonicalName").Count > 0 AndAlso r.Properties("canonicalName")(0).ToString() = Name Then result = r
+        Next
         ' An empty string means no match. It is also returned when the object has no
         ' distinguishedName.
-        If serverResults.Count = 0 Then
+        If result Is Nothing Then
             serverResults.Dispose()
             Return ""
         End If
         Try
 
-            ' Only the first result is used.
-            result = serverResults(0)
             If result.GetDirectoryEntry().Properties("distinguishedName").Value IsNot Nothing Then
                 DN = result.GetDirectoryEntry.Properties("distinguishedName").Value.ToString()
             Else
