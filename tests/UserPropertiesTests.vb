@@ -228,6 +228,7 @@ Public Class UserPropertiesTests
         Crear("u6")
         Grupo("t7-G6")
         Grupo("t7-G7")
+        Grupo("t7-G8")
         Using u As New Usuario()
             Try
                 Dim p = Abrir("u6", "SecurityToolStripButton")
@@ -252,6 +253,13 @@ Public Class UserPropertiesTests
                 Usuario.Pulsar(p, "ApplyButton")
                 Assert.True(Permiso("t7-u6", "t7-G6", 1, &H28))
                 Assert.True(Permiso("t7-u6", "t7-G7", 1, &H28))
+                Elegir(u, p.AddPButton, "t7-G8")
+                For Each fila In {1, 10, 12, 14, 16, 18, 20, 22, 24, 26}
+                    p.PermisListView.FocusedItem = p.PermisListView.Items(fila)
+                    GetType(UserProperties).GetMethod("PermisListView_MouseUp", Privado).Invoke(p, {p.PermisListView, New MouseEventArgs(MouseButtons.Left, 1, p.PermisListView.Columns(0).Width + 5, 5, 0)})
+                Next
+                Usuario.Pulsar(p, "ApplyButton")
+                Assert.False(Permiso("t7-u6", "t7-G8"))
                 p.UsersGroupsListView.SelectedItems.Clear()
                 titulares.First(Function(i) i.Text = "t7-G6").Selected = True
                 p.RemovePButton.PerformClick()
