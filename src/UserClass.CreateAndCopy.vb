@@ -113,7 +113,7 @@ Partial Public Class UserClass
             MsgBox("No se puede copiar el usuario porque su nombre de Login no puede pasar de once caracteres")
 
         ElseIf (Not UserExists("Copia de " + Usuario)) Then
-            ' Each copy gets a random password of its own, to be set with Cambiar contraseña before
+            ' Each copy gets a random password of its own, to be set with Reseteo Contraseña before
             ' its first logon.
             Dim clave(17) As Byte
             Security.Cryptography.RandomNumberGenerator.Create().GetBytes(clave)
