@@ -307,6 +307,12 @@ Public Class GroupComputerTests
                 Assert.Empty(Entradas("t8-gs", "asanchez"))
                 Assert.Empty(Entradas("t8-gs", primero))
                 Assert.Contains("Quitar todos los permisos respecto al grupo a:", Log(antes))
+                Process.Start("samba-tool", "dsacl set -H ldap://127.0.0.1 -U Administrator%Admin.Pass1 -W EJEMPLO --realm=EJEMPLO.TEST --objectdn=""" & Ou & """ --sddl=(A;CINP;GA;;;BG)").WaitForExit()
+                p.Close()
+                p = Abrir(Of PropiedadesGrupo)("t8-gs")
+                Usuario.Menu(p, "SecurityToolStripButton")
+                Clic(p, p.UsersGroupsListView, "Guests")
+                Assert.Equal(Drawing.Color.DarkGray, p.PermisListView.Items(0).SubItems(1).ForeColor)
             Finally
                 Cerrar()
             End Try
