@@ -86,6 +86,9 @@ Public Class PermisosBuzon
             MsgBox("Error al obtener los objetos que poseen permisos sobre el buzón del usuario " + ex.Message)
             texto = texto + vbCrLf + "Error al obtener los objetos que poseen permisos sobre el buzón del usuario " + Usuario + ex.Message
             flag = True
+            GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", texto, False, MessageBoxIcon.Information)
+            Me.Close()
+            Exit Sub
         End Try
 
         For i = 0 To UsersNames.Count - 1
@@ -470,6 +473,8 @@ Public Class PermisosBuzon
                 For j = 0 To 4 Step 1
                     UsersView.Items.Item(j).SubItems(1).Text = Chr(168)
                     UsersView.Items.Item(j).SubItems(2).Text = Chr(168)
+                    UsersView.Items.Item(j).SubItems(1).ForeColor = Color.Black
+                    UsersView.Items.Item(j).SubItems(2).ForeColor = Color.Black
                 Next
                 AcceptButton.Enabled = True
                 ApplyButton.Enabled = True
@@ -686,6 +691,7 @@ Public Class PermisosBuzon
                         log += vbCrLf + "Error: al quitar un permiso al buzón para " + UsersToRemove(i) + ex.Message
                     End Try
                 Next
+                UsersToRemove.Clear()
             End If
 
             ' Apply leaves the window open: Apply stays disabled until the next change, while

@@ -326,22 +326,41 @@ Public Class ExchangeTests
 
     <Fact>
     Public Sub PermisosDelBuzonDaYQuitaDerechos()
+        ' SELF's entry is inherited (flags 0x10), so its rights show gray, fixed.
+        Cambiar("t9-buzon", "replace: msExchMailboxSecurityDescriptor", "msExchMailboxSecurityDescriptor:: AQAEgBQAAAAkAAAAAAAAADQAAAABAgAAAAAABSAAAAAgAgAAAQIAAAAAAAUgAAAAIAIAAAQAHAABAAAAABAUAAEAAgABAQAAAAAABQoAAAA=")
         Propiedades(Of UserProperties)("t9-buzon", "OpcionesAvanzadasToolStripMenuItem")
         Usuario.Pulsar(p, "MailboxRightsButton")
         Dim f = Application.OpenForms.OfType(Of PermisosBuzon)().Single()
-        Elegir("t9-otro")
-        Usuario.Pulsar(f, "AddButton")
-        f.UsersView.FocusedItem = f.UsersView.Items(1) ' a click on Allow of "Permisos de lectura"
-        GetType(PermisosBuzon).GetMethod("UsersView_MouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f.UsersView, New MouseEventArgs(MouseButtons.Left, 1, 230, 5, 0)})
-        Usuario.Pulsar(f, "ApplyButton")
+        Dim quitar = Sub(otro As Boolean, boton As String) ' t9-otro's name, or the other one (SELF)
+                         f.UsersListView.Items.Cast(Of ListViewItem)().First(Function(i) (i.Text = "t9-otro") = otro).Selected = True
+                         Usuario.Pulsar(f, "RemoveButton")
+                         Usuario.Pulsar(f, boton)
+                     End Sub
+        For vez = 1 To 2 ' given, taken back, and given again
+            Elegir("t9-otro")
+            Usuario.Pulsar(f, "AddButton")
+            f.UsersView.FocusedItem = f.UsersView.Items(1) ' a click on Allow of "Permisos de lectura"
+            GetType(PermisosBuzon).GetMethod("UsersView_MouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f.UsersView, New MouseEventArgs(MouseButtons.Left, 1, 230, 5, 0)})
+            Usuario.Pulsar(f, "ApplyButton")
+            Assert.Equal({&H20000}, Derechos("t9-buzon", "t9-otro"))
+            If vez = 1 Then
+                quitar(True, "ApplyButton")
+                Assert.Empty(Derechos("t9-buzon", "t9-otro"))
+            End If
+        Next
+        quitar(False, "ApplyButton") ' another name: t9-otro keeps his right
         Assert.Equal({&H20000}, Derechos("t9-buzon", "t9-otro"))
 
-        f.UsersListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "t9-otro").Selected = True
-        Usuario.Pulsar(f, "RemoveButton")
-        Usuario.Pulsar(f, "AcceptButton")
+        quitar(True, "AcceptButton")
         Assert.Empty(Derechos("t9-buzon", "t9-otro"))
         Assert.False(f.Visible)
         Assert.Empty(u.Mensajes)
+
+        ' The owner is deleted while his properties are open: the rights cannot be read.
+        Ldap("ldapdelete", Nothing, """" & Dn("t9-buzon") & """")
+        Usuario.Pulsar(p, "MailboxRightsButton")
+        Assert.StartsWith("Error al obtener los objetos que poseen permisos sobre el buzón del usuario ", Assert.Single(u.Mensajes))
+        Assert.False(Application.OpenForms.OfType(Of PermisosBuzon)().Any(Function(f2) f2.Visible))
     End Sub
 
     <Fact>
