@@ -605,6 +605,7 @@ Partial Public Class PropiedadesEquipo
                         If index >= 0 Then TodosPermisos.RemoveAt(index)
                     End If
                 Next
+                UsersToRemove.Clear()
                 usersremove = False
             End If
 

@@ -1911,6 +1911,7 @@ Partial Public Class PropiedadesGrupo
                             If posicion >= 0 Then TodosPermisos.RemoveAt(posicion)
                         End If
                     Next
+                    UsersToRemove.Clear()
                 End If
                 ' Everything from here down runs only when primera is False. That covers the
                 ' cursor reset, the single write of the accumulated log, the permission flag reset

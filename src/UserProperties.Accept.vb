@@ -2691,6 +2691,7 @@ hola:
                     If perm Then
 
                         Logstring &= vbCrLf & "Quitar todos los permisos al usuario" & Me.UsersToRemove.Item(i)
+                        index = -1
                         For i2 As Integer = 0 To Me.TodosPermisos.Count - 1
 
                             If Me.TodosPermisos(i2).usuario = Me.UsersToRemove.Item(i) Then
@@ -2720,7 +2721,7 @@ hola:
 
                         End Try
 
-                        Me.TodosPermisos.RemoveAt(index)
+                        If index >= 0 Then Me.TodosPermisos.RemoveAt(index)
                     End If
 
                 Next

@@ -2159,7 +2159,7 @@ Partial Public Class UserProperties
 
                     If el = True Then
                         logText = logText & vbNewLine & "Quitar todos los permisos al usuario" & UsersToRemove.Item(i)
-                        Dim l As Integer
+                        Dim l As Integer = -1
                         For j = 0 To TodosPermisos.Count - 1
                             If TodosPermisos(j).usuario = UsersToRemove.Item(i) Then
                                 l = j
@@ -2185,10 +2185,11 @@ Partial Public Class UserProperties
                             MemberOfPanel.Visible = False
                             SecurityPanel.Visible = True
                         End Try
-                        TodosPermisos.RemoveAt(l)
+                        If l >= 0 Then TodosPermisos.RemoveAt(l)
                     End If
 
                 Next
+                UsersToRemove.Clear()
                 usersremove = False
             End If
             ' The log text collected during all the steps is written once, here, to the Log file

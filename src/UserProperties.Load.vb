@@ -528,10 +528,10 @@ Partial Public Class UserProperties
             Dim dateexpires As DateTime
             dateexpires = UserClass.GetExpirationTime(Usuario)
 
-            ' Any time today counts, because Date.Today is midnight. For example an expiry at
-            ' 09:00 today, read at 15:00, still selects the end-of option. Only a date of today or
-            ' later selects it and enables the picker. expira is set here only in this branch.
-            If dateexpires >= Date.Today Then
+            ' An account that never expires reads as 1/1/1970, shifted back two hours. Any later
+            ' date, even one already past, selects the end-of option and enables the picker.
+            ' expira is set here only in this branch.
+            If dateexpires > #1/1/1970# Then
                 AcExNeverRadioButton.Checked = False
                 AcExEofRadioButton.Checked = True
                 expira = True

@@ -130,9 +130,14 @@ Public Class UserPropertiesTests
     <Fact>
     Public Sub AccountLoadsAndAceptarUnlocksEnablesAndSetsTheExpiry()
         Bloquear(Crear("u2"))
+        Crear("u2v", "accountExpires: " & New Date(2026, 1, 1).ToFileTime())
         Using u As New Usuario()
             Try
-                Dim p = Abrir("u2", "AccountToolStripButton")
+                Dim p = Abrir("u2v", "AccountToolStripButton") ' expired at the end of 31/12/2025
+                Assert.True(p.AcExEofRadioButton.Checked)
+                Assert.Equal(#12/31/2025#, p.ExDateTimePicker.Value.Date)
+                p.Close()
+                p = Abrir("u2", "AccountToolStripButton")
                 Assert.True(p.LockedCheckBox.Checked AndAlso p.LockedCheckBox.Enabled)
                 Assert.Equal({0, 3}, p.OptionsCheckedListBox.CheckedIndices.Cast(Of Integer)())
                 Assert.True(p.AcExNeverRadioButton.Checked)
@@ -236,6 +241,11 @@ Public Class UserPropertiesTests
                 Assert.Contains("SELF", titulares.Select(Function(i) i.Text))
                 Assert.Contains("Domain Admins", titulares.Select(Function(i) i.Text))
                 p.RemovePButton.PerformClick()
+                Dim primero = p.UGNameLabel.Text ' the holder shown, the only one read yet
+                titulares.First(Function(i) i.Text = primero).Selected = True
+                p.RemovePButton.PerformClick()
+                Usuario.Pulsar(p, "ApplyButton")
+                Assert.DoesNotContain(primero, MailClass.GetDaclNamesNT("t7-u6"))
                 Elegir(u, p.AddPButton, "t7-G6")
                 Elegir(u, p.AddPButton, "t7-G7")
                 Usuario.Pulsar(p, "ApplyButton")
