@@ -353,6 +353,7 @@ Partial Public Class MailClass
         Dim DE As DirectoryEntry
         Dim listaP As New List(Of String)
         Dim objeto As String = "vacio"
+        Dim objectTypeGuid As String = "vacio"
         Dim access
         ' Contains, unlike the other branches, also accepts text that merely includes this name.
         If Permission.Contains("Control total") Then
@@ -399,9 +400,10 @@ Partial Public Class MailClass
             type = 1
         End If
 
-        ' The objeto label only selects the object types 5 and 6; it is never set as objectType,
-        ' so entries match by trustee, mask and type alone.
+        ' The objeto label selects the object types 5 and 6 and the objectType GUID that
+        ' AddAceToDaclNT writes for that right, so an entry of another extended right is kept.
         If objeto = "send as" Then
+            objectTypeGuid = "{AB721A54-1E2F-11D0-9819-00AA0040529B}"
             If tipo = "Allow" Then
                 type = 5
             Else
@@ -410,6 +412,7 @@ Partial Public Class MailClass
         End If
 
         If objeto = "send to" Then
+            objectTypeGuid = "{AB721A55-1E2F-11D0-9819-00AA0040529B}"
             If tipo = "Allow" Then
                 type = 5
             Else
@@ -418,6 +421,7 @@ Partial Public Class MailClass
         End If
 
         If objeto = "phone" Then
+            objectTypeGuid = "{E45795B2-9455-11D1-AEBD-0000F80367C1}"
             If tipo = "Allow" Then
                 type = 5
             Else
@@ -426,6 +430,7 @@ Partial Public Class MailClass
         End If
 
         If objeto = "self" Then
+            objectTypeGuid = "{BF9679C0-0DE6-11D0-A285-00AA003049E2}"
             If tipo = "Allow" Then
                 type = 5
             Else
@@ -450,7 +455,7 @@ Partial Public Class MailClass
                     ' Any shared bit is enough here: "Lectura" (&H20014) also removes an entry
                     ' whose mask is only &H10.
                     If Ace.accessMask And access Then
-                        If Ace.AceType = type Then
+                        If Ace.AceType = type AndAlso (objectTypeGuid = "vacio" OrElse Ace.objectType = objectTypeGuid) Then
                             quitar.Add(Ace)
                         End If
                     End If

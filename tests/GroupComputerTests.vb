@@ -293,9 +293,14 @@ Public Class GroupComputerTests
                 Assert.Equal({"asanchez ya tiene permisos"}, u.Mensajes)
                 Usuario.Pulsar(p, "ApplyButton")
                 Assert.Equal({"AccessAllowed 20014", "AccessAllowedObject 10 e45795b2-9455-11d1-aebd-0000f80367c1"}, Entradas("t8-gs", "asanchez"))
+                Permitir(p, p.PermisListView, 6) ' Enviar como
+                Permitir(p, p.PermisListView, 7) ' Enviar a
+                Usuario.Pulsar(p, "ApplyButton")
+                Permitir(p, p.PermisListView, 7) ' Enviar a is taken back, Enviar como stays
                 Permitir(p, p.PermisListView, 2)
                 Usuario.Pulsar(p, "AcceptButton")
                 Assert.Contains("AccessAllowed 28", Entradas("t8-gs", "asanchez"))
+                Assert.Equal({"AccessAllowedObject 100 ab721a54-1e2f-11d0-9819-00aa0040529b"}, Entradas("t8-gs", "asanchez").Where(Function(e) e.StartsWith("AccessAllowedObject 100")))
                 p = Abrir(Of PropiedadesGrupo)("t8-gs")
                 Usuario.Menu(p, "SecurityToolStripButton")
                 Dim primero = p.UsersGroupsListView.Items(0).Text
@@ -306,6 +311,13 @@ Public Class GroupComputerTests
                 Usuario.Pulsar(p, "ApplyButton")
                 Assert.Empty(Entradas("t8-gs", "asanchez"))
                 Assert.Empty(Entradas("t8-gs", primero))
+                Elegir(u, "asanchez") ' given again; then another holder is removed and he keeps his rights
+                Usuario.Pulsar(p, "AddPButton")
+                Usuario.Pulsar(p, "ApplyButton")
+                Clic(p, p.UsersGroupsListView, p.UsersGroupsListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text <> "asanchez").Text)
+                Usuario.Pulsar(p, "RemovePButton")
+                Usuario.Pulsar(p, "ApplyButton")
+                Assert.NotEmpty(Entradas("t8-gs", "asanchez"))
                 Assert.Contains("Quitar todos los permisos respecto al grupo a:", Log(antes))
                 Process.Start("samba-tool", "dsacl set -H ldap://127.0.0.1 -U Administrator%Admin.Pass1 -W EJEMPLO --realm=EJEMPLO.TEST --objectdn=""" & Ou & """ --sddl=(A;CINP;GA;;;BG)").WaitForExit()
                 p.Close()
