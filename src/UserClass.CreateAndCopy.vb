@@ -171,7 +171,7 @@ Partial Public Class UserClass
             End If
 
             Try
-                If (PasswordNeverExpires(getUserDirectoryEntry(Usuario))) Then
+                If (PasswordNeverExpires(getUserDirectoryEntry(Usuario))) AndAlso GetExpirationTime(Usuario) > #1/1/1970# Then
                     Dim fechaExpiracion As Date = GetExpirationTime(Usuario)
                     SetExpirationTime("Copia de " + Usuario, fechaExpiracion)
 
@@ -353,7 +353,8 @@ Partial Public Class UserClass
             End Try
 
         Catch ex As Exception
-            Console.WriteLine(ex)
+            ' Any other error, such as a directory error, goes to the caller, which shows and logs it.
+            Throw
         End Try
 
     End Sub

@@ -343,7 +343,7 @@ Public Class ArbolJobsTests
     <Fact>
     Public Sub CopiesAUserAGroupAndAComputerWithTheirGroupsAndPermissionsInANestedContainer()
         Dim ou = Preparar("cp", Entrada("organizationalUnit", "OU=t5-cp2"),
-                          Dentro("OU=t5-cp2", Entrada("user", "t5-cpu", "description: Comercial t5", "telephoneNumber: 910000555"), Entrada("computer", "t5-cppc", "description: Equipo t5"),
+                          Dentro("OU=t5-cp2", Entrada("user", "t5-cpu", "description: Comercial t5", "telephoneNumber: 910000555", "userAccountControl: 66048"), Entrada("computer", "t5-cppc", "description: Equipo t5"),
                                  Entrada("group", "t5-cpg", "description: Grupo t5", "member: CN=t5-cpu,{0}", "member: CN=t5-cppc,{0}")))
         Dim sub2 = "OU=t5-cp2," & ou
         For Each n In {"t5-cpu", "t5-cppc", "t5-cpg"}
@@ -367,6 +367,7 @@ Public Class ArbolJobsTests
                 Next
                 Assert.Equal("Copia de t5-cppc$", Valor("Copia de t5-cppc", "sAMAccountName"))
                 Assert.Equal("910000555", Valor("Copia de t5-cpu", "telephoneNumber"))
+                Assert.Equal("9223372036854775807", Valor("Copia de t5-cpu", "accountExpires")) ' his password never expires, his account neither
                 Assert.Equal(Valor("t5-cpg", "groupType"), Valor("Copia de t5-cpg", "groupType"))
                 Assert.Equal(4, Usuario.Directorio("(cn=Copia de t5-cpg)", "member").Count)
                 Assert.Contains(Lineas("-------Copiar Usuario-------", "El usuario tiene que cambiar el password en el siguiente acceso", "usuario copiado"), Log(desde))
