@@ -490,6 +490,8 @@ Public Class groupClass
         Dim searcher As New DirectorySearcher(entry)
         searcher.Filter = "(&(objectClass=group))"
         searcher.SearchScope = SearchScope.Subtree
+        ' A paged search returns every group, not only the server's first page of results.
+        searcher.PageSize = 1000
 
         Dim results As SearchResultCollection = searcher.FindAll()
         GetGroupList = New List(Of String)

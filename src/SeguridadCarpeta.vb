@@ -93,6 +93,7 @@ Public Class SeguridadCarpeta
         UsersListView.Clear()
         UsersView.Clear()
         TodosPermisos.Clear()
+        UsersToRemove.Clear()
     End Sub
     ''' <summary>
     ''' This builds both lists, reads the rights of the first account in sorted order, and shows
@@ -921,6 +922,7 @@ Public Class SeguridadCarpeta
                         log = log & vbCrLf & "Error: al quitar un permiso al buzón para " & UsersToRemove(i) & ex.Message
                     End Try
                 Next
+                UsersToRemove.Clear()
             End If
             ' One log entry is written per Apply, under the Log path in the application directory,
             ' whether or not any call failed.
@@ -1069,12 +1071,13 @@ Public Class SeguridadCarpeta
                 Next
             End If
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", log, False, MessageBoxIcon.Asterisk)
-            ' Items.Clear keeps the columns, while the Clear calls below also remove them.
-            UsersListView.Items.Clear()
-            UsersView.Items.Clear()
             Me.Cursor = Cursors.Default
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", log, False, MessageBoxIcon.Asterisk)
+            ' After a failure the lists stay filled, so the user can try again.
             If errores = False Then
+                ' Items.Clear keeps the columns, while the Clear calls below also remove them.
+                UsersListView.Items.Clear()
+                UsersView.Items.Clear()
                 UsersView.Clear()
                 UsersListView.Clear()
                 TodosPermisos.Clear()
@@ -1098,6 +1101,7 @@ Public Class SeguridadCarpeta
                 elementenlaces = WMIClass.getElementsPH(carpeta)
             Catch ex As Exception
                 MsgBox("Error al obtener los objetos que poseen permisos heredados sobre la carpeta " & ex.Message)
+                Exit Sub
             End Try
             If elementenlaces.Count > 0 Then
                 Dim acambiar As New List(Of String)
@@ -1116,6 +1120,7 @@ Public Class SeguridadCarpeta
                 If acambiar.Count > 0 Then
                     usersremove = True
                     For i = 0 To acambiar.Count - 1
+                        UsersToRemove.Add(acambiar(i))
                         For Each foundItem In UsersListView.Items
                             If foundItem.text = acambiar(i) Then
                                 foundItem.remove()
